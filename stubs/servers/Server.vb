@@ -1,0 +1,107 @@
+' Stand-in for the outside servers that the kiosk modules and the tray program call: one HTTP listener on
+' 127.0.0.1 that hands each request to the back ends below (one file each), which answer from small
+' in-memory stores seeded from the data files in data/. It is not any of the real services.
+Imports System.Reflection
+Imports System.Threading
+
+Namespace StandIn
+    ''' <summary>One outside service. Handle answers a request that is this service's and returns True.</summary>
+    Public Interface IBackend
+        Function Handle(ctx As HttpListenerContext, body As String) As Boolean
+    End Interface
+
+    Public Class Server
+        Private ReadOnly Listener As New HttpListener
+        Private ReadOnly Backends As New List(Of IBackend)
+
+        ''' <summary>Starts listening on http://127.0.0.1:port/ with every back end of this assembly.</summary>
+        Public Shared Function Start(port As Integer) As Server
+            Dim s As New Server
+            For Each t In Assembly.GetExecutingAssembly().GetTypes()
+                If GetType(IBackend).IsAssignableFrom(t) AndAlso t.IsClass AndAlso Not t.IsAbstract Then
+                    s.Backends.Add(CType(Activator.CreateInstance(t), IBackend))
+                End If
+            Next
+            s.Listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            s.Listener.Start()
+            Dim th As New Thread(AddressOf s.Serve) With {.IsBackground = True}
+            th.Start()
+            Return s
+        End Function
+
+        Public Sub [Stop]()
+            Listener.Stop()
+        End Sub
+
+        Private Sub Serve()
+            While Listener.IsListening
+                Dim ctx As HttpListenerContext
+                Try
+                    ctx = Listener.GetContext()
+                Catch ex As Exception
+                    Return
+                End Try
+                ThreadPool.QueueUserWorkItem(Sub() Answer(ctx))
+            End While
+        End Sub
+
+        Private Sub Answer(ctx As HttpListenerContext)
+            Try
+                Dim body As String
+                Using r As New StreamReader(ctx.Request.InputStream, Text.Encoding.UTF8)
+                    body = r.ReadToEnd()
+                End Using
+                For Each b In Backends
+                    SyncLock b
+                        If b.Handle(ctx, body) Then Return
+                    End SyncLock
+                Next
+                Http.Reply(ctx, "no such route", "text/plain", 404)
+            Catch ex As Exception
+                Try
+                    Http.Reply(ctx, ex.ToString(), "text/plain", 500)
+                Catch
+                End Try
+            End Try
+        End Sub
+
+        ''' <summary>StandInServers.exe [--port N]: serves until Enter is pressed or the process is ended.</summary>
+        Public Shared Sub Main(args As String())
+            Dim port = 8765
+            Dim i = Array.IndexOf(args, "--port")
+            If i >= 0 Then port = CInt(args(i + 1))
+            Start(port)
+            Console.WriteLine("stand-in servers on http://127.0.0.1:" & port & "/")
+            Thread.Sleep(Timeout.Infinite)
+        End Sub
+    End Class
+
+    Public Module Http
+        Public Sub Reply(ctx As HttpListenerContext, text As String, Optional contentType As String = "text/xml; charset=utf-8", Optional status As Integer = 200)
+            Dim bytes = System.Text.Encoding.UTF8.GetBytes(text)
+            ctx.Response.StatusCode = status
+            ctx.Response.ContentType = contentType
+            ctx.Response.ContentLength64 = bytes.Length
+            ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
+            ctx.Response.Close()
+        End Sub
+
+        ''' <summary>A SOAP 1.1 envelope around the body's inner XML.</summary>
+        Public Function Soap(bodyXml As String) As String
+            Return "<s:Envelope xmlns:s=""http://schemas.xmlsoap.org/soap/envelope/""><s:Body>" & bodyXml & "</s:Body></s:Envelope>"
+        End Function
+
+        ''' <summary>The SOAP body's first element of a request, or Nothing.</summary>
+        Public Function SoapOperation(body As String) As XElement
+            If Not body.TrimStart().StartsWith("<") Then Return Nothing
+            Dim doc = XDocument.Parse(body)
+            Dim b = doc.Descendants().FirstOrDefault(Function(e) e.Name.LocalName = "Body")
+            Return b?.Elements().FirstOrDefault()
+        End Function
+
+        ''' <summary>A seed file of data/ beside the server's assembly.</summary>
+        Public Function DataFile(name As String) As String
+            Return Path.Combine(Path.GetDirectoryName(GetType(Http).Assembly.Location), "data", name)
+        End Function
+    End Module
+End Namespace
