@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Xml
-Imports MelriLioModule
+Imports Brirezo.MelriLioModule
 Imports Newtonsoft.Json
 
 

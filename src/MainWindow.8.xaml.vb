@@ -1,8 +1,8 @@
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
-Imports TravelModule
-Imports MelriLioModule
+Imports Brirezo.TravelModule
+Imports Brirezo.MelriLioModule
 
 Namespace Brirezo
 Partial Public Class MainWindow

@@ -1,5 +1,5 @@
 Imports System.Net
-Imports TravelModule
+Imports Brirezo.TravelModule
 Imports System.Threading
 Imports Newtonsoft.Json
 
