@@ -737,4 +737,79 @@ Namespace Brirezo.Valnelor
         End Sub
     End Class
     
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(WrapperName:="saleCancle", WrapperNamespace:="", IsWrapped:=true)>  _
+    Public Class saleCancleRequest
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public verid As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal verid As String)
+            MyBase.New
+            Me.verid = verid
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(WrapperName:="getPathResponse", WrapperNamespace:="", IsWrapped:=true)>  _
+    Public Class getPathResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public output As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal output As String)
+            MyBase.New
+            Me.output = output
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(WrapperName:="getSMSReserveInfoResponse", WrapperNamespace:="", IsWrapped:=true)>  _
+    Public Class getSMSReserveInfoResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public output As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal output As String)
+            MyBase.New
+            Me.output = output
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(WrapperName:="getTicketInfo2Response", WrapperNamespace:="", IsWrapped:=true)>  _
+    Public Class getTicketInfo2Response
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public output As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal output As String)
+            MyBase.New
+            Me.output = output
+        End Sub
+    End Class
 End Namespace

@@ -226,4 +226,23 @@ Namespace Brirezo.Valnelor
             Me.callBackUrl = callBackUrl
         End Sub
     End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(WrapperName:="seatReserveResponse", WrapperNamespace:="", IsWrapped:=true)>  _
+    Public Class seatReserveResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public output As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal output As String)
+            MyBase.New
+            Me.output = output
+        End Sub
+    End Class
 End Namespace
