@@ -264,4 +264,72 @@ Namespace Brirezo.Garmevel
             Return retVal.[return]
         End Function
     End Class
+    
+    <System.ServiceModel.MessageContractAttribute(WrapperNamespace:="", WrapperName:="GetDestinations", IsWrapped:=true),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Class GetDestinationsRequest
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+    End Class
+    
+    <System.ServiceModel.MessageContractAttribute(WrapperNamespace:="", WrapperName:="CheckNationalId", IsWrapped:=true),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Class CheckNationalIdRequest
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public NationalCode As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal NationalCode As String)
+            MyBase.New
+            Me.NationalCode = NationalCode
+        End Sub
+    End Class
+    
+    <System.ServiceModel.MessageContractAttribute(WrapperNamespace:="", WrapperName:="SearchTravel", IsWrapped:=true),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Class SearchTravelRequest
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public ObjcmnSearch As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal ObjcmnSearch As String)
+            MyBase.New
+            Me.ObjcmnSearch = ObjcmnSearch
+        End Sub
+    End Class
+    
+    <System.ServiceModel.MessageContractAttribute(WrapperNamespace:="", WrapperName:="VerifyTicketResponse", IsWrapped:=true),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Class VerifyTicketResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="", Order:=0)>  _
+        Public [return] As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal [return] As String)
+            MyBase.New
+            Me.[return] = [return]
+        End Sub
+    End Class
 End Namespace

@@ -263,4 +263,99 @@ Namespace Brirezo.TALLETRA
             Return retVal.Body.BranchStatusResult
         End Function
     End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute(Namespace:="http://tempuri.org/")>  _
+    Public Class RequestTurnResponseBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(Order:=0, EmitDefaultValue:=false)>  _
+        Public RequestTurnResult As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal RequestTurnResult As String)
+            MyBase.New
+            Me.RequestTurnResult = RequestTurnResult
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute(Namespace:="http://tempuri.org/")>  _
+    Public Class RequestTurnWithServiceTypeResponseBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(Order:=0, EmitDefaultValue:=false)>  _
+        Public RequestTurnWithServiceTypeResult As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal RequestTurnWithServiceTypeResult As String)
+            MyBase.New
+            Me.RequestTurnWithServiceTypeResult = RequestTurnWithServiceTypeResult
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute(Namespace:="http://tempuri.org/")>  _
+    Public Class BranchStatusRequestBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(Order:=0, EmitDefaultValue:=false)>  _
+        Public BranchCode As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal BranchCode As String)
+            MyBase.New
+            Me.BranchCode = BranchCode
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=false)>  _
+    Public Class BranchStatusResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="http://tempuri.org/", Order:=0, Name:="BranchStatusResponse")>  _
+        Public Body As BranchStatusResponseBody
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal Body As BranchStatusResponseBody)
+            MyBase.New
+            Me.Body = Body
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.Runtime.Serialization.DataContractAttribute(Namespace:="http://tempuri.org/")>  _
+    Public Class BranchStatusResponseBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(Order:=0, EmitDefaultValue:=false)>  _
+        Public BranchStatusResult As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal BranchStatusResult As String)
+            MyBase.New
+            Me.BranchStatusResult = BranchStatusResult
+        End Sub
+    End Class
 End Namespace
