@@ -1,3 +1,5 @@
+Imports System.Reflection
+Imports System.ServiceModel
 
 ''' <summary>
 ''' Starts the stand-in servers once for the tests of the "server" collection, on the port of the
@@ -7,6 +9,38 @@ Public Class StandInFixture
     Implements IDisposable
     Public Const Port As Integer = 8765
     Private ReadOnly Server As StandIn.Server = StandIn.Server.Start(Port)
+
+    Public Sub New()
+        RegisterContracts()
+    End Sub
+
+    ''' <summary>
+    ''' Mono's WCF finds the type of a configured contract name by loading every type of every assembly,
+    ''' and the kiosk's WPF classes don't load under Mono. Its lookup cache is handed the kiosk's
+    ''' contracts first, so the clients read their endpoints from the settings file as on Windows.
+    ''' </summary>
+    Private Shared Sub RegisterContracts()
+        Dim util As Type = GetType(ChannelFactory).Assembly.GetType("System.ServiceModel.Configuration.ConfigUtil")
+        Dim cacheField As FieldInfo = util?.GetField("cached_named_config_types", BindingFlags.NonPublic Or BindingFlags.Static)
+        If cacheField Is Nothing Then Return
+        Dim cache = CType(cacheField.GetValue(Nothing), IList)
+        Dim entryType As Type = util.Assembly.GetType("System.ServiceModel.Configuration.NamedConfigType")
+        Dim types As Type()
+        Try
+            types = GetType(TravelModule).Assembly.GetTypes()
+        Catch ex As ReflectionTypeLoadException
+            types = ex.Types
+        End Try
+        For Each t In types.Where(Function(x) x IsNot Nothing AndAlso x.IsInterface)
+            Dim contract = t.GetCustomAttribute(Of ServiceContractAttribute)(False)
+            If contract Is Nothing Then Continue For
+            Dim entry = Activator.CreateInstance(entryType)
+            entryType.GetProperty("Name").SetValue(entry, contract.ConfigurationName)
+            entryType.GetProperty("Category").SetValue(entry, [Enum].ToObject(entryType.GetProperty("Category").PropertyType, 1))
+            entryType.GetProperty("Type").SetValue(entry, t)
+            cache.Add(entry)
+        Next
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Stop()
