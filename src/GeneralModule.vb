@@ -5,22 +5,21 @@ Namespace Brirezo
 Partial Public Module GeneralModule
 
     ''' <summary>
-    ''' Where an exception was thrown: the method and line of the first stack frame that has a line
-    ''' (a line exists only when symbol files are deployed), after the caller's code and text when given.
+    ''' Where an exception was thrown, after the prefix: the method and line of the first stack frame that
+    ''' has a line (lines exist only when symbol files are deployed), else the first method and the default line.
     ''' </summary>
-    Public Function GetErrorMessage(ex As Exception, code As Integer, text As String) As String
-        Dim where As String = ""
-        Dim st As New StackTrace(ex, True)
-        For i As Integer = 0 To st.FrameCount - 1
-            Dim frame As StackFrame = st.GetFrame(i)
-            If frame.GetMethod() Is Nothing Then Continue For
-            If where = "" Then where = frame.GetMethod().Name
+    Public Function GetErrorMessage(ex As Exception, defaultLine As Integer, prefix As String) As String
+        Dim method As String = ""
+        Dim line As Integer = defaultLine
+        For Each frame As StackFrame In If(New StackTrace(ex, True).GetFrames(), {})
+            If method = "" AndAlso frame.GetMethod() IsNot Nothing Then method = frame.GetMethod().Name
             If frame.GetFileLineNumber() > 0 Then
-                where = frame.GetMethod().Name & " : " & frame.GetFileLineNumber()
+                method = frame.GetMethod().Name
+                line = frame.GetFileLineNumber()
                 Exit For
             End If
         Next
-        Return If(code <> 0, code & " ", "") & text & where
+        Return prefix & method & " : " & line
     End Function
 
     ''' <summary>Today's Persian date as yyyymmdd.</summary>
