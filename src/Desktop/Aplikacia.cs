@@ -393,7 +393,10 @@ namespace Brirezo
             if (string.IsNullOrEmpty(cookie))
             {
                 if (rucne)
+                {
+                    odkazBubliny = null;
                     ikona.ShowBalloonTip(5000, "Šafár", "Najprv sa v Šafári prihlás.", ToolTipIcon.Info);
+                }
                 return;
             }
             // The switch states are captured on the UI thread before the work moves to the thread
@@ -457,10 +460,13 @@ namespace Brirezo
             if (zoznam == null)
             {
                 if (rucne)
+                {
+                    odkazBubliny = null;
                     ikona.ShowBalloonTip(6000, "Šafár",
                         chyba != null ? "Kontrola sa nepodarila: " + chyba
                                       : "Nie si prihlásený – otvor Šafár a prihlás sa.",
                         ToolTipIcon.Warning);
+                }
                 return;
             }
 

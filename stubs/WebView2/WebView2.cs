@@ -1,0 +1,158 @@
+// Stand-in for the WebView2 control (Microsoft.Web.WebView2.Core and .WinForms) where the Edge WebView2
+// runtime can't be had, as under Mono. It renders no page: it shows the address it was sent to, keeps the
+// cookies of each environment in memory and raises NavigationStarting, DocumentTitleChanged and
+// NavigationCompleted as a navigation would. Only the members that the tray program uses are here.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Threading.Tasks;
+using System.Windows.Forms;
+using Microsoft.Web.WebView2.Core;
+
+namespace Microsoft.Web.WebView2.Core
+{
+    public class CoreWebView2EnvironmentOptions { }
+
+    public class CoreWebView2Environment
+    {
+        // Environments on one user-data folder share its cookies, as they would share the profile on disk.
+        static readonly Dictionary<string, CoreWebView2CookieManager> profiles = new Dictionary<string, CoreWebView2CookieManager>();
+        internal CoreWebView2CookieManager Cookies = new CoreWebView2CookieManager();
+
+        public static Task<CoreWebView2Environment> CreateAsync(string browserExecutableFolder = null,
+            string userDataFolder = null, CoreWebView2EnvironmentOptions options = null)
+        {
+            var e = new CoreWebView2Environment();
+            if (userDataFolder != null)
+            {
+                if (!profiles.ContainsKey(userDataFolder)) profiles[userDataFolder] = e.Cookies;
+                e.Cookies = profiles[userDataFolder];
+            }
+            return Task.FromResult(e);
+        }
+    }
+
+    public class CoreWebView2
+    {
+        readonly Control view;
+        internal string Source;
+
+        internal CoreWebView2(CoreWebView2Environment environment, Control view)
+        {
+            CookieManager = environment.Cookies;
+            this.view = view;
+        }
+
+        public CoreWebView2Settings Settings { get; } = new CoreWebView2Settings();
+        public CoreWebView2CookieManager CookieManager { get; }
+        public string DocumentTitle { get; private set; } = "";
+
+        public event EventHandler<CoreWebView2NavigationStartingEventArgs> NavigationStarting;
+        public event EventHandler<CoreWebView2NavigationCompletedEventArgs> NavigationCompleted;
+        public event EventHandler<CoreWebView2NewWindowRequestedEventArgs> NewWindowRequested;
+        public event EventHandler<object> DocumentTitleChanged;
+        public event EventHandler<object> WindowCloseRequested;
+
+        public void Navigate(string uri)
+        {
+            var starting = new CoreWebView2NavigationStartingEventArgs { Uri = uri };
+            NavigationStarting?.Invoke(this, starting);
+            if (starting.Cancel) return;
+            Source = uri;
+            view.Invalidate();
+            // Without a page, the title is the address, as a browser shows for a page with no title.
+            DocumentTitle = uri;
+            DocumentTitleChanged?.Invoke(this, null);
+            NavigationCompleted?.Invoke(this, new CoreWebView2NavigationCompletedEventArgs());
+        }
+    }
+
+    public class CoreWebView2Settings
+    {
+        public string UserAgent { get; set; } = "Mozilla/5.0 (WebView2 stand-in)";
+        public bool AreDevToolsEnabled { get; set; } = true;
+        public bool IsStatusBarEnabled { get; set; } = true;
+    }
+
+    public enum CoreWebView2CookieSameSiteKind { None, Lax, Strict }
+
+    public class CoreWebView2Cookie
+    {
+        internal CoreWebView2Cookie(string name) { Name = name; }
+        public string Name { get; }
+        public string Value { get; set; }
+        public string Domain { get; set; }
+        public string Path { get; set; }
+        public bool IsSecure { get; set; }
+        public bool IsHttpOnly { get; set; }
+        public CoreWebView2CookieSameSiteKind SameSite { get; set; }
+        public DateTime Expires { get; set; } = DateTime.MaxValue;
+    }
+
+    public class CoreWebView2CookieManager
+    {
+        readonly List<CoreWebView2Cookie> jar = new List<CoreWebView2Cookie>();
+
+        public CoreWebView2Cookie CreateCookie(string name, string value, string Domain, string Path)
+        {
+            return new CoreWebView2Cookie(name) { Value = value, Domain = Domain, Path = Path };
+        }
+
+        public void AddOrUpdateCookie(CoreWebView2Cookie cookie)
+        {
+            jar.RemoveAll(c => c.Name == cookie.Name && c.Domain == cookie.Domain && c.Path == cookie.Path);
+            jar.Add(cookie);
+        }
+
+        // The cookies that a request to the address would carry: its host, its path, not expired, secure ones over https only.
+        public Task<List<CoreWebView2Cookie>> GetCookiesAsync(string uri)
+        {
+            var u = new Uri(uri);
+            return Task.FromResult(jar.FindAll(c => string.Equals(c.Domain, u.Host, StringComparison.OrdinalIgnoreCase)
+                && u.AbsolutePath.StartsWith(c.Path) && c.Expires > DateTime.Now && (!c.IsSecure || u.Scheme == "https")));
+        }
+    }
+
+    public class CoreWebView2NavigationStartingEventArgs : EventArgs
+    {
+        public string Uri { get; internal set; }
+        public bool Cancel { get; set; }
+    }
+
+    public class CoreWebView2NavigationCompletedEventArgs : EventArgs { }
+
+    public class CoreWebView2Deferral
+    {
+        public void Complete() { }
+    }
+
+    public class CoreWebView2NewWindowRequestedEventArgs : EventArgs
+    {
+        public string Uri { get; internal set; }
+        public bool Handled { get; set; }
+        public CoreWebView2 NewWindow { internal get; set; }
+        public CoreWebView2Deferral GetDeferral() { return new CoreWebView2Deferral(); }
+    }
+}
+
+namespace Microsoft.Web.WebView2.WinForms
+{
+    public class WebView2 : Control
+    {
+        public Color DefaultBackgroundColor { get { return BackColor; } set { BackColor = value; } }
+        public CoreWebView2 CoreWebView2 { get; private set; }
+
+        public Task EnsureCoreWebView2Async(CoreWebView2Environment environment = null)
+        {
+            if (CoreWebView2 == null) CoreWebView2 = new CoreWebView2(environment ?? new CoreWebView2Environment(), this);
+            return Task.FromResult(0);
+        }
+
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            TextRenderer.DrawText(e.Graphics, "WebView2 stand-in (no page is rendered)\n\n" + (CoreWebView2?.Source ?? ""),
+                Font, ClientRectangle, ForeColor, TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter);
+        }
+    }
+}

@@ -1,0 +1,223 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Reflection;
+using System.Security.Cryptography;
+using System.Text;
+using System.Threading;
+using System.Windows.Forms;
+using Microsoft.Web.WebView2.WinForms;
+using Microsoft.Win32;
+using Xunit;
+
+namespace Brirezo
+{
+    /// <summary>The tray program's jobs, as a person starts them: menu items, balloons, the window (under Xvfb).</summary>
+    [Collection("desktop")]
+    public class AplikaciaTests : IDisposable
+    {
+        const BindingFlags Skryte = BindingFlags.NonPublic | BindingFlags.Instance;
+        const string Skontroluj = "Skontrolovať upozornenia teraz";
+        Aplikacia app;
+
+        public AplikaciaTests()
+        {
+            if (Directory.Exists(Program.DataDir)) Directory.Delete(Program.DataDir, true);
+            Directory.CreateDirectory(Program.DataDir);
+        }
+
+        public void Dispose()
+        {
+            if (app == null) return;
+            // Quit as the menu does; the poll timer is stopped too, since no process end follows here.
+            Klikni("Ukončiť Šafár");
+            ((System.Windows.Forms.Timer)typeof(Aplikacia).GetField("casovac", Skryte).GetValue(app)).Stop();
+        }
+
+        NotifyIcon Ikona { get { return (NotifyIcon)typeof(Aplikacia).GetField("ikona", Skryte).GetValue(app); } }
+
+        void Klikni(string polozka)
+        {
+            Ikona.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(i => i.Text == polozka).PerformClick();
+        }
+
+        static bool Cakaj(Func<bool> podmienka, int sekundy = 30)
+        {
+            var koniec = DateTime.Now.AddSeconds(sekundy);
+            while (!podmienka())
+            {
+                if (DateTime.Now > koniec) return false;
+                Application.DoEvents();
+                Thread.Sleep(20);
+            }
+            return true;
+        }
+
+        static List<Form> Bubliny()
+        {
+            return Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "BalloonWindow").ToList();
+        }
+
+        /// <summary>Does the step and returns the balloon it brings up, as (title, text, the balloon).</summary>
+        static Tuple<string, string, Form> Bublina(Action krok)
+        {
+            var predtym = Bubliny();
+            krok();
+            Form b = null;
+            Assert.True(Cakaj(() => (b = Bubliny().FirstOrDefault(f => !predtym.Contains(f))) != null), "no balloon");
+            Func<string, string> pole = n => (string)b.GetType().GetField(n, Skryte).GetValue(b);
+            return Tuple.Create(pole("title"), pole("text"), b);
+        }
+
+        static void KlikniNaBublinu(Form b)
+        {
+            b.GetType().GetMethod("HandleMouseDown", Skryte).Invoke(b, new object[] { b, new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0) });
+        }
+
+        static Okno Okno { get { return Application.OpenForms.OfType<Okno>().LastOrDefault(o => !o.IsDisposed); } }
+
+        static void PridajUpozornenie(string id, string druh, string firma, string text, string odkaz)
+        {
+            var r = (HttpWebRequest)WebRequest.Create("https://app.portal.example/api/upozornenia");
+            r.Method = "POST";
+            r.Headers["Cookie"] = Nastavenia.Cookie();
+            var telo = Encoding.UTF8.GetBytes("{\"id\":\"" + id + "\",\"druh\":\"" + druh + "\",\"firma\":\"" + firma + "\",\"text\":\"" + text + "\",\"uroven\":\"info\",\"odkaz\":\"" + odkaz + "\"}");
+            using (var s = r.GetRequestStream()) s.Write(telo, 0, telo.Length);
+            r.GetResponse().Close();
+        }
+
+        /// <summary>Signs in through the stand-in's Google sign-in, as the program finishes it, and keeps the cookie.</summary>
+        static void Prihlas()
+        {
+            var v = Program.DokonciGoogle(Servery.OdkazPrihlasenia());
+            Nastavenia.UlozCookie(v["nazov"] + "=" + v["cookie"]);
+        }
+
+        [Fact]
+        public void GoogleSignInFinishesFromTheReturnFileAndKeepsTheSession()
+        {
+            File.WriteAllText(Program.NavratSubor, Servery.OdkazPrihlasenia());
+            app = new Aplikacia(true, false);
+            Assert.True(Cakaj(() => !string.IsNullOrEmpty(Nastavenia.Cookie())), "no session cookie");
+            Assert.False(File.Exists(Program.NavratSubor));
+            Assert.Equal("https://app.brirezo.example/ – Šafár", Okno.Text);
+            // The kept session is the one that the portal knows: the first check only records what is there.
+            Assert.StartsWith("Upozornenia sú zapnuté.", Bublina(() => Klikni(Skontroluj)).Item2);
+        }
+
+        [Fact]
+        public void NewAlertShowsAsBalloonAndItsLinkOpensInTheWindow()
+        {
+            Prihlas();
+            app = new Aplikacia(true, false);
+            Assert.StartsWith("Upozornenia sú zapnuté.", Bublina(() => Klikni(Skontroluj)).Item2);
+            PridajUpozornenie("b-" + Guid.NewGuid(), "banka", "Pekáreň Klas", "Prišla platba 1 200,00 €.", "/banka/pohyby/90");
+            var b = Bublina(() => Klikni(Skontroluj));
+            Assert.Equal("Banka · Pekáreň Klas", b.Item1);
+            Assert.Equal("Prišla platba 1 200,00 €.", b.Item2);
+            KlikniNaBublinu(b.Item3);
+            Assert.True(Cakaj(() => Okno != null && Okno.Text == "https://app.brirezo.example/banka/pohyby/90 – Šafár"));
+        }
+
+        [Fact]
+        public void BalloonOfAFailedCheckDoesNotOpenThePreviousAlertsLink()
+        {
+            Prihlas();
+            app = new Aplikacia(true, false);
+            Bublina(() => Klikni(Skontroluj));
+            PridajUpozornenie("u-" + Guid.NewGuid(), "uloha", "Pekáreň Klas", "Zajtra je splatná faktúra.", "/faktury/17");
+            Assert.StartsWith("Na čo nezabudnúť", Bublina(() => Klikni(Skontroluj)).Item1);
+            // A session that the portal no longer knows is redirected: the check reports that and its balloon has no link.
+            Nastavenia.UlozCookie("relacia=skoncena");
+            var b = Bublina(() => Klikni(Skontroluj));
+            Assert.Equal("Nie si prihlásený – otvor Šafár a prihlás sa.", b.Item2);
+            KlikniNaBublinu(b.Item3);
+            Assert.True(Cakaj(() => Okno != null && Okno.Text == "https://app.brirezo.example/ – Šafár"));
+        }
+
+        [Fact]
+        public void ClosingTheWindowKeepsTheAppInTheTrayUntilBothAlertTypesAreOff()
+        {
+            app = new Aplikacia(false, false);
+            var okno = Okno;
+            Assert.True(okno.Visible);
+            Assert.Equal("Šafár beží ďalej pri hodinách", Bublina(() => okno.Close()).Item1);
+            Assert.False(okno.Visible);
+            Assert.False(okno.IsDisposed);
+            Assert.EndsWith(",normal", File.ReadAllText(Path.Combine(Program.DataDir, "okno.txt")));
+            bool skoncila = false;
+            app.ThreadExit += delegate { skoncila = true; };
+            Klikni("Upozornenia: termíny a úlohy");
+            Klikni("Upozornenia: pohyby v banke");
+            app.Ukaz(null);
+            okno.Close();
+            Assert.True(okno.IsDisposed);
+            Assert.True(skoncila);
+            app = null;
+        }
+
+        [Fact]
+        public void AutostartOffRemovesTheRunEntryAndOnlyTheInstalledCopyWritesIt()
+        {
+            const string run = "Software\\Microsoft\\Windows\\CurrentVersion\\Run";
+            using (var k = Registry.CurrentUser.CreateSubKey(run)) k.SetValue("Brirezo", "\"" + Program.InstalExe + "\" --na-pozadi");
+            app = new Aplikacia(true, false);
+            Klikni("Spúšťať pri štarte Windows");
+            Assert.False(Nastavenia.Ano("autostart", true));
+            using (var k = Registry.CurrentUser.OpenSubKey(run)) Assert.Null(k.GetValue("Brirezo"));
+            // This copy is not the installed one: switching it back on writes nothing.
+            Klikni("Spúšťať pri štarte Windows");
+            Assert.True(Nastavenia.Ano("autostart", false));
+            using (var k = Registry.CurrentUser.OpenSubKey(run)) Assert.Null(k.GetValue("Brirezo"));
+        }
+
+        [Fact]
+        public void ForeignAddressesAndGoogleSignInLeaveTheWindow()
+        {
+            app = new Aplikacia(false, false);
+            var web = (WebView2)typeof(Okno).GetField("web", Skryte).GetValue(Okno);
+            web.CoreWebView2.Navigate("https://app.brirezo.example/faktury");
+            Assert.Equal("https://app.brirezo.example/faktury – Šafár", Okno.Text);
+            web.CoreWebView2.Navigate("http://app.brirezo.example/");
+            web.CoreWebView2.Navigate("https://app.brirezo.example/prihlasenie/google");
+            Assert.Equal("https://app.brirezo.example/faktury – Šafár", Okno.Text);
+            // The Google sign-in goes through the browser, which hands its return link to this program.
+            using (var k = Registry.CurrentUser.OpenSubKey("Software\\Classes\\brirezo\\shell\\open\\command"))
+                Assert.Equal("\"" + Application.ExecutablePath + "\" \"%1\"", k.GetValue(""));
+        }
+
+        [Fact]
+        public void InstalledCopyDownloadsVerifiesAndReplacesItselfWithTheNewVersion()
+        {
+            string adresar = Path.GetDirectoryName(Program.InstalExe), bin = Path.GetDirectoryName(typeof(Program).Assembly.Location);
+            Directory.CreateDirectory(adresar);
+            foreach (var f in new[] { "Brirezo.exe", "Microsoft.Web.WebView2.StandIn.dll" })
+                File.Copy(Path.Combine(bin, f), Path.Combine(adresar, f), true);
+            // Started in the background: the first tick (after 20 s) checks the version.
+            var p = Process.Start(new ProcessStartInfo("mono", "\"" + Program.InstalExe + "\" --na-pozadi --skuska") { UseShellExecute = false });
+            Assert.True(p.WaitForExit(90000), "the installed copy did not quit for the update");
+            var stiahnuta = Path.Combine(Program.DataDir, "aktualizacia", "Brirezo-1.6.exe");
+            Assert.Equal(File.ReadAllBytes(Servery.NovaVerzia), File.ReadAllBytes(stiahnuta));
+            // The downloaded copy replaces the installed one and starts it again after the update.
+            Assert.True(Cakaj(() => { try { return File.ReadAllBytes(Program.InstalExe).SequenceEqual(File.ReadAllBytes(stiahnuta)); } catch (IOException) { return false; } }));
+            int novy = 0;
+            Assert.True(Cakaj(() => (novy = Procesy(Program.InstalExe + "\0--na-pozadi\0--po-aktualizacii")) != 0), "not restarted");
+            Process.GetProcessById(novy).Kill();
+        }
+
+        /// <summary>The id of a process whose command line holds the text, or 0.</summary>
+        static int Procesy(string text)
+        {
+            foreach (var d in Directory.GetDirectories("/proc"))
+            {
+                int id;
+                if (!int.TryParse(Path.GetFileName(d), out id)) continue;
+                try { if (File.ReadAllText(Path.Combine(d, "cmdline")).Contains(text)) return id; } catch (IOException) { } catch (UnauthorizedAccessException) { }
+            }
+            return 0;
+        }
+    }
+}
