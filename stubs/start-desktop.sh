@@ -27,7 +27,7 @@ inst="${XDG_DATA_HOME:-$HOME/.local/share}/Programs/Brirezo"
 mkdir -p "$inst"
 cp "$out"/*.exe "$out"/*.dll "$out"/*.config "$inst"/
 cp "$out/Brirezo.exe" stubs/servers/bin/Debug/net48/data/Brirezo-1.6.exe
-mono stubs/servers/bin/Debug/net48/StandInServers.exe --port 8765 --https-hosts app.portal.example,app.brirezo.example &
+mono stubs/servers/bin/Debug/net48/StandInServers.exe --port 8767 --https-hosts app.portal.example,app.brirezo.example &
 server=$!
 trap 'kill $server ${xvfb:-} ${tray:-} 2>/dev/null' EXIT
 sleep 2

@@ -97,15 +97,21 @@ namespace Brirezo
         }
 
         [Fact]
-        public void GoogleSignInFinishesFromTheReturnFileAndKeepsTheSession()
+        public void GoogleSignInFinishesFromTheReturnLinkThatStartsTheProgram()
         {
-            File.WriteAllText(Program.NavratSubor, Servery.OdkazPrihlasenia());
-            app = new Aplikacia(true, false);
-            Assert.True(Cakaj(() => !string.IsNullOrEmpty(Nastavenia.Cookie())), "no session cookie");
-            Assert.False(File.Exists(Program.NavratSubor));
-            Assert.Equal("https://app.brirezo.example/ – Šafár", Okno.Text);
-            // The kept session is the one that the portal knows: the first check only records what is there.
-            Assert.StartsWith("Upozornenia sú zapnuté.", Bublina(() => Klikni(Skontroluj)).Item2);
+            var p = Process.Start(new ProcessStartInfo("mono", "\"" + typeof(Program).Assembly.Location + "\" --skuska " + Servery.OdkazPrihlasenia())
+                { UseShellExecute = false });
+            try
+            {
+                Assert.True(Cakaj(() => !string.IsNullOrEmpty(Nastavenia.Cookie())), "no session cookie");
+                Assert.False(File.Exists(Program.NavratSubor));
+                // The kept cookie is a session that the portal knows.
+                var r = (HttpWebRequest)WebRequest.Create("https://app.portal.example/api/upozornenia");
+                r.AllowAutoRedirect = false;
+                r.Headers["Cookie"] = Nastavenia.Cookie();
+                using (var resp = (HttpWebResponse)r.GetResponse()) Assert.Equal(HttpStatusCode.OK, resp.StatusCode);
+            }
+            finally { p.Kill(); }
         }
 
         [Fact]
@@ -198,18 +204,28 @@ namespace Brirezo
                 File.Copy(Path.Combine(bin, f), Path.Combine(adresar, f), true);
             // Started in the background: the first tick (after 20 s) checks the version.
             var p = Process.Start(new ProcessStartInfo("mono", "\"" + Program.InstalExe + "\" --na-pozadi --skuska") { UseShellExecute = false });
-            Assert.True(p.WaitForExit(90000), "the installed copy did not quit for the update");
-            var stiahnuta = Path.Combine(Program.DataDir, "aktualizacia", "Brirezo-1.6.exe");
-            Assert.Equal(File.ReadAllBytes(Servery.NovaVerzia), File.ReadAllBytes(stiahnuta));
-            // The downloaded copy replaces the installed one and starts it again after the update.
-            Assert.True(Cakaj(() => { try { return File.ReadAllBytes(Program.InstalExe).SequenceEqual(File.ReadAllBytes(stiahnuta)); } catch (IOException) { return false; } }));
-            int novy = 0;
-            Assert.True(Cakaj(() => (novy = Procesy(Program.InstalExe + "\0--na-pozadi\0--po-aktualizacii")) != 0), "not restarted");
-            Process.GetProcessById(novy).Kill();
+            try
+            {
+                Assert.True(p.WaitForExit(90000), "the installed copy did not quit for the update");
+                var stiahnuta = Path.Combine(Program.DataDir, "aktualizacia", "Brirezo-1.6.exe");
+                Assert.Equal(File.ReadAllBytes(Servery.NovaVerzia), File.ReadAllBytes(stiahnuta));
+                // The downloaded copy replaces the installed one and starts it again after the update.
+                Assert.True(Cakaj(() => { try { return File.ReadAllBytes(Program.InstalExe).SequenceEqual(File.ReadAllBytes(stiahnuta)); } catch (IOException) { return false; } }));
+                Assert.True(Cakaj(() => Proces(Program.InstalExe + "\0--na-pozadi\0--po-aktualizacii") != 0), "not restarted");
+            }
+            finally
+            {
+                if (!p.HasExited) p.Kill();
+                for (int i = 0, id; i < 50 && (id = Proces(Program.InstalExe + "\0")) != 0; i++)
+                {
+                    try { Process.GetProcessById(id).Kill(); } catch (ArgumentException) { }
+                    Thread.Sleep(100);
+                }
+            }
         }
 
         /// <summary>The id of a process whose command line holds the text, or 0.</summary>
-        static int Procesy(string text)
+        static int Proces(string text)
         {
             foreach (var d in Directory.GetDirectories("/proc"))
             {
