@@ -15,8 +15,8 @@ Imports System.Collections.Generic
 Namespace Brirezo
 ''' <summary>
 ''' Stateless apart from shared fields. Authentication must succeed first, because every later
-''' request sends the SessionID it stores. GetCities and GetRoutes must both run before
-''' GetDestinationTerminal. Most results reach callers through the shared events; some methods also
+''' request sends the SessionID it stores; GetDestinationTerminal signs in and reads the cities and
+''' routes it needs. Most results reach callers through the shared events; some methods also
 ''' return them.
 ''' </summary>
 Public Class Brirezo724Module
@@ -262,9 +262,7 @@ Public Class Brirezo724Module
       ' GetDestinationTerminal filters these by origin.
       Lines = Terminals.ToArray
 
-      ' Returns TravelModule.Terminals, which GetDestinationTerminal fills, not the Lines just
-      ' built.
-      Return TravelModule.Terminals
+      Return Lines
 
     Catch ex As Exception
       Dim _t As New TravelModule.Terminal With {.[Error] = ex.Message}
@@ -274,15 +272,19 @@ Public Class Brirezo724Module
   End Function
 
   ''' <summary>
-  ''' Raises DataRecieve in every case. TravelModule.Terminals is replaced only when the loop
-  ''' completes. If Lines or Cities is still Nothing, the NullReferenceException is caught and
-  ''' reported through td.Error.
+  ''' Raises DataRecieve in every case. Terminals is replaced only when the loop completes. If
+  ''' sign-in or a list fails, the exception is caught and reported through td.Error.
   ''' </summary>
   Public Shared Sub GetDestinationTerminal(ByVal _Origin As String)
     Thread.Sleep(DelayTime)
     Dim _Terminals As New List(Of TravelModule.Terminal)
     Dim td As New TravelModule.Terminal
     Try
+      ' Signs in first, an empty origin asks for the cities (GetCities raises DataRecieve), and the
+      ' routes are read once, before the first destination list.
+      If SessionID Is Nothing Then Authentication()
+      If _Origin = "" Then GetCities() : Return
+      If Lines Is Nothing Then GetRoutes()
       For i As Integer = 0 To Lines.Length - 1
         If Lines(i).CityCode = _Origin Then
 
@@ -306,7 +308,7 @@ Public Class Brirezo724Module
         End If
       Next
 
-      TravelModule.Terminals = _Terminals.ToArray
+      Terminals = _Terminals.ToArray
 
     Catch ex As Exception
       td.Error = ex.Message

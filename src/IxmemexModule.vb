@@ -87,7 +87,7 @@ Public Class IxmemexModule
                     Dim dd As String = JsonConvert.DeserializeObject(destinations).ToString
 
                     Try
-                        dd = "<destList>" & destinations & "</destList>"
+                        dd = "{""destList"":{""item"":" & destinations & "}}"
                         Dim destinationList As New List(Of TravelModule.Terminal)
                         Dim myxVD As XmlDocument = JsonConvert.DeserializeXmlNode(dd)
 
@@ -218,7 +218,7 @@ Public Class IxmemexModule
                 Dim sefrservice As New Garmevel.renleliaPortServiceSalePortTypeClient
                 Dim Source As String = ""
                 Try
-                    Dim datain As String = "<travel><Origin>" & theTravels.Destin & "</Origin><Destination></Destination><tripdate>" & Config.PersianToday.ToString("yyyy/MM/dd") & "</tripdate></travel>"
+                    Dim datain As String = "<travel><Origin>" & theTravels.Destin & "</Origin><Destination></Destination><tripdate>" & Config.PersianToday.ToString("0000/00/00") & "</tripdate></travel>"
                     Source = sefrservice.SearchTravel(datain)
                 Catch ex As Exception
                     Throw New Exception("Ixmemex_00012")
@@ -230,7 +230,7 @@ Public Class IxmemexModule
                     theTravels.Error = Localization.Travel_Details("Travel_Details_NotAvailible", Config.appconfig.LANG).ErrorMessage
                 Else
                     Try
-                        serializedString = "<travelList>" & Source & "</travelList>"
+                        serializedString = "{""travelList"":{""travel"":" & Source & "}}"
                         Dim myxVD As XmlDocument = JsonConvert.DeserializeXmlNode(serializedString)
 
 
@@ -275,11 +275,11 @@ Public Class IxmemexModule
                     Throw New Exception("Ixmemex_00012")
                 End Try
 
-                ' When the result is null, an empty array is raised.
+                ' When the result is null, a single travel carrying the error is raised.
                 If getJSPDataRespo.Body.getJSPDataResult Is Nothing Then
                     Dim theTravel As New TravelModule.Travel
                     theTravel.Error = Localization.Travel_Details("Travel_Details_NotAvailible", Config.appconfig.LANG).ErrorMessage
-
+                    TravelLice.Add(theTravel)
                 Else
 
                     For i = 0 To getJSPDataRespo.Body.getJSPDataResult.JSPShipTypeList.Length - 1
@@ -344,7 +344,7 @@ Public Class IxmemexModule
             Else
                 Dim dd As String = JsonConvert.DeserializeObject(destinations).ToString
                 Try
-                    dd = "<NationalID>" & destinations & "</NationalID>"
+                    dd = "{""NationalID"":" & destinations & "}"
 
                     Dim myxVD As XmlDocument = JsonConvert.DeserializeXmlNode(dd)
 
@@ -466,7 +466,7 @@ Public Class IxmemexModule
             Try
                 Dim TicketList As XmlDocument
 
-                Dim serializedString As String = "<travels>" & Source & "</travels>"
+                Dim serializedString As String = "{""travels"":{""ticket"":" & Source & "}}"
                 TicketList = JsonConvert.DeserializeXmlNode(serializedString)
 
                 For i = 0 To TicketList.ChildNodes(0).ChildNodes.Count - 1
@@ -707,6 +707,7 @@ Public Class IxmemexModule
                     ' value is sent as 14. A value shorter than 3 characters makes Substring
                     ' throw, and the outer catch turns that into Error.
                     datain = datain & "<Datentime>" & _Travel.PaymentData.DateAndTime.Substring(0, _Travel.PaymentData.DateAndTime.Length - 3) & "</Datentime>"
+                    datain = datain & "</verify>"
 
 
                     datain = datain + "##"
@@ -870,17 +871,14 @@ Public Class IxmemexModule
     ''' become the 300x60 result.
     ''' </summary>
     Public Shared Function Creat_Barcode(_Data As String, _Width As Integer, _Height As Integer)
-        Dim Barcode As New OnBarcode.Barcode.Linear With {.Data = _Data, .UOM = OnBarcode.Barcode.UnitOfMeasure.PIXEL, .X = 1, .Y = _Height, .LeftMargin = 0, .RightMargin = 0,
-.TopMargin = 0, .BottomMargin = 0, .Resolution = 90 * 2, .BarcodeWidth = _Width * 2, .BarcodeHeight = _Height * 2 * 2, .BarAlignment = OnBarcode.Barcode.AlignmentHori.CENTER,
- .AutoResize = True, .Rotate = OnBarcode.Barcode.Rotate.Rotate0, .ShowText = False, .TextFont = New Drawing.Font(Chr(98) & Chr(97) & Chr(114) & Chr(99) & Chr(111) & Chr(100) & Chr(101) & Chr(49) & Chr(50) & Chr(56), 16, Drawing.FontStyle.Regular),
-             .TextMargin = 6, .Format = Drawing.Imaging.ImageFormat.Gif}
+        Dim Barcode As New ZXing.BarcodeWriter With {.Format = ZXing.BarcodeFormat.CODE_128, .Options = New ZXing.Common.EncodingOptions With {.Width = _Width * 2, .Height = _Height * 2 * 2, .Margin = 0, .PureBarcode = True}}
 
 
         Dim bmp1 As New Drawing.Bitmap(_Width, _Height * 2)
         Dim graph1 As System.Drawing.Graphics
         graph1 = Drawing.Graphics.FromImage(bmp1)
         graph1.Clear(Drawing.Color.White)
-        Barcode.drawBarcode(graph1)
+        graph1.DrawImage(Barcode.Write(_Data), New Drawing.Rectangle(0, 0, _Width, _Height * 2))
         Dim bmp2 As New Drawing.Bitmap(_Width, _Height)
         Dim graph2 As System.Drawing.Graphics = Drawing.Graphics.FromImage(bmp2)
         graph2.DrawImage(bmp1, New Drawing.Rectangle(0, 0, _Width, _Height), New Drawing.Rectangle(0, _Height, _Width, _Height), Drawing.GraphicsUnit.Pixel)

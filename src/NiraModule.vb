@@ -648,6 +648,7 @@ Ok:
                 If _Travel.Status = TravelModule.TicketStatuse.Cancel Then
 
                     RaiseEvent Canceled(_Travel)
+                    Return Nothing
                 Else
                     Return _Travel
 

@@ -1,6 +1,6 @@
 Namespace Brirezo
 
-    Public Class TravelModule
+    Partial Public Class TravelModule
 
         Public Enum Gender
             Male

@@ -4,6 +4,7 @@ Imports System.ServiceModel
 Imports System.Threading
 Imports System.Xml.Serialization
 Imports Newtonsoft.Json
+Imports Brirezo.TravelModule
 Namespace Brirezo
 Public Class ValnelorModule
     ''' <summary>
@@ -102,7 +103,8 @@ Public Class ValnelorModule
         Return _Travel
     End Function
     ''' <summary>
-    ''' Returns an array of Company typed as Object. On failure it holds one Company carrying Error.
+    ''' Returns an array of Company typed as Object, also kept in Companies. On failure it holds one
+    ''' Company carrying Error.
     ''' </summary>
     Public Shared Function GetCompanies()
         Thread.Sleep(_Delay)
@@ -163,6 +165,7 @@ Public Class ValnelorModule
             theCompany.Error = ex.Message
             theCompanies.Add(theCompany)
         End Try
+        Companies = theCompanies.ToArray
         Return theCompanies.ToArray
     End Function
     ''' <summary>
@@ -377,6 +380,7 @@ Public Class ValnelorModule
                     If xmlDoc.ChildNodes(0).ChildNodes(i).Name = "Output" Then
                     ElseIf xmlDoc.ChildNodes(0).ChildNodes(i).Name = "Error" Then
                         theTravel.Error = xmlDoc.ChildNodes(0).ChildNodes(i).InnerText
+                        theTravelList.Add(theTravel)
                         Exit For
                     End If
                 Next
@@ -448,13 +452,6 @@ Public Class ValnelorModule
                     If Not reader Is Nothing Then reader.Dispose()
                 End Try
 
-                Using fileReader As StreamReader = New StreamReader(AppDomain.CurrentDomain.BaseDirectory & "\travel.xml")
-                    Try
-                        post_response = fileReader.ReadToEnd
-                    Catch ex As Exception
-                        MsgBox("Error=" + ex.ToString)
-                    End Try
-                End Using
 
             Catch
 
@@ -527,6 +524,7 @@ Public Class ValnelorModule
                     ElseIf xmlDoc.ChildNodes(0).ChildNodes(i).Name = "Error" Then
                         Dim theTravel As Travel = New Travel
                         theTravel.Error = xmlDoc.ChildNodes(0).ChildNodes(i).InnerText
+                        theTravelList.Add(theTravel)
                         Exit For
                     End If
                 Next
@@ -876,7 +874,8 @@ ReVerify:
         Return _Travel
     End Function
     ''' <summary>
-    ''' Looks up a reservation by ReserveNo and fills _Travel from it. SMSTicketDataRecieve is
+    ''' Looks up a reservation by ReserveNo, or by PNR when ReserveNo is not set (the ticket-code page
+    ''' sets PNR), and fills _Travel from it. SMSTicketDataRecieve is
     ''' raised in every case.
     ''' </summary>
     Public Shared Sub GetSMSReserveInfo(_Travel As Travel)
@@ -887,7 +886,7 @@ ReVerify:
             Dim xmlDoc As New Xml.XmlDocument
             Dim theSvc As New Valnelor.PscoPortTypeClient
             Dim rslt = New Valnelor.getSMSReserveInfoResponse
-            Dim Sndreq = New Valnelor.getSMSReserveInfoRequest(theApiUserName, theApiPass, theCcyCode, _Travel.ReserveNo)
+            Dim Sndreq = New Valnelor.getSMSReserveInfoRequest(theApiUserName, theApiPass, theCcyCode, If(_Travel.ReserveNo, _Travel.PNR))
             Try
                 rslt = theSvc.getSMSReserveInfo(Sndreq)
             Catch ex As Exception
