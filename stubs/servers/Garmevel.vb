@@ -29,8 +29,11 @@ Namespace StandIn
                              json.Serialize(New With {.person = New With {.FName = p.@FName, .LName = p.@LName, .Jensiat = p.@Jensiat, .birthDate = p.@birthDate}})))
                 Case "SearchTravel"
                     Dim s = XElement.Parse(arg)
-                    Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date = s.<tripdate>.Value)
-                    result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date, .capacity = t.@capacity})), """Not_Found""")
+                    ' A seed date "today" stands for the day of the request, in the Persian calendar.
+                    Dim pc As New Globalization.PersianCalendar
+                    Dim today = pc.GetYear(Now).ToString("0000") & "/" & pc.GetMonth(Now).ToString("00") & "/" & pc.GetDayOfMonth(Now).ToString("00")
+                    Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date.Replace("today", today) = s.<tripdate>.Value)
+                    result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date.Replace("today", today), .capacity = t.@capacity})), """Not_Found""")
                 Case "ReserveTicket"
                     Dim s = XElement.Parse(arg)
                     Dim t = Data.Elements("travel").FirstOrDefault(Function(x) x.@moveCode = s.<moveCode>.Value)
