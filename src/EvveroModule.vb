@@ -31,8 +31,8 @@ Public Class EvveroModule
         Try
             Dim ListDefPaymentIDs As New List(Of Integer)
             Dim ListDefPaymentTexts_Add, ListDefPaymentTexts2_Add As New List(Of String)
-            If System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory & Terminal.Parametrs.ParaclinicDefList) Then
-                Dim AllLines As String() = System.IO.File.ReadAllLines(System.AppDomain.CurrentDomain.BaseDirectory & Terminal.Parametrs.ParaclinicDefList)
+            If System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory & PC_Model.Parametrs.ParaclinicDefList) Then
+                Dim AllLines As String() = System.IO.File.ReadAllLines(System.AppDomain.CurrentDomain.BaseDirectory & PC_Model.Parametrs.ParaclinicDefList)
                 For Each RowItem In AllLines
                     ' Only rows whose first SplitChar field is numeric count. Blank rows, headers
                     ' and notes are skipped.
@@ -124,8 +124,8 @@ Public Class EvveroModule
         Dim Paraclinics As New List(Of MelriLioModule.Paraclinic)
         Try
             Dim ListDefPaymentIDs As New List(Of Integer)
-            If System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory & Terminal.Parametrs.ParaclinicDefList) Then
-                Dim AllLines As String() = System.IO.File.ReadAllLines(System.AppDomain.CurrentDomain.BaseDirectory & Terminal.Parametrs.ParaclinicDefList)
+            If System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory & PC_Model.Parametrs.ParaclinicDefList) Then
+                Dim AllLines As String() = System.IO.File.ReadAllLines(System.AppDomain.CurrentDomain.BaseDirectory & PC_Model.Parametrs.ParaclinicDefList)
                 For Each RowItem In AllLines
                     If Not RowItem = "" AndAlso IsNumeric(RowItem.Split(GlobalVariables.SplitChar)(0)) Then
                     Else
@@ -219,8 +219,8 @@ Public Class EvveroModule
     ''' </summary>
     Public Sub CashLessPatientManagementListFull_Old(ByVal _SC As MelriLioModule.SearchCondition)
         Dim PatientList As New List(Of MelriLioModule.Patient)
-        Dim ToDateLong As Int32 = If(GlobalVariables.SmartSearch.IsSmart, "", _SC.ToDate)
-        ToDateLong = If(GlobalVariables.SmartSearch.IsSmart, "", ToDateLong)
+        Dim ToDateLong As Int32 = If(GlobalVariables.SmartSearch.IsSmart, 0, _SC.ToDate)
+        ToDateLong = If(GlobalVariables.SmartSearch.IsSmart, 0, ToDateLong)
         ' A smart number above 10000000 replaces the start of the range. Otherwise the range
         ' starts and ends on the same day.
         If GlobalVariables.SmartSearch.IsSmart AndAlso Not GlobalVariables.SmartSearch.Date_SmartNumber <= 10000000 Then
@@ -285,53 +285,8 @@ Public Class EvveroModule
             ToDateLong = GlobalVariables.SmartSearch.Date_SmartNumber
         End If
         Try
-            Dim ParaclinicTemp As MelriLioModule.Paraclinic
             Dim FromDate As String = ToDateLong.ToString("000000")
             Dim ToDate As String = _SC.ToDate.ToString("000000")
-
-            Dim request As System.Net.WebRequest = System.Net.WebRequest.Create(GlobalVariables.ServiceAddress & "")
-            Dim responseFromServer As String = String.Empty
-            Try
-                Dim samePCApplication As Boolean = True
-                Dim body As String = "<s:Envelope xmlns:s=""http://schemas.xmlsoap.org/soap/envelope/""><s:Body>"
-                body += ""
-                body += ""
-                body += ""
-                body = body & "" & _SC.Paraclinic_InventoryID & ""
-                body = body & "" & FromDate & ""
-                body = body & "" & ToDate & ""
-                body += ""
-                body += ""
-                body += "</s:Body></s:Envelope>"
-                Dim postData As Byte() = System.Text.Encoding.UTF8.GetBytes(body)
-                request.Method = "POST"
-                request.ContentType = "text/xml"
-                request.Headers.Add("SOAPAction", "")
-                request.ContentLength = postData.Length
-                Dim postDataStream As System.IO.Stream = request.GetRequestStream()
-                postDataStream.Write(postData, 0, postData.Length)
-                postDataStream.Close()
-                Dim response As System.Net.WebResponse = request.GetResponse()
-
-                Using reader As System.IO.StreamReader = New System.IO.StreamReader(response.GetResponseStream())
-                    Try
-                        responseFromServer = reader.ReadToEnd()
-                    Catch ex As Exception
-                        MsgBox("خطا:" & ex.ToString)
-                    End Try
-                End Using
-            Catch ex As Exception
-            End Try
-
-            Dim xml As System.Xml.XmlDocument = New System.Xml.XmlDocument()
-            xml.XmlResolver = Nothing
-            xml.LoadXml(responseFromServer)
-            Dim elems As System.Xml.XmlNodeList = xml.GetElementsByTagName("a:ParaclinicObject")
-            For i = 0 To elems.Count - 1
-                ParaclinicTemp = New MelriLioModule.Paraclinic
-                ParaclinicTemp.ID = elems(i).ChildNodes.Item(1).InnerText.Trim
-                ParaclinicTemp.Topic = elems(i).ChildNodes.Item(2).InnerText.Trim
-            Next
 
             Dim ws As Brirezo.EvveroPayment.PaymentServiceClient = New Brirezo.EvveroPayment.PaymentServiceClient
             Dim PaymentPatientListObj As Brirezo.EvveroPayment.PaymentPatientListObject = ws.GetPatientListForPayment(_SC.Paraclinic_InventoryID, FromDate, ToDate)
@@ -370,15 +325,113 @@ Public Class EvveroModule
         End Try
     End Sub
 
+    ' The thread entry points that MainWindow starts with a SearchCondition: New_Method picks the newer
+    ' patient list.
+    Public Sub svc_GetParaclinic_SearchStreams(ByVal o As Object)
+        CashLessPatientManagementListFull_Old(o)
+    End Sub
+
+    Public Sub svc_GetParaclinic_SearchStreamsFromFile(ByVal o As Object)
+        CashLessPatientManagementListFull(o)
+    End Sub
+
+    ''' <summary>Thread entry point: the patient of a list tile, by its patient code.</summary>
+    Public Sub GetPatient(ByVal o As Object)
+        FindPatient(Function(ws) ws.GetPatientEncountersByPatientID(o))
+    End Sub
+
+    ''' <summary>Thread entry point: the patient of the national code typed in.</summary>
+    Public Sub ReadInputCode(ByVal o As Object)
+        FindPatient(Function(ws) ws.GetPatientInfoByNationalCode(o))
+    End Sub
+
+    ''' <summary>Thread entry point: the patient of the encounter whose code the barcode holds.</summary>
+    Public Sub ReadBarcode(ByVal o As Object)
+        FindPatient(Function(ws) ws.GetPatientInfoByEncounterID(o))
+    End Sub
+
     ''' <summary>
-    ''' Times are HHmm integers, and _Delta is subtracted in the same HHmm form. A time before 1200
+    ''' Looks the patient up through the patient service and raises PatientDataRecieved once, with the
+    ''' first encounter that still has an amount to pay, or with Error set.
+    ''' </summary>
+    Private Sub FindPatient(ByVal Lookup As Func(Of Brirezo.EvveroPatient.PatientServiceClient, Brirezo.EvveroPatient.PatientInfoObject))
+        Dim ItemPatient As New MelriLioModule.Patient
+        Try
+            Dim PatientInfoObj As Brirezo.EvveroPatient.PatientInfoObject = Lookup(New Brirezo.EvveroPatient.PatientServiceClient)
+            Dim Encounter As Brirezo.EvveroPatient.EncounterInfoObject = Nothing
+            If PatientInfoObj IsNot Nothing AndAlso PatientInfoObj.EncounterInfoObject IsNot Nothing Then
+                Encounter = PatientInfoObj.EncounterInfoObject.FirstOrDefault(Function(x) x.Mandeh > 0)
+            End If
+            If Encounter Is Nothing Then
+                Throw New Exception(If(PatientInfoObj?.ResObject?.ResultMessage, "لیست داده خالی بود."))
+            End If
+            ItemPatient.PatientCode = PatientInfoObj.PatientID
+            ItemPatient.FirstName = PatientInfoObj.FirstName
+            ItemPatient.LastName = PatientInfoObj.LastName
+            ItemPatient.MelliCode = PatientInfoObj.NationalCode
+            ItemPatient.Mobile = PatientInfoObj.Mobile
+            ItemPatient.Age = PatientInfoObj.Age
+            ItemPatient.ReceptionCode = Encounter.EncounterID
+            ItemPatient.ReceptionDate = Encounter.ShamsiStartDate
+            ItemPatient.ParaclinicName = Encounter.WardName
+            ItemPatient.InsuranceName = Encounter.InsurerName
+            ItemPatient.InsuranceRate = Encounter.InsurerAmount
+            ItemPatient.PatientRate = Encounter.PatientAmount
+            ItemPatient.Amount = Encounter.Mandeh
+            ItemPatient.ENDRate = Encounter.Mandeh
+            ItemPatient.ServiceType = MelriLioModule.ServiceType.Paraclinic
+        Catch ex As Exception
+            If ex.Message.Contains("Die Zeitüberschreitung") Or ex.Message.Contains("provider: TCP Provider, error: 0 - A connection attempt failed") Then
+                ItemPatient.Error = "انجام نشد"
+            Else
+                ItemPatient.Error = ex.Message
+            End If
+        End Try
+        RaiseEvent PatientDataRecieved(ItemPatient)
+    End Sub
+
+    ''' <summary>
+    ''' Thread entry point after the POS: records the card payment of the Patient (PaymentData set)
+    ''' through RecordPayment, and reports it through PatientPaymentDataSend with the payment's number
+    ''' in Res, or with Error set.
+    ''' </summary>
+    Public Sub ra1_Start(ByVal o As Object)
+        Dim ItemPatient As MelriLioModule.Patient = o
+        Try
+            Dim ws As Brirezo.EvveroPayment.PaymentServiceClient = New Brirezo.EvveroPayment.PaymentServiceClient
+            Dim Payment As New Brirezo.EvveroPayment.PaymentObject
+            Payment.PatientCode = Val(ItemPatient.PatientCode)
+            Payment.ReceptionCode = Val(ItemPatient.ReceptionCode)
+            Payment.Price = ItemPatient.ENDRate
+            Payment.ActualPrice = ItemPatient.PaymentData.Amount
+            Payment.ReferenceCode = ItemPatient.PaymentData.RRN
+            Payment.PaymentData = Newtonsoft.Json.JsonConvert.SerializeObject(ItemPatient.PaymentData)
+            Payment.CashUser = GlobalVariables.ServiceUserName
+            Payment.CashPassword = GlobalVariables.ServicePassword
+            Dim ResObject As Brirezo.EvveroPayment.ResultObject = ws.RecordPayment(Payment)
+            If ResObject Is Nothing OrElse ResObject.ResultID <= 0 Then
+                Throw New Exception(If(ResObject?.ResultMessage, "انجام نشد"))
+            End If
+            ItemPatient.Res = ResObject.ResultID
+        Catch ex As Exception
+            If ex.Message.Contains("Die Zeitüberschreitung") Or ex.Message.Contains("provider: TCP Provider, error: 0 - A connection attempt failed") Then
+                ItemPatient.Error = "انجام نشد"
+            Else
+                ItemPatient.Error = ex.Message
+            End If
+        End Try
+        RaiseEvent PatientPaymentDataSend(ItemPatient)
+    End Sub
+
+    ''' <summary>
+    ''' Times are HHmm integers, and _Delta is subtracted in the same HHmm form. A time before _Delta
     ''' is shifted by 2400 and the date moves back a day. For example, 930 with a delta of 1100
     ''' gives 2230 on the previous date.
     ''' </summary>
     Public Sub PreHour(ByRef _NowDate As Int32, ByRef _NowTime As Int32, ByVal _Delta As Int32)
-        If _NowTime < 1200 Then
+        If _NowTime < _Delta Then
             _NowTime = _NowTime + 2400 - _Delta
-            _NowDate = PreDate(GlobalVariables.NowDate)
+            _NowDate = PreDate(NowDate)
         Else
             _NowTime = _NowTime - _Delta
         End If

@@ -5,7 +5,8 @@ Namespace Brirezo
 Public Class MelriLioModule
 
 #Region "Properties"
-    Public Shared UserCode As String
+    ''' <summary>The cashier user code that the AddPayment operations record.</summary>
+    Public Shared UserCode As String = SettingReader.Read("MelriLioModule.UserCode", "")
     ''' <summary>
     ''' جهت نمایش آخرین بیماران در صفحه نخست
     ''' </summary>
@@ -402,8 +403,7 @@ Public Class MelriLioModule
                 ' A failing comparison is swallowed, so the list is still reported in whatever
                 ' order Sort left it.
                 Try
-                    Out.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
-                    Out.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
+                    Out.Sort(Function(Pat1 As Patient, Pat2 As Patient) If(Pat1.ReceptionDate = Pat2.ReceptionDate, Pat1.ReceptionTime.CompareTo(Pat2.ReceptionTime), Pat1.ReceptionDate.CompareTo(Pat2.ReceptionDate)))
                 Catch ex As Exception
                 End Try
                 ' Reversal runs after sorting. DescOrder starts True, so the default output is the
@@ -451,8 +451,7 @@ Public Class MelriLioModule
                 Next
                 If List.Count = 0 Then Throw New Exception("هیچ بیماری دارای خدمات پیشپرداختی وجود ندارد.")
                 Try
-                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
-                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
+                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) If(Pat1.ReceptionDate = Pat2.ReceptionDate, Pat1.ReceptionTime.CompareTo(Pat2.ReceptionTime), Pat1.ReceptionDate.CompareTo(Pat2.ReceptionDate)))
                 Catch ex As Exception
                 End Try
 
@@ -500,8 +499,7 @@ Public Class MelriLioModule
                 If List.Count = 0 Then Throw New Exception("بیماری واجد شرایط یافت نشد.")
 
                 Try
-                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
-                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
+                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) If(Pat1.ReceptionDate = Pat2.ReceptionDate, Pat1.ReceptionTime.CompareTo(Pat2.ReceptionTime), Pat1.ReceptionDate.CompareTo(Pat2.ReceptionDate)))
                 Catch ex As Exception
                 End Try
 
@@ -544,8 +542,7 @@ Public Class MelriLioModule
                 Next
                 If List.Count = 0 Then Throw New Exception("بیماری واجد شرایط یافت نشد.")
                 Try
-                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
-                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) Pat1.ReceptionDate.CompareTo(Pat2.ReceptionTime))
+                    List.Sort(Function(Pat1 As Patient, Pat2 As Patient) If(Pat1.ReceptionDate = Pat2.ReceptionDate, Pat1.ReceptionTime.CompareTo(Pat2.ReceptionTime), Pat1.ReceptionDate.CompareTo(Pat2.ReceptionDate)))
                 Catch ex As Exception
                 End Try
 
@@ -566,6 +563,56 @@ Public Class MelriLioModule
             End If
             RaiseEvent PatientsDataRecieved(New Patient() {docs})
         End Try
+    End Sub
+
+    ' The thread entry points that MainWindow starts with a SearchCondition. Each runs one of the lists
+    ' above, which reports through PatientsDataRecieved. The tiles -1 and -2 of CashLessListFullParaclini
+    ' carry no ID of the service, so they take the two lists searched by date alone; a paraclinic tile
+    ' takes its patient list, and an inventory tile its drug list.
+    Public Sub svc_GetDoctor_SearchStreamsFromFile(ByVal o As Object)
+        CashLessRelease(o)
+    End Sub
+
+    Public Sub svc_GetRadiology_SearchStreamsFromFile(ByVal o As Object)
+        CashLessAdvance(o)
+    End Sub
+
+    Public Sub svc_GetParaclinic_SearchStreamsFromFile(ByVal o As Object)
+        CashLessPatientManagementListFull(o)
+    End Sub
+
+    Public Sub NewThread_Paraclinic_Streams_Filter(ByVal o As Object)
+        CashLesssDrugInventory(o)
+    End Sub
+
+    ''' <summary>
+    ''' Thread entry point after the POS: records the card payment of the Patient (PaymentData set) with
+    ''' the AddPayment operation of its list, and reports it through PatientPaymentDataSend with the
+    ''' service's answer in Res, or with Error set.
+    ''' </summary>
+    Public Sub tp1_Start(ByVal o As Object)
+        Dim Pat As Patient = o
+        Try
+            Dim MelriLio As New MelriLio.MainWebServicesSoapClient
+            Dim Card As String = Pat.PaymentData.CardNumber
+            Select Case Pat.ServiceType
+                Case ServiceType.Release
+                    Pat.Res = MelriLio.CashLessReleaseAddPayment(Pat.ReceptionCode, Pat.Inquirycode, Card, Pat.ENDRate, UserCode)
+                Case ServiceType.Advance
+                    Pat.Res = MelriLio.CashLessAdvanceAddPayment(Pat.ReceptionCode, Pat.Inquirycode, Card, Pat.ENDRate, UserCode)
+                Case ServiceType.Drugstore
+                    Pat.Res = MelriLio.CashLessDrugInventoryAddPayment(Pat.ReceptionCode, Pat.Inquirycode, Card, Pat.ENDRate, UserCode)
+                Case Else
+                    Pat.Res = MelriLio.CashLessPatientManagementAddPayment(Pat.ReceptionCode, Pat.Inquirycode, Card, Pat.ENDRate, UserCode)
+            End Select
+        Catch ex As Exception
+            If ex.Message.Contains("timed") Or ex.Message.Contains("there was no endpoint listening") Then
+                Pat.Error = "ارتباط با وب سرویس کشور کیش برقرار نشد"
+            Else
+                Pat.Error = GetErrorMessage(ex, 0, "") & vbCrLf & " " & ex.Message
+            End If
+        End Try
+        RaiseEvent PatientPaymentDataSend(Pat)
     End Sub
 
     ''' <summary>
@@ -615,9 +662,9 @@ Public Class MelriLioModule
         If ro.Table.Columns.Contains("InsuranceCompany") Then thePatient.InsuranceSupplementaryName = If(ro("InsuranceCompany") Is DBNull.Value, "", ro("InsuranceCompany"))
         If ro.Table.Columns.Contains("Topic") Then thePatient.ServiceDescription = ro("Topic")
         ' Order matters here. MellyCode, assigned after this line, overrides both MellCode and the
-        ' null-guarded value set above when its column is present.
-        If ro.Table.Columns.Contains("MellCode") Then thePatient.MelliCode = ro("MellCode")
-        If ro.Table.Columns.Contains("MellyCode") Then thePatient.MelliCode = ro("MellyCode")
+        ' null-guarded value set above when its column holds a value.
+        If ro.Table.Columns.Contains("MellCode") AndAlso ro("MellCode") IsNot DBNull.Value Then thePatient.MelliCode = ro("MellCode")
+        If ro.Table.Columns.Contains("MellyCode") AndAlso ro("MellyCode") IsNot DBNull.Value Then thePatient.MelliCode = ro("MellyCode")
         If ro.Table.Columns.Contains("Nobat") Then thePatient.Nobat = ro("Nobat")
         If ro.Table.Columns.Contains("InquiryCode") Then thePatient.Inquirycode = ro("InquiryCode")
         If ro.Table.Columns.Contains("Schedules.ID") Then thePatient.ScheduleCode = ro("Schedules.ID")

@@ -99,9 +99,9 @@ Namespace StandIn
             Return b?.Elements().FirstOrDefault()
         End Function
 
-        ''' <summary>A seed file of data/ beside the server's assembly.</summary>
+        ''' <summary>A seed file of data/ beside the server's assembly (where it was loaded from, as a test runner shadow-copies it).</summary>
         Public Function DataFile(name As String) As String
-            Return Path.Combine(Path.GetDirectoryName(GetType(Http).Assembly.Location), "data", name)
+            Return Path.Combine(Path.GetDirectoryName(New Uri(GetType(Http).Assembly.CodeBase).LocalPath), "data", name)
         End Function
     End Module
 End Namespace

@@ -12,6 +12,18 @@ Public Class StandInFixture
 
     Public Sub New()
         RegisterContracts()
+        EndAppBaseWithSeparator()
+    End Sub
+
+    ''' <summary>
+    ''' The kiosk finds its files as BaseDirectory &amp; name, as on Windows, where the base directory ends
+    ''' in a separator. Under Mono the test runner's domain has it without one; it is given one here.
+    ''' </summary>
+    Private Shared Sub EndAppBaseWithSeparator()
+        Dim dir = AppDomain.CurrentDomain.BaseDirectory
+        If dir.EndsWith(IO.Path.DirectorySeparatorChar) Then Return
+        Dim setup = GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(AppDomain.CurrentDomain)
+        setup?.GetType().GetField("application_base", BindingFlags.NonPublic Or BindingFlags.Instance)?.SetValue(setup, dir & IO.Path.DirectorySeparatorChar)
     End Sub
 
     ''' <summary>
