@@ -12,10 +12,10 @@ Namespace StandIn
         Private ReadOnly Store As XElement = XElement.Load(Http.DataFile("melrilio.xml"))
         Private Paid As Integer
 
-        ' The reception columns of the lists, each from the attribute of the same name.
+        ' The reception columns every list has; the rows' other attributes add theirs (null where a row lacks one).
         Private Shared ReadOnly ReceptionColumns As String() = {"Receptions.ID", "Person_Info.FirstName", "Person_Info.LastName",
             "Person_Info.Age", "Person_Info.Gender", "Receptions.Reception_Date", "Receptions.Time", "PayBills.PayAmount",
-            "NonSubCost", "PureCost", "FreeCost", "SubCost", "MellyCode", "InquiryCode", "Set_Inventory.Topic"}
+            "NonSubCost", "PureCost", "FreeCost"}
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             Dim op = Http.SoapOperation(body)
@@ -34,7 +34,8 @@ Namespace StandIn
                     Dim place = If(arg("ParaclinicChildID"), arg("InventoryID"))
                     Dim rows = Store.Elements("Reception").Where(Function(r) r.@Kind = kind AndAlso CLng(r.Attribute("PayBills.PayAmount")) > 0 AndAlso
                         (place Is Nothing OrElse r.@Place = place) AndAlso InRange(r.Attribute("Receptions.Reception_Date"), arg("FromDate"), arg("ToDate")))
-                    ReplyTable(ctx, name, Table(rows, ReceptionColumns))
+                    Dim columns = ReceptionColumns.Union(rows.SelectMany(Function(r) r.Attributes().Select(Function(a) a.Name.LocalName))).Except({"Kind", "Place"})
+                    ReplyTable(ctx, name, Table(rows, columns.ToArray()))
                 Case "CashLessReleaseAddPayment", "CashLessAdvanceAddPayment", "CashLessPatientManagementAddPayment", "CashLessDrugInventoryAddPayment"
                     Dim kind = name.Substring(8, name.Length - 18)
                     Dim r = Store.Elements("Reception").FirstOrDefault(Function(x) x.@Kind = kind AndAlso x.Attribute("Receptions.ID").Value = arg("ReceptionCode"))
