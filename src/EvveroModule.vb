@@ -363,7 +363,8 @@ Public Class EvveroModule
                 Encounter = PatientInfoObj.EncounterInfoObject.FirstOrDefault(Function(x) x.Mandeh > 0)
             End If
             If Encounter Is Nothing Then
-                Throw New Exception(If(PatientInfoObj?.ResObject?.ResultMessage, "لیست داده خالی بود."))
+                Dim Message As String = PatientInfoObj?.ResObject?.ResultMessage
+                Throw New Exception(If(String.IsNullOrEmpty(Message), "لیست داده خالی بود.", Message))
             End If
             ItemPatient.PatientCode = PatientInfoObj.PatientID
             ItemPatient.FirstName = PatientInfoObj.FirstName
@@ -410,7 +411,7 @@ Public Class EvveroModule
             Payment.CashPassword = GlobalVariables.ServicePassword
             Dim ResObject As Brirezo.EvveroPayment.ResultObject = ws.RecordPayment(Payment)
             If ResObject Is Nothing OrElse ResObject.ResultID <= 0 Then
-                Throw New Exception(If(ResObject?.ResultMessage, "انجام نشد"))
+                Throw New Exception(If(String.IsNullOrEmpty(ResObject?.ResultMessage), "انجام نشد", ResObject.ResultMessage))
             End If
             ItemPatient.Res = ResObject.ResultID
         Catch ex As Exception
