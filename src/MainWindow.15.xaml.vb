@@ -14,7 +14,6 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
     Private c052b6893014565e9822c9ab08a42c011 As c3d034f4c5dc1b259ddc47cdf51e9d4e1
-    Private Property theRecipePage As RecipePage
 
     Private Sub PrintTravelTicket(TravelInfo As TravelModule.Travel)
         Try
@@ -31,7 +30,7 @@ Partial Public Class MainWindow
                 OriginPlace = ""
                 DestinationPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
             ElseIf TravelInfo.OriginCode IsNot Nothing Then
-                Dim indexOrigin = Terminals.ToList().FindIndex(Function(x) x.TerminalCode = TravelInfo.OriginCode)
+                Dim indexOrigin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.OriginCode)
 
                 OriginPlace = ""
                 If indexOrigin > -1 Then
@@ -43,7 +42,7 @@ Partial Public Class MainWindow
                 OriginPlace = ""
                 DestinationPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
             ElseIf Not TravelInfo.DestinCode Is Nothing Then
-                Dim indexDestin = Terminals.ToList().FindIndex(Function(x) x.TerminalCode = TravelInfo.DestinCode)
+                Dim indexDestin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.DestinCode)
 
                 OriginPlace = ""
                 If indexDestin > -1 Then
@@ -60,12 +59,12 @@ Partial Public Class MainWindow
             Dim ticketHTML As String = html
 
             Dim MoveTimeSTR As String
-            MoveTimeSTR = TravelInfo.MoveTime.ToString("00\:00")
+            MoveTimeSTR = TravelInfo.MoveTime.ToString("HH:mm")
             webBrowserForPrinting = New System.Windows.Forms.WebBrowser()
             ' On a brand-new instance the RemoveHandler finds nothing to detach. The pair leaves
             ' exactly one DocumentCompleted subscription.
-            RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompletedNORMAL
-            AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompletedNORMAL
+            RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+            AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
             webBrowserForPrinting.ScriptErrorsSuppressed = False
 
             ' Missing issue date and time are written back into TravelInfo, so the caller's object
@@ -97,9 +96,8 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{MORETICKETSPRICE}", (TravelInfo.Price * TravelInfo.SelectedSeats.Length).ToString("#,#"))
             ticketHTML = ticketHTML.Replace("{EXTRAPRICE}", "")
             ticketHTML = ticketHTML.Replace("{FULLDATETIME}", TravelInfo.MoveDate)
-            ' The "00\:00" format splits a number into hour and minute digits, e.g. 930 becomes
-            ' "09:30" and 1430 becomes "14:30".
-            ticketHTML = ticketHTML.Replace("{SCHEDULETIME}", TravelInfo.MoveTime.ToString("00\:00"))
+            ' MoveTime is a Date: "HH:mm" gives e.g. "09:30" or "14:30".
+            ticketHTML = ticketHTML.Replace("{SCHEDULETIME}", TravelInfo.MoveTime.ToString("HH:mm"))
             ticketHTML = ticketHTML.Replace("{SEATNOSTR}", SeatNoSTR)
             ticketHTML = ticketHTML.Replace("{TICKETNO}", TravelInfo.TicketNo)
             ticketHTML = ticketHTML.Replace("{TICKETDATE}", TravelInfo.IssueDate & " " & TravelInfo.IssueTime)
@@ -128,7 +126,7 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{LINECOMLOGO}", imageInBase64)
 
             Dim barcode As System.Drawing.Image
-            barcode = GenrateBarcode(TravelInfo.TicketNo, 300, 60, False)
+            barcode = GenerateBarCode39(TravelInfo.TicketNo, 300, 60, False)
 
             imageInBase64 = ImageHelper.ImageToBase64String(barcode, ImageFormat.Jpeg)
             ticketHTML = ticketHTML.Replace("{TICKETNOBARCODE}", imageInBase64)
@@ -141,12 +139,12 @@ Partial Public Class MainWindow
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
             ticketHTML = ticketHTML.Replace("{BUSINESSMAN}", imageInBase64)
             webBrowserForPrinting.DocumentText = ticketHTML
-            ' Invoke is synchronous: it returns only after PrintDocumentForPrintIt has run on the
+            ' Invoke is synchronous: it returns only after DoEvents has run on the
             ' dispatcher. Background priority lets pending higher-priority work run first. Setting
             ' DocumentText starts an asynchronous load, and DocumentCompleted is raised later. The
             ' one-second sleep blocks the calling thread after the print call before the receipt
             ' page is shown.
-            Dim dispatcherOperation = System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf PrintDocumentForPrintIt))
+            Dim dispatcherOperation = System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
             Thread.Sleep(1000)
 
             c052b6893014565e9822c9ab08a42c011 = c3d034f4c5dc1b259ddc47cdf51e9d4e1.c411fc62e74736d0910ff8aacc9905794
@@ -197,11 +195,9 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{BLOODGROUP}", "")
             ticketHTML = ticketHTML.Replace("{RECEPTIONDATE}", SelectedPatient.ReceptionDate)
             ticketHTML = ticketHTML.Replace("{RECEPTIONTIME}", SelectedPatient.ReceptionTime)
-            ' Terminal, RRN and card number come from the c202edd1fde82ba225f60806dbebde796 field,
-            ' not from SelectedPatient.
-            ticketHTML = ticketHTML.Replace("{TERMINALNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.TerminalID)
-            ticketHTML = ticketHTML.Replace("{RRN}", c202edd1fde82ba225f60806dbebde796.PaymentData.RRN)
-            ticketHTML = ticketHTML.Replace("{CARDNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.CardNumber)
+            ticketHTML = ticketHTML.Replace("{TERMINALNO}", SelectedPatient.PaymentData.TerminalID)
+            ticketHTML = ticketHTML.Replace("{RRN}", SelectedPatient.PaymentData.RRN)
+            ticketHTML = ticketHTML.Replace("{CARDNO}", SelectedPatient.PaymentData.CardNumber)
             ticketHTML = ticketHTML.Replace("{AMOUNT}", SelectedPatient.Amount.ToString("#,#"))
             ticketHTML = ticketHTML.Replace("{PATIENTNAME}", SelectedPatient.FirstName & " " & SelectedPatient.LastName)
             ticketHTML = ticketHTML.Replace("{INSURANCENAME}", SelectedPatient.InsuranceName)
@@ -233,12 +229,12 @@ Partial Public Class MainWindow
             ' still shows the receipt page.
             For i As Integer = 0 To MelriLioSettings.PrintCount - 1
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser()
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompletedNORMAL
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompletedNORMAL
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
 
                 webBrowserForPrinting.DocumentText = ticketHTML
-                Dim dispatcherOperation = System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf PrintDocumentForPrintIt))
+                Dim dispatcherOperation = System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
                 Thread.Sleep(1000)
             Next
 

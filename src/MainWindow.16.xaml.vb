@@ -63,7 +63,7 @@ Partial Public Class MainWindow
                 Dim b = template
 
                 ' Replace swaps every occurrence, so when a placeholder is filled twice (Amount,
-                ' InsuranceRate, ShareAmount, PatientRate, ScheduleCode, Servicedescription,
+                ' InsuranceRate, PatientRate, ScheduleCode, Servicedescription,
                 ' DiscountRate), the first call decides the printed text. Reordering these calls
                 ' changes which value appears.
                 b = b.Replace("[#PATIENTCODE#]", Pat.PatientCode)
@@ -87,10 +87,10 @@ Partial Public Class MainWindow
                 b = b.Replace("[#RECEPTIONTIME#]", Pat.ReceptionTime)
 
                 ipart += 1
-                b = b.Replace("[#RRN#]", Payment.PaymentData.RRN)
+                b = b.Replace("[#RRN#]", Pat.PaymentData.RRN)
 
                 ipart += 1
-                b = b.Replace("[#CardNumber#]", Payment.PaymentData.CardNumber)
+                b = b.Replace("[#CardNumber#]", Pat.PaymentData.CardNumber)
 
                 ipart += 1
                 b = b.Replace("[#Amount#]", Pat.Amount.ToString(CultureInfo.InvariantCulture))
@@ -126,10 +126,6 @@ Partial Public Class MainWindow
                 ipart += 1
                 b = b.Replace("[#Amount#]", Pat.Amount.ToString(CultureInfo.InvariantCulture))
 
-                ipart += 1
-                ' ENDRates(i) has no bounds check here. A short or null ENDRates throws into the
-                ' outer Catch and stops every later service.
-                b = b.Replace("[#ShareAmount#]", Pat.ENDRates(i).ToString(CultureInfo.InvariantCulture))
 
                 ipart += 1
                 b = b.Replace("[#PaymentTime#]", Pat.PaymentData.Time)
@@ -261,11 +257,11 @@ Partial Public Class MainWindow
                     ' names as separators.
                     webBrowserForPrinting = New System.Windows.Forms.WebBrowser With {
                                            .Tag = "[#PATIENTCODE#]" & Pat.PatientCode & "[#Amount_Total#]" &
-                                           Pat.PaymentData.Amount & "[#RRN#]" & Payment.PaymentData.RRN
+                                           Pat.PaymentData.Amount & "[#RRN#]" & Pat.PaymentData.RRN
                                        }
                     ' Add the event to be sure page is fully loaded and ready to print.
-                    RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf WebBrowserForPrinting_DocumentCompleted
-                    AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf WebBrowserForPrinting_DocumentCompleted
+                    RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                    AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                     webBrowserForPrinting.ScriptErrorsSuppressed = False
 
 
@@ -289,7 +285,7 @@ Partial Public Class MainWindow
                 theRecipePage.TrackingCode.Text = If(Pat.Res Is Nothing, Pat.ReceptionCode, Pat.Res)
                 theRecipePage.TrackingCode.FontFamily = New System.Windows.Media.FontFamily("B Nazanin")
                 InfoGrid.Visibility = Visibility.Hidden
-                RecipeSwitcher.ShowPage(theRecipePage)
+                Transitioner.ShowPage(theRecipePage)
             End If
         Catch ex As Exception
             MsgShow("خطا در قسمت " & ipart & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", GetLineNumber(ex))

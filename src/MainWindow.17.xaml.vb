@@ -58,11 +58,11 @@ Partial Public Class MainWindow
             LOGICAL_PRESET_LOG += 1
 
 
-            FileTextTemp = FileTextTemp.Replace("#TERMINAL_NUMBER", CurrentActivity.PaymentData.TerminalID)
+            FileTextTemp = FileTextTemp.Replace("#TERMINAL_NUMBER", theResultModel.PaymentData.TerminalID)
             LOGICAL_PRESET_LOG += 1
-            FileTextTemp = FileTextTemp.Replace("#RRN", CurrentActivity.PaymentData.RRN)
+            FileTextTemp = FileTextTemp.Replace("#RRN", theResultModel.PaymentData.RRN)
             LOGICAL_PRESET_LOG += 1
-            FileTextTemp = FileTextTemp.Replace("#CARD_NUMBER", CurrentActivity.PaymentData.CardNumber)
+            FileTextTemp = FileTextTemp.Replace("#CARD_NUMBER", theResultModel.PaymentData.CardNumber)
             LOGICAL_PRESET_LOG += 1
 
 
@@ -291,11 +291,11 @@ Partial Public Class MainWindow
                 End If
 
 
-                ' A new browser is made for each copy. Its output comes from WB_LoadCompletedPR
-                ' once the document finishes loading.
+                ' A new browser is made for each copy. It prints from PrintDocument once the
+                ' document finishes loading.
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser()
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf WB_LoadCompleted
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf WB_LoadCompletedPR
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
 
 
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
@@ -326,7 +326,7 @@ Partial Public Class MainWindow
             theRecipePage.TrackingCode.Text = If(theResultModel.Res Is Nothing, theResultModel.ReceptionCode, theResultModel.Res)
 
             InfoGrid.Visibility = Visibility.Hidden
-            Main.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
 
         Catch ex As Exception
             Dim st As New StackTrace(ex, True)

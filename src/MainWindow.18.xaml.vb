@@ -9,13 +9,6 @@ Partial Public Class MainWindow
     Private transitioner As WpfPageTransitions.PageTransition
 
 
-#Region "Field"
-
-
-    Private Property theRecipePage As RecipePage
-
-
-#End Region
 
 #Region "Printing Receipt"
     Private Sub printReceiptByBrowser(cPatient As MelriLioModule.Patient)
@@ -32,9 +25,9 @@ Partial Public Class MainWindow
             tt = tt.Replace("$$Sex$$", cPatient.Sex)
             tt = tt.Replace("$$ReceiptDateTime$$", cPatient.ReceptionDate)
             tt = tt.Replace("$$ReceiptTime$$", cPatient.ReceptionTime)
-            tt = tt.Replace("$$Terminal$$", currentPatient.PaymentData.TerminalID)
-            tt = tt.Replace("$$ReferenceNum$$", currentPatient.PaymentData.RRN)
-            tt = tt.Replace("$$CardNumber$$", currentPatient.PaymentData.CardNumber)
+            tt = tt.Replace("$$Terminal$$", cPatient.PaymentData.TerminalID)
+            tt = tt.Replace("$$ReferenceNum$$", cPatient.PaymentData.RRN)
+            tt = tt.Replace("$$CardNumber$$", cPatient.PaymentData.CardNumber)
             tt = tt.Replace("$$Family$$", cPatient.FirstName & " " & cPatient.LastName)
             tt = tt.Replace("$$ReferenceCode$$", cPatient.ReceptionCode)
             tt = tt.Replace("$$ReceiptCodeParaclinic$$", cPatient.ParaclinicReceptionCode)
@@ -78,8 +71,8 @@ Partial Public Class MainWindow
                     tt = baseXaml.Replace("$$OP$$", "(مالی)")
                 End If
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser()
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
                 webBrowserForPrinting.DocumentText = tt
                 System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(Sub()

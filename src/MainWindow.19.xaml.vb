@@ -38,14 +38,12 @@ Partial Public Class MainWindow
             str1 = str1.Replace("{PatientSex}", P.Sex)
             str1 = str1.Replace("{ReceptionDate}", P.ReceptionDate)
             str1 = str1.Replace("{ReceptionTime}", P.ReceptionTime)
-            ' Payment terminal values come from the window's Patient field, not from the parameter
-            ' P.
-            str1 = str1.Replace("{TerminalID}", Patient.PaymentData.TerminalID)
-            str1 = str1.Replace("{RRN}", Patient.PaymentData.RRN)
-            str1 = str1.Replace("{Date}", Patient.PaymentData.Date)
-            str1 = str1.Replace("{Date_Fa}", Patient.PaymentData.Date_Fa)
-            str1 = str1.Replace("{DateAndTime}", Patient.PaymentData.DateAndTime)
-            str1 = str1.Replace("{CardNumber}", Patient.PaymentData.CardNumber)
+            str1 = str1.Replace("{TerminalID}", P.PaymentData.TerminalID)
+            str1 = str1.Replace("{RRN}", P.PaymentData.RRN)
+            str1 = str1.Replace("{Date}", P.PaymentData.Date)
+            str1 = str1.Replace("{Date_Fa}", P.PaymentData.Date_Fa)
+            str1 = str1.Replace("{DateAndTime}", P.PaymentData.DateAndTime)
+            str1 = str1.Replace("{CardNumber}", P.PaymentData.CardNumber)
             str1 = str1.Replace("{PatientFullName}",
                                     P.FirstName + " " + P.LastName)
             str1 = str1.Replace("{PerscriberName}", P.Doctor)
@@ -110,14 +108,14 @@ Partial Public Class MainWindow
 
 
                 webBrowserForPrinting = New Windows.Forms.WebBrowser
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
                 webBrowserForPrinting.DocumentText = str1
-                ' The handler is run directly at Background priority, after pending
-                ' higher-priority dispatcher work. It does not wait for DocumentCompleted.
+                ' Pending higher-priority dispatcher work runs first; printing waits for
+                ' DocumentCompleted.
                 Application.Current.Dispatcher.Invoke( _
-                    DispatcherPriority.Background, New ThreadStart(AddressOf webBrowserForPrinting_DocumentCompleted))
+                    DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
                 ' This blocks the calling thread one second per copy. For example, three copies
                 ' hold the kiosk about three seconds.
                 Thread.Sleep(1000)
@@ -128,7 +126,7 @@ Partial Public Class MainWindow
             ' Nothing.
             theRecipePage.TrackingCode.Text = If(P.Res Is Nothing, P.ReceptionCode, P.Res)
             InfoGrid.Visibility = Windows.Visibility.Hidden
-            thePageTransitions.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
         Catch ex As Exception
             ' Any failure stops the remaining copies and skips the tracking page. The error is
             ' logged, and its id goes to the message.
@@ -186,19 +184,19 @@ Partial Public Class MainWindow
 
 
                 webBrowserForPrinting = New Windows.Forms.WebBrowser
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
                 webBrowserForPrinting.DocumentText = str1
                 Application.Current.Dispatcher.Invoke( _
-                    DispatcherPriority.Background, New ThreadStart(AddressOf webBrowserForPrinting_DocumentCompleted))
+                    DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
                 Thread.Sleep(1000)
             Next
             State = AppState.Reception
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = If(P.Res Is Nothing, P.ReceptionCode, P.Res)
             InfoGrid.Visibility = Windows.Visibility.Hidden
-            thePageTransitions.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
         Catch ex As Exception
             MsgShow("خطا در چاپ " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(Tools.LogError(ex, 0, "")))
         End Try

@@ -34,7 +34,6 @@ Partial Public Class MainWindow
 
     Private CurrentPageDisplay As PageDisplayMode
     Private _CurrentPatient As Patient
-    Private Property theRecipePage As RecipePage
 
     Private Sub PrintPecSysavio(ByVal patientZone As Patient)
         Dim charindex As Integer = 0
@@ -57,11 +56,10 @@ Partial Public Class MainWindow
             tempHolder = tempHolder.Replace(KeyWord.Department, If(patientZone.ParaclinicName IsNot Nothing, patientZone.ParaclinicName, ""))
 
             charindex = 7
-            ' Card and RRN come from _CurrentPatient, not from the patientZone argument.
-            tempHolder = tempHolder.Replace(KeyWord.CardNumber, _CurrentPatient.PaymentData.CardNumber)
+            tempHolder = tempHolder.Replace(KeyWord.CardNumber, patientZone.PaymentData.CardNumber)
 
             charindex = 9
-            tempHolder = tempHolder.Replace(KeyWord.RRN, _CurrentPatient.PaymentData.RRN)
+            tempHolder = tempHolder.Replace(KeyWord.RRN, patientZone.PaymentData.RRN)
 
             charindex = 10
             tempHolder = tempHolder.Replace(KeyWord.Tariff, patientZone.PatientRate)
@@ -111,16 +109,16 @@ Partial Public Class MainWindow
                 ' Each copy gets a new browser, and the field holds only the latest one.
                 webBrowserForPrinting = New Forms.WebBrowser
                 '如果有设置过，先取消之前的设置
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf WebBrowserForPrinting_DocumentCompleted
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 '添加文档加载完成后的事件回调函数
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument_DocumentCompleted
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
 
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
                 webBrowserForPrinting.DocumentText = printHtml
                 ' Invoke at Background priority returns only after higher-priority queued
                 ' dispatcher work has run, which gives the browser a chance to load the page
                 ' before the next copy; the sleep adds more time.
-                Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing))
+                Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
                 Thread.Sleep(1000)
 
             Next
@@ -139,7 +137,7 @@ Partial Public Class MainWindow
         ' Res takes priority, then ReceptionCode, else empty.
         theRecipePage.TrackingCode.Text = If(patientZone.Res Is Nothing, If(patientZone.ReceptionCode Is Nothing, "", patientZone.ReceptionCode), patientZone.Res)
         InfoGrid.Visibility = Visibility.Hidden
-        thePage.ShowPage(theRecipePage)
+        Transitioner.ShowPage(theRecipePage)
 
     End Sub
 

@@ -14,13 +14,7 @@ Partial Public Class MainWindow
     Dim theCurrentPatient As MelriLioModule.Patient
     Dim theActivePage As PageKinds
     Dim theMainTransitioner As WpfPageTransitions.PageTransition
-
-    Public WithEvents webBrowserForPrinting As System.Windows.Forms.WebBrowser
 #End Region
-#Region "Pages Properties"
-    Private Property theRecipePage As RecipePage
-#End Region
-    Public Shared InfoGrid As System.Windows.Controls.Grid
     ''' <summary>
     ''' Builds one receipt per comma-separated entry in ReceptionCode, prints every copy of it, then
     ''' shows the recipe page. The per-visit lists are read by the same index j; a list that is
@@ -30,7 +24,7 @@ Partial Public Class MainWindow
         ' Step marker. It is set before each stage so the error message reports how far this
         ' receipt got before it failed.
         Dim i As Integer = 0
-        For j = 0 To theCurrentPatient.ReceptionCode.Split(",", StringSplitOptions.RemoveEmptyEntries).Length - 1
+        For j = 0 To theCurrentPatient.ReceptionCode.Split({","c}, StringSplitOptions.RemoveEmptyEntries).Length - 1
             Try
                 i = 1
                 Dim strFileNameReceptType, strText As String
@@ -82,8 +76,8 @@ Partial Public Class MainWindow
                 i = 7
                 strTemp = strTemp.Replace("[ParaclinicCode]", theCurrentPatient.ParaclinicCode)
                 i = 8
-                strTemp = strTemp.Replace("[CardNumber]", Me.theCurrentPatient.PaymentData.CardNumber)
-                strTemp = strTemp.Replace("[RRN]", Me.theCurrentPatient.PaymentData.RRN)
+                strTemp = strTemp.Replace("[CardNumber]", theCurrentPatient.PaymentData.CardNumber)
+                strTemp = strTemp.Replace("[RRN]", theCurrentPatient.PaymentData.RRN)
                 i = 9
                 strTemp = strTemp.Replace("[PatientCode]", theCurrentPatient.PatientCode)
 
@@ -261,8 +255,8 @@ Partial Public Class MainWindow
                     ' A new browser is created for each copy, and the handler attached below
                     ' receives that copy's loaded document.
                     webBrowserForPrinting = New System.Windows.Forms.WebBrowser
-                    RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
-                    AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowser_DocumentCompleted
+                    RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                    AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                     webBrowserForPrinting.ScriptErrorsSuppressed = False
                     webBrowserForPrinting.DocumentText = strTemp
 
@@ -295,7 +289,7 @@ Partial Public Class MainWindow
         ' empty.
         theRecipePage.TrackingCode.Text = If(theCurrentPatient.Res Is Nothing, If(theCurrentPatient.ReceptionCode Is Nothing, "", theCurrentPatient.ReceptionCode), theCurrentPatient.Res)
         InfoGrid.Visibility = Visibility.Hidden
-        theMainTransitioner.ShowPage(theRecipePage)
+        Transitioner.ShowPage(theRecipePage)
     End Sub
 
 End Class

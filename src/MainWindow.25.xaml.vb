@@ -18,7 +18,6 @@ Partial Public Class MainWindow
     Dim NextPageSlider As WpfPageTransitions.PageTransition
     Dim Countercz As Integer
 
-    Private Property thePayBillPage As PayBillPage ' PayBillPage class object
     Dim pData As Patient ' Patient class object
     Dim listPatientData() As Patient ' all Patients data list
 #End Region
@@ -40,9 +39,8 @@ Partial Public Class MainWindow
             Else
                 thePayBillPage = New PayBillPage
 
-                If CurrentOptions.CalcPayTotal Then
-                    thePayBillPage.TAmount = 2000
-                End If
+                ' The test amount replaces the patient's amount.
+                thePayBillPage.TAmount = If(CurrentOptions.CalcPayTotal, 2000, thePatientData.Amount)
 
                 ' TitleInvoiceNum holds the headings and InvoiceNum the values, chosen by the
                 ' configured layout. The paraclinic styles use the partner's name as the third
@@ -78,11 +76,13 @@ Partial Public Class MainWindow
                 End If
 
                 pData.SelectedItems = thePatientData.SelectedItems
+                ' The POS result is paid for this patient.
+                c202edd1fde82ba225f60806dbebde796 = thePatientData
 
                 ' HeadPage is reset and ResetIma hidden before the bill page slides in.
                 HeadPageInstance = HeadPage.MainPage
                 ResetIma.Visibility = Windows.Visibility.Hidden
-                NextPageSlider.ShowPage(thePayBillPage)
+                Transitioner.ShowPage(thePayBillPage)
 
             End If
         Catch ex As Exception

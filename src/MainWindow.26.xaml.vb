@@ -10,10 +10,6 @@ Partial Public Class MainWindow
     ''' </summary>
     Private KhadamatType As KhadamatTypes
     Private theFullTransitionPage As PageTransition
-    Private Property thePhonePage As InputPage
-    Private Property theAcceptPricePage As AcceptPricePage
-    Private Property theReadBarcodePage As ReadBarcodePage
-    Private Property theReadBarcodePageInput As InputPage
 
     Private Sub ReservationCallBack(ByVal p As MelriLioModule.Patient)
         ' Same reset as in ShowPatientData, so either entry point leaves the shared flags
@@ -100,7 +96,7 @@ Partial Public Class MainWindow
                     thePhonePage.MinLength = 2
                     thePhonePage.InitialValue = "*** *** ****"
                     thePhonePage.Title.Text = ""
-                    theFullTransitionPage.ShowPage(thePhonePage)
+                    Transitioner.ShowPage(thePhonePage)
                 Else
                     KhadamatType = KhadamatTypes.Normal
                     theAcceptPricePage = New AcceptPricePage()
@@ -109,7 +105,7 @@ Partial Public Class MainWindow
                     ' in p.
                     theAcceptPricePage.TravelCondition = theTravelCondition
                     theAcceptPricePage.LastClick = False
-                    theFullTransitionPage.ShowPage(theAcceptPricePage)
+                    Transitioner.ShowPage(theAcceptPricePage)
                 End If
             Else
                 ReturnIma.Visibility = System.Windows.Visibility.Visible
@@ -124,7 +120,7 @@ Partial Public Class MainWindow
                     thePhonePage.MinLength = 2
                     thePhonePage.InitialValue = "*** *** ****"
                     thePhonePage.Title.Text = ""
-                    theFullTransitionPage.ShowPage(thePhonePage)
+                    Transitioner.ShowPage(thePhonePage)
                 Else
                     Patient = p
                     KhadamatType = KhadamatTypes.Normal
@@ -132,7 +128,7 @@ Partial Public Class MainWindow
                     theAcceptPricePage.Patient = Patient
                     theAcceptPricePage.TravelCondition = theTravelCondition
                     theAcceptPricePage.LastClick = False
-                    theFullTransitionPage.ShowPage(theAcceptPricePage)
+                    Transitioner.ShowPage(theAcceptPricePage)
                 End If
             End If
         End If

@@ -30,7 +30,7 @@ Partial Public Class MainWindow
 
     Dim ModuleREF As Object = Nothing
 
-    Sub PrintDocument(browser As System.Windows.Forms.WebBrowser, e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
+    Sub PrintDocumentModuleCallback(browser As System.Windows.Forms.WebBrowser, e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
         ' Late-bound call: the stored module must expose PrinterBrowserCompleted, or this fails at
         ' run time.
         ModuleREF.PrinterBrowserCompleted()
@@ -41,9 +41,8 @@ Partial Public Class MainWindow
     Sub BrowserWraper_CallPrinter(url As String)
         ModuleREF = Nothing
         Dim web As New System.Windows.Forms.WebBrowser
-        AddHandler web.DocumentCompleted, AddressOf PrintDocument
+        AddHandler web.DocumentCompleted, AddressOf PrintDocumentModuleCallback
 
-        Dim WEBREF As New callback
         ' Navigate returns before the page loads, so the module is notified only from the
         ' DocumentCompleted handler.
         web.Navigate(url)
@@ -54,9 +53,7 @@ Partial Public Class MainWindow
         ' notified.
         Me.ModuleREF = [ModuleREF]
         Dim web As New System.Windows.Forms.WebBrowser
-        AddHandler web.DocumentCompleted, AddressOf PrintDocument
-
-        Dim WEBREF As New callback
+        AddHandler web.DocumentCompleted, AddressOf PrintDocumentModuleCallback
         web.Navigate(url)
     End Sub
 

@@ -124,6 +124,7 @@ Partial Public Class MainWindow
         ' with it. Z-index 10 keeps it above the other grid children.
         MyGrid.Children.Remove(Transitioner)
         Transitioner = New WpfPageTransitions.PageTransition
+        ca66a584564cc94ed8fd8dc2ffee7d005 = Transitioner
         Panel.SetZIndex(Transitioner, 10)
         MyGrid.Children.Add(Transitioner)
 
@@ -498,7 +499,7 @@ Partial Public Class MainWindow
                 theSelectTerminalPage = New SelectTerminalPage
                 ' A pending ticket sets the source directly instead of showing the terminal list.
                 If (Ticket <> "") Then
-                    SetSource(Ticket, False)
+                    theSelectTerminalPage_ApproveDown(Ticket, False)
                 Else
                     ReturnIma.Visibility = Visibility.Hidden
                     Transitioner.ShowPage(theSelectTerminalPage)
@@ -553,7 +554,7 @@ Partial Public Class MainWindow
                 theAcceptPricePage = New AcceptPricePage
                 theAcceptPricePage.Patient = BVX
                 PatientParray = BVX
-                theAcceptPricePage.TravelCondition = TravelCondition
+                theAcceptPricePage.TravelCondition = theTravelCondition
                 theAcceptPricePage.LastClick = False
                 Transitioner.ShowPage(theAcceptPricePage)
             Else
@@ -565,7 +566,7 @@ Partial Public Class MainWindow
                     Dim l = Terminals.ToList.FindIndex(Function(xx As TravelModule.Terminal) As Boolean
                                                            Return Convert.ToInt32(xx.ID) = OrginSelectId
                                                        End Function)
-                    TravelCondition.OriginName = If(l > -1, Terminals(l).CityName_Fa, "")
+                    theTravelCondition.OriginName = If(l > -1, Terminals(l).CityName_Fa, "")
                 End If
                 theTicketNoPage = New InputPage(False)
                 theTicketNoPage.LastClick = False
@@ -581,9 +582,8 @@ Partial Public Class MainWindow
         ElseIf (sender.Name = "GoIma") Then
         ElseIf (sender.Name.Contains("CalIma")) Then
             ' Taps are ignored while a patient lookup is still running, so only one lookup thread
-            ' exists at a time. PatientThread must already hold a Thread object, or IsAlive cannot
-            ' be read.
-            If (Not PatientThread.IsAlive) Then
+            ' exists at a time.
+            If (PatientThread Is Nothing OrElse Not PatientThread.IsAlive) Then
                 LastCalendarName = sender.Name
                 ReturnIma.Visibility = Visibility.Visible
                 Dim EmptyPatient As MelriLioModule.Patient
@@ -610,7 +610,7 @@ Partial Public Class MainWindow
 
                     theAcceptPricePage = New AcceptPricePage
                     theAcceptPricePage.Patient = PatientParray
-                    theAcceptPricePage.TravelCondition = TravelCondition
+                    theAcceptPricePage.TravelCondition = theTravelCondition
                     theAcceptPricePage.LastClick = False
                     Transitioner.ShowPage(theAcceptPricePage)
                 End If

@@ -133,7 +133,7 @@ Partial Public Class MainWindow
                 _Patient.FileNo = ""
                 ' Runs on the UI thread right away, unlike the HIS branches below, which fetch on
                 ' worker threads.
-                ShowPatientInfo(_Patient)
+                ShowPatientData(_Patient)
             ElseIf E.Config.HisType = E.HisTypes.Talsarel Then
                 Dim _thread As Thread = New Thread(New ParameterizedThreadStart(AddressOf TH.ReadBarcode))
                 _thread.Start(inputCode)

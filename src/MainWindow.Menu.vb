@@ -64,8 +64,6 @@ Partial Public Class MainWindow
 #Region "Receipt state"
     Private PrintStatus As CopyPrintStatus
     Private MyPath As Descendants
-    Private c052b6893014565e9822c9ab08a42c011 As c3d034f4c5dc1b259ddc47cdf51e9d4e1
-    Private HeadPageInstance As HeadPage
 
     Private Enum CopyPrintStatus
         None

@@ -75,10 +75,10 @@ Partial Public Class MainWindow
                                 TotalAmount = 0
                                 For i As Integer = 0 To curPatient.PosAccountNos.Count - 1 Step 1
                                     ' The prefix is added only when missing, so running this again
-                                    ' does not double it. The change is written back into the
-                                    ' patient's own list.
+                                    ' does not double it. The account is zero-padded to 23 digits. The
+                                    ' change is written back into the patient's own list.
                                     If Not curPatient.PosAccountNos(i).Contains("IR") Then
-                                        curPatient.PosAccountNos(i) = "IR" & curPatient.PosAccountNos(i).ToString("00000000000000000000000")
+                                        curPatient.PosAccountNos(i) = "IR" & curPatient.PosAccountNos(i).PadLeft(23, "0"c)
                                     End If
 
                                     ' Purchase IDs are taken only when their list lines up
@@ -136,7 +136,7 @@ Partial Public Class MainWindow
                         If (PriceAutoPOS Is Nothing OrElse PriceAutoPOS.Count = 0) AndAlso curPatient.PosAccountNos(ParacinicIndex).Length > 16 Then
 
                             If Not curPatient.PosAccountNos(ParacinicIndex).Contains("IR") Then
-                                curPatient.PosAccountNos(ParacinicIndex) = "IR" & curPatient.PosAccountNos(ParacinicIndex).ToString("00000000000000000000000")
+                                curPatient.PosAccountNos(ParacinicIndex) = "IR" & curPatient.PosAccountNos(ParacinicIndex).PadLeft(23, "0"c)
                             End If
                             PosIBANList.Add(curPatient.PosAccountNos(ParacinicIndex))
                             posIBANS.Add(curPatient.ENDRates(ParacinicIndex))
@@ -145,8 +145,8 @@ Partial Public Class MainWindow
                             End If
                         Else
 
+                            titleInvoice &= "&nbsp;" & curPatient.ParaclinicNames(ParacinicIndex) & ")"
                             For iCnt2 As Integer = 0 To PriceAutoPOS.Count - 1 Step 1
-                                titleInvoice &= "&nbsp;" & curPatient.ParaclinicName(ParacinicIndex) & ")"
                                 If curPatient.PosAccountNos(ParacinicIndex) = PriceAutoPOS(iCnt2) Then
 
                                     titleInvoice &= "+"
@@ -289,11 +289,13 @@ Partial Public Class MainWindow
                     End Select
 
 
-                    ' The bill page is recorded as the last page before the transition starts.
+                    ' The bill page is recorded as the last page before the transition starts, and
+                    ' the patient as the one the POS result is paid for.
+                    c202edd1fde82ba225f60806dbebde796 = curPatient
                     LastPageIBan = PageState.PayBill
                     ResetIma.Visibility = Windows.Visibility.Hidden
 
-                    pageTransitionControl.ShowPage(thePayBillPage)
+                    Transitioner.ShowPage(thePayBillPage)
                 End If
             End If
         Catch ex As Exception
