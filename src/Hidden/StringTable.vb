@@ -1,0 +1,10 @@
+Namespace Brirezo
+''' <summary>
+''' Hidden texts by id (see HiddenText).
+''' </summary>
+Partial Public Class StringTable
+    Public Shared Function GetString(id As Integer) As String
+        Return HiddenText.Token(id)
+    End Function
+End Class
+End Namespace

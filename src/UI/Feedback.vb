@@ -1,0 +1,42 @@
+Imports System.IO
+Imports System.Media
+
+Namespace Brirezo
+''' <summary>
+''' Click sounds and spoken hints: each plays Sounds\&lt;name&gt;.wav under the program's folder when that file is there.
+''' </summary>
+Public Module Feedback
+    Public Enum Sounds
+        KeyPress
+        DeleteKey
+        Approve
+        Complete
+        Invalid
+        FirstHint
+        SecondHint
+        NumberComplete
+        PhoneFirstHint
+        PhoneSecondHint
+        WaitForPrice
+    End Enum
+
+    Public Delegate Sub CalltheClick(sound As Sounds)
+    Public ClickPlayer As New SoundPlayer
+    Public VoicePlayer As New SoundPlayer
+
+    Public Sub SetSound(sound As Sounds)
+        Play(ClickPlayer, sound.ToString)
+    End Sub
+
+    Public Sub PlayVoice(name As String)
+        Play(VoicePlayer, name)
+    End Sub
+
+    Private Sub Play(player As SoundPlayer, name As String)
+        Dim file As String = AppDomain.CurrentDomain.BaseDirectory & "Sounds\" & name & ".wav"
+        If Not IO.File.Exists(file) Then Return
+        player.SoundLocation = file
+        player.Play()
+    End Sub
+End Module
+End Namespace

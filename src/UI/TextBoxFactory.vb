@@ -1,0 +1,48 @@
+Imports System.Globalization
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Media
+
+Namespace Brirezo
+''' <summary>
+''' Makes the read-only text boxes that label the screens, placed like ImageFactory's images.
+''' </summary>
+Public Module TextBoxFactory
+    Public Enum TextBoxStyle
+        Normal
+        Label
+        Number
+        Main
+    End Enum
+
+    ''' <param name="text">the text, or the id of a hidden text</param>
+    ''' <param name="style">a TextBoxStyle, or the font family that overrides <paramref name="font"/></param>
+    Public Function NewTextBox(left As Double, top As Double, width As Double, height As Double, text As Object, name As Object, font As String, size As Double,
+                               align As TextAlignment, brush As Brush, scaled As Boolean, flow As FlowDirection, padding As Integer, wrap As TextWrapping,
+                               style As Object, bold As Boolean) As TextBox
+        Dim kx As Double = If(scaled, ScreenRatio.ResolutionX, 1)
+        Dim ky As Double = If(scaled, ScreenRatio.ResolutionY, 1)
+        Dim box As New TextBox With {.Text = If(TypeOf text Is Integer, HiddenText.Token(text), CStr(text)), .Name = ElementName(name),
+            .Width = width * kx, .Height = height * ky, .Margin = New Thickness(left * kx, top * ky, 0, 0), .FontSize = size * kx,
+            .TextAlignment = align, .Foreground = brush, .FlowDirection = flow, .Padding = New Thickness(padding), .TextWrapping = wrap,
+            .VerticalAlignment = VerticalAlignment.Top, .HorizontalAlignment = HorizontalAlignment.Center,
+            .Background = Brushes.Transparent, .BorderThickness = New Thickness(0), .IsReadOnly = True, .Focusable = False, .IsHitTestVisible = False}
+        If TypeOf style Is FontFamily Then
+            box.FontFamily = style
+        ElseIf TypeOf style Is String Then
+            font = style
+        End If
+        If Not String.IsNullOrEmpty(font) Then box.FontFamily = New FontFamily(font)
+        If bold Then box.FontWeight = FontWeights.Bold
+        Return box
+    End Function
+
+    ''' <summary>
+    ''' The size that a text takes in the given font.
+    ''' </summary>
+    Public Function MeasureText(text As String, family As FontFamily, style As FontStyle, weight As FontWeight, stretch As FontStretch, size As Double) As Size
+        Dim formatted As New FormattedText(text, CultureInfo.CurrentCulture, FlowDirection.LeftToRight, New Typeface(family, style, weight, stretch), size, Brushes.Black)
+        Return New Size(formatted.WidthIncludingTrailingWhitespace, formatted.Height)
+    End Function
+End Module
+End Namespace

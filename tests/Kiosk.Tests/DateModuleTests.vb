@@ -1,0 +1,22 @@
+Imports System.Globalization
+
+Public Class DateModuleTests
+    ''' <summary>The date screen draws 1 Farvardin 1403 (Wednesday 20 March 2024) in the Wednesday column of a 31-day month.</summary>
+    <Fact>
+    Public Sub MonthGridOfAPersianDate()
+        Dim info = DateModule.GetFarsiDate(14030101)
+        Assert.Equal("1403/01/01", info.FarsiDate)
+        Assert.Equal(4, info.DayOfWeek)
+        Assert.Equal(31, info.DayofMonth)
+        Assert.Equal(DateModule.ArraySadeySmall()(0), info.MonthName)
+    End Sub
+
+    ''' <summary>Esfand is 30 days in a leap year and 29 otherwise; day 0 means today.</summary>
+    <Fact>
+    Public Sub LastMonthLengthAndToday()
+        Assert.Equal(30, DateModule.GetFarsiDate(14031210).DayofMonth)
+        Assert.Equal(29, DateModule.GetFarsiDate(14041210).DayofMonth)
+        Dim p As New PersianCalendar
+        Assert.Equal(p.GetDayOfMonth(Date.Today), DateModule.GetFarsiDate(0).FirstDay)
+    End Sub
+End Class
