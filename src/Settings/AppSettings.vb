@@ -10,6 +10,8 @@ Partial Public Module GeneralModule
         Public Shared MelriLio_IsCalendarEnable As Boolean = SettingReader.Read("AppSettings.MelriLio_IsCalendarEnable", False)
         ''' <summary>Persian yyyymmdd start date used when the calendar is enabled.</summary>
         Public Shared MelriLio_DefaultDate As Integer = SettingReader.Read("AppSettings.MelriLio_DefaultDate", 0)
+        ''' <summary>Copies of the receipt printReceiptByBrowser prints (three labelled parts).</summary>
+        Public Shared ReceiptCopies As Integer = SettingReader.Read("AppSettings.ReceiptCopies", 3)
     End Class
 End Module
 End Namespace
