@@ -23,6 +23,12 @@ Partial Public Class MainWindow
     Private theTransitionPresenter As WpfPageTransitions.PageTransition
     Private theTravelCondition As TravelModule.TravelCondition
 
+    Private Enum PageIndexEnum
+        SelectTerminalPage
+        SelectDatePage
+        SelectTravelPage
+    End Enum
+
     ''' <summary>
     ''' Ori_Des False means mainData is the chosen origin; True means it is the chosen destination.
     ''' </summary>
@@ -37,7 +43,7 @@ Partial Public Class MainWindow
         If Ori_Des = False Then
             If KioskConfig.TravelType = TravelEnum.Flight Then
                 If terminals Is Nothing OrElse terminals.Length = 0 Then
-                    Companys = GetCompanies()
+                    Companys = ValnelorModule.GetCompanies()
                     ' A single company entry carrying a non-empty Error is a failure report, so
                     ' its own text is shown instead of the generic message.
                     If Companys IsNot Nothing AndAlso Companys.Length = 1 AndAlso Companys(0).Error IsNot Nothing AndAlso Companys(0).Error <> "" Then
@@ -46,7 +52,7 @@ Partial Public Class MainWindow
                         Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
 
                     End If
-                    GetDestinationTerminal("")
+                    ValnelorModule.GetDestinationTerminal("")
                 Else
                     Me.theTravelCondition.Origin = mainData
                     ' An unknown id gives -1, which leaves OriginName empty instead of throwing.
@@ -124,7 +130,7 @@ Partial Public Class MainWindow
 
             ' Also runs when terminals are missing, so the summary then shows whatever OriginName
             ' held before.
-            Me.ShowTravelInfo({Visibility.Visible}, {"شهر مبدا : " & Me.theTravelCondition.OriginName})
+            Me.InfoFill({Visibility.Visible}, {"شهر مبدا : " & Me.theTravelCondition.OriginName})
             InfoGrid.Visibility = Visibility.Visible
 
         Else
@@ -149,7 +155,7 @@ Partial Public Class MainWindow
 
             Catch ex As Exception
                 ' The value returned by LogError is passed as MsgShow's last argument.
-                MsgShow("خطا" & ex.ToString, True, MsgBoxStyle.Exclamation, "", CInt(LogError(ex, 0, "")))
+                MsgShow("خطا" & ex.ToString, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
             End Try
 
             ' Ship and boat trips have no date step and go straight to the travel list.
@@ -169,7 +175,7 @@ Partial Public Class MainWindow
             InfoGrid.Visibility = Visibility.Visible
             ' The two arrays pair by index across five summary slots; only origin and destination
             ' are shown here.
-            Me.ShowTravelInfo({Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, "", "", ""})
+            Me.InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, "", "", ""})
 
 
         End If
@@ -192,9 +198,33 @@ Partial Public Class MainWindow
         InfoGrid.Visibility = Visibility.Visible
         ' DayofWeek and Month are 1-based while the name arrays are 0-based; for example Month 3
         ' reads MonthNames(2), and a value of 0 reads index -1.
-        Me.ShowTravelInfo({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, DtfiProperties.DayNames(Me.theTravelCondition.DayofWeek - 1) & Me.theTravelCondition.Day & DtfiProperties.MonthNames(Me.theTravelCondition.Month - 1), "", ""})
+        Me.InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, WeekDays(Me.theTravelCondition.DayofWeek - 1) & Me.theTravelCondition.Day & DateModule.ArraySadeySmall(Me.theTravelCondition.Month - 1), "", ""})
 
 
+    End Sub
+
+    ''' <summary>
+    ''' The chosen trip goes on to its seat step.
+    ''' </summary>
+    Private Sub theSelectTravelPage_ApproveDown(Travel As TravelModule.Travel) Handles theSelectTravelPage.ApproveDown
+        ChairClicked(Travel)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the seat step for a trip: the seat map, or for Ixmemex, whose trips have no seat map, the
+    ''' passenger counts. Both pages approve into theSelectPassengerNumberPage_ApproveDown.
+    ''' </summary>
+    Private Sub ChairClicked(Travel As TravelModule.Travel)
+        theTravel = Travel
+        If Travel_Vahed = VahedType.Ixmemex Or Travel_Vahed = VahedType.IxmemexSMS Then
+            theSelectPassengerNumberPageIxmemex = New SelectPassengerNumberPageIxmemex
+            theSelectPassengerNumberPageIxmemex.Travel = Travel
+            Me.theTransitionPresenter.ShowPage(theSelectPassengerNumberPageIxmemex)
+        Else
+            theSelectPassengerNumberPage = New SelectPassengerNumberPage
+            theSelectPassengerNumberPage.Travel = Travel
+            Me.theTransitionPresenter.ShowPage(theSelectPassengerNumberPage)
+        End If
     End Sub
 
 End Class

@@ -11,9 +11,19 @@ Namespace Brirezo
 Partial Public Class MainWindow
     Inherits Window
 
-    Dim theTravel As Travel
+    Dim theTravel As TravelModule.Travel
     Dim thePage As PageNames
     Dim thePageTransition As PageTransition
+    ''' <summary>
+    ''' The weekday names from Saturday, the first day of the Persian week (TravelCondition.DayofWeek 1).
+    ''' </summary>
+    Private Shared ReadOnly WeekDays As String() = {"شنبه", "یکشنبه", "دوشنبه", "سه شنبه", "چهارشنبه", "پنجشنبه", "جمعه"}
+
+    Private Enum PageNames
+        EnterPassengerDataPage
+        MelliCodePage
+        FullNamePage
+    End Enum
 
 
     ''' <summary>
@@ -67,9 +77,8 @@ Partial Public Class MainWindow
                 ThreadActive = True
                 da_Finished = False
                 Call da1_Completed(Nothing, Nothing)
-                AddHandler Reserved, AddressOf TravelReserved
-                Dim xx = MsgBox(-1)
-                Dim theThread As New Thread(AddressOf AddInfants)
+                AddReservedHandler(theTravel)
+                Dim theThread As New Thread(AddressOf PerformReservation)
                 theThread.Start(theTravel)
                 InfoGrid.Visibility = Windows.Visibility.Visible
             Else
@@ -85,7 +94,7 @@ Partial Public Class MainWindow
             ' their counts are above zero.
             SeatNums &= My.MyResources.Resources.Adult_ & Adult & If(Child > 0, My.MyResources.Resources.Child_ & Child, "") & If(Infant > 0, My.MyResources.Resources.Infant_ & Infant, "") & My.MyResources.Resources.Ticket_____
 
-            Call ShowFacilities({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, My.MyResources.Resources.CCompany & theTravel.Description, SeatNums})
+            Call InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, My.MyResources.Resources.CCompany & theTravel.Description, SeatNums})
         Else
             ' Here the full name is cleared before the national ID step. When no ID is asked for,
             ' the approve handler is called directly with Nothing.
@@ -116,8 +125,8 @@ Partial Public Class MainWindow
                 Next
 
                 ' DayofWeek and Month are 1-based, hence the -1 for the name arrays: Month 1 reads
-                ' Months(0). The time is zero-padded, so 7:05 shows as "07 : 05".
-                Call ShowFacilities({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, WeekDays(theTravelCondition.DayofWeek - 1) & " " & theTravelCondition.Day & " " & Months(theTravelCondition.Month - 1) & My.MyResources.Resources.SaatVorood & theTravel.MoveTime.Hour.ToString("00") & " : " & theTravel.MoveTime.Minute.ToString("00"), theTravel.SelectedSeats.Length & My.MyResources.Resources._____Ticket & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, My.MyResources.Resources.MaleFemale(0), My.MyResources.Resources.MaleFemale(1)) & theTravel.FullName, My.MyResources.Resources.CSeats & SeatNums})
+                ' the first month name. The time is zero-padded, so 7:05 shows as "07 : 05".
+                Call InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, WeekDays(theTravelCondition.DayofWeek - 1) & " " & theTravelCondition.Day & " " & DateModule.ArraySadeySmall(theTravelCondition.Month - 1) & My.MyResources.Resources.SaatVorood & theTravel.MoveTime.Hour.ToString("00") & " : " & theTravel.MoveTime.Minute.ToString("00"), theTravel.SelectedSeats.Length & My.MyResources.Resources._____Ticket & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, My.MyResources.Resources.MaleFemale(0), My.MyResources.Resources.MaleFemale(1)) & theTravel.FullName, My.MyResources.Resources.CSeats & SeatNums})
 
 
             Else
@@ -132,7 +141,7 @@ Partial Public Class MainWindow
                     SeatNums &= theTravel.SelectedSeats(n).SeatNo
                 Next
 
-                Call ShowFacilities({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, WeekDays(theTravelCondition.DayofWeek - 1) & " " & theTravelCondition.Day & " " & Months(theTravelCondition.Month - 1) & My.MyResources.Resources.SaatVorood & theTravel.MoveTime.Hour.ToString("00") & " : " & theTravel.MoveTime.Minute.ToString("00"), theTravel.SelectedSeats.Length & My.MyResources.Resources._____Ticket & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, My.MyResources.Resources.MaleFemale(0), My.MyResources.Resources.MaleFemale(1)), My.MyResources.Resources.CSeats & SeatNums})
+                Call InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, WeekDays(theTravelCondition.DayofWeek - 1) & " " & theTravelCondition.Day & " " & DateModule.ArraySadeySmall(theTravelCondition.Month - 1) & My.MyResources.Resources.SaatVorood & theTravel.MoveTime.Hour.ToString("00") & " : " & theTravel.MoveTime.Minute.ToString("00"), theTravel.SelectedSeats.Length & My.MyResources.Resources._____Ticket & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, My.MyResources.Resources.MaleFemale(0), My.MyResources.Resources.MaleFemale(1)), My.MyResources.Resources.CSeats & SeatNums})
 
             End If
 
@@ -191,7 +200,7 @@ Partial Public Class MainWindow
         Next
 
         ' Same summary as the seat step, with the entered name appended after the gender text.
-        Call ShowFacilities({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, WeekDays(theTravelCondition.DayofWeek - 1) & " " & theTravelCondition.Day & " " & Months(theTravelCondition.Month - 1) & My.MyResources.Resources.SaatVorood & theTravel.MoveTime.Hour.ToString("00") & " : " & theTravel.MoveTime.Minute.ToString("00"), theTravel.SelectedSeats.Length & My.MyResources.Resources._____Ticket & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, My.MyResources.Resources.MaleFemale(0), My.MyResources.Resources.MaleFemale(1)) & FullName, My.MyResources.Resources.CSeats & SeatNums})
+        Call InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, {My.MyResources.Resources.Origin & theTravelCondition.OriginName, My.MyResources.Resources.Destin & theTravelCondition.DestinName, WeekDays(theTravelCondition.DayofWeek - 1) & " " & theTravelCondition.Day & " " & DateModule.ArraySadeySmall(theTravelCondition.Month - 1) & My.MyResources.Resources.SaatVorood & theTravel.MoveTime.Hour.ToString("00") & " : " & theTravel.MoveTime.Minute.ToString("00"), theTravel.SelectedSeats.Length & My.MyResources.Resources._____Ticket & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, My.MyResources.Resources.MaleFemale(0), My.MyResources.Resources.MaleFemale(1)) & FullName, My.MyResources.Resources.CSeats & SeatNums})
     End Sub
 End Class
 End Namespace

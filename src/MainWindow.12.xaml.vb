@@ -1,4 +1,5 @@
 Imports System.Threading
+Imports Brirezo.TravelModule
 Imports System.Windows
 Imports System.Windows.Controls
 Imports WpfPageTransitions
@@ -8,15 +9,20 @@ Partial Public Class MainWindow
     Inherits Window
 
     Dim CurrentStep As EnumSteps
-    Dim CurrentTravel As Travel
-    Dim CurrentPatient As Patient
-    Dim CurrentTravelCondition As TravelCondition
+    Dim CurrentPatient As MelriLioModule.Patient
+
+    Private Enum EnumSteps
+        Idle
+        AddPhone
+        AcceptPrice
+        ShowWaitPage
+    End Enum
 
     Private Sub theMelliCodePage_ApproveDown(ByVal MelliCode As String) Handles theMelliCodePage.ApproveDown
-        ' OrElse short-circuits, so a missing page goes straight to the next step and the Else
-        ' branch only runs when theMelliCodePage exists.
-        If theMelliCodePage Is Nothing OrElse MelliCode.Length = theMelliCodePage.MaxLength Then
-            CurrentTravel.MelliCode = MelliCode
+        ' A code of Nothing (no national code asked for) goes straight to the next step; OrElse
+        ' short-circuits, so the length is only checked for a typed code.
+        If MelliCode Is Nothing OrElse MelliCode.Length = theMelliCodePage.MaxLength Then
+            theTravel.MelliCode = MelliCode
             CurrentStep = EnumSteps.AddPhone
             thePhonePage = New InputPage(False)
             thePhonePage.theInputType = InputPage.InputType.Phone
@@ -29,26 +35,26 @@ Partial Public Class MainWindow
             InfoGrid.Visibility = Visibility.Visible
             Dim SeatNos As String = ""
             ' Seat numbers are joined with "-": seats 3, 4 and 7 give "3-4-7".
-            For i As Integer = 0 To CurrentTravel.SelectedSeats.Length - 1
+            For i As Integer = 0 To theTravel.SelectedSeats.Length - 1
                 If i > 0 Then
                     SeatNos += "-"
                 End If
-                SeatNos += CurrentTravel.SelectedSeats(i).SeatNo
+                SeatNos += theTravel.SelectedSeats(i).SeatNo
             Next
 
             ' DayofWeek and Month are 1-based here, so 1 maps to index 0 of the name arrays.
             ' SelectedSeats(0) decides the title, so at least one seat must be selected or this
             ' throws.
-            SetInfoTexts(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
-                                 {"مبدا: " & CurrentTravelCondition.OriginName, _
-                                  "مقصد :" & CurrentTravelCondition.DestinName, _
-                                  PersianDayNames(CurrentTravelCondition.DayofWeek - 1) & " - " & CurrentTravelCondition.Day & " - " & PersianMonthNames(CurrentTravelCondition.Month - 1) & "   " & CurrentTravel.MoveTime.Hour.ToString("00") & ":" & CurrentTravel.MoveTime.Minute.ToString("00"), _
-                                  CurrentTravel.SelectedSeats.Length.ToString & " صندلی " & If(CurrentTravel.SelectedSeats(0).Gender = Gender.Male, "آقای ", "خانم ") & CurrentTravel.FullName, _
+            InfoFill(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
+                                 {"مبدا: " & theTravelCondition.OriginName, _
+                                  "مقصد :" & theTravelCondition.DestinName, _
+                                  WeekDays(theTravelCondition.DayofWeek - 1) & " - " & theTravelCondition.Day & " - " & DateModule.ArraySadeySmall(theTravelCondition.Month - 1) & "   " & theTravel.MoveTime.Hour.ToString("00") & ":" & theTravel.MoveTime.Minute.ToString("00"), _
+                                  theTravel.SelectedSeats.Length.ToString & " صندلی " & If(theTravel.SelectedSeats(0).Gender = Gender.Male, "آقای ", "خانم ") & theTravel.FullName, _
                                   "شماره صندلی :" & SeatNos})
         Else
             ' Places the hand hint centred across the screen, just below the input box, because
             ' the entered code is not full length.
-            HintPlay(HintIma_Hand, CInt((theWidth / 2) - (HintIma_Hand.Width / 2)), CInt(theMelliCodePage.TxtInput.Margin.Top + theMelliCodePage.MainGrid.Margin.Top + theMelliCodePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+            HintPlay(HintIma_Hand, CInt((ScreenWidth / 2) - (HintIma_Hand.Width / 2)), CInt(theMelliCodePage.TxtInput.Margin.Top + theMelliCodePage.MainGrid.Margin.Top + theMelliCodePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
         End If
 
     End Sub
@@ -65,12 +71,12 @@ Partial Public Class MainWindow
                 CurrentStep = EnumSteps.AcceptPrice
                 theAcceptPricePage = New AcceptPricePage
                 theAcceptPricePage.Patient = CurrentPatient
-                theAcceptPricePage.TravelCondition = CurrentTravelCondition
+                theAcceptPricePage.TravelCondition = theTravelCondition
                 theAcceptPricePage.LastClick = False
                 theTransitionPresenter.ShowPage(theAcceptPricePage)
             Else
-                CurrentTravel.Mobile = Phone
-                If CurrentTravel.ReserveType = ReserveType.Internet Then
+                theTravel.Mobile = Phone
+                If theTravel.ReserveType = ReserveType.Internet Then
                     HintGrid.Visibility = Visibility.Visible
                     ' The flags are reset before da1_Completed is called directly, so it runs with
                     ' the reset state.
@@ -79,48 +85,48 @@ Partial Public Class MainWindow
                     da1_Completed(Nothing, Nothing)
                     ' The handler is attached before the thread starts, so a result raised early
                     ' by the thread is still received.
-                    AddHandler TicketPrintDataRecieve, AddressOf TicketDataRecieved
-                    Dim TheTh As New Thread(AddressOf ReservationThread)
-                    ' The worker gets CurrentTravel as its argument. Exceptions on that thread are
+                    AddHandler ValnelorModule.TicketPrintDataRecieve, AddressOf TicketDataRecieved
+                    Dim TheTh As New Thread(AddressOf ValnelorModule.GetTicketInfo)
+                    ' The worker gets theTravel as its argument. Exceptions on that thread are
                     ' not caught by any Try in this class.
-                    TheTh.Start(CurrentTravel)
+                    TheTh.Start(theTravel)
                 Else
                     CurrentStep = EnumSteps.AcceptPrice
                     theAcceptPricePage = New AcceptPricePage
-                    theAcceptPricePage.Travel = CurrentTravel
-                    theAcceptPricePage.TravelCondition = CurrentTravelCondition
+                    theAcceptPricePage.Travel = theTravel
+                    theAcceptPricePage.TravelCondition = theTravelCondition
                     theAcceptPricePage.LastClick = False
                     theTransitionPresenter.ShowPage(theAcceptPricePage)
                     InfoGrid.Visibility = Visibility.Visible
                     Dim SeatNos As String = ""
-                    For i As Integer = 0 To CurrentTravel.SelectedSeats.Length - 1
+                    For i As Integer = 0 To theTravel.SelectedSeats.Length - 1
                         If i > 0 Then
                             SeatNos += "-"
                         End If
-                        SeatNos += CurrentTravel.SelectedSeats(i).SeatNo
+                        SeatNos += theTravel.SelectedSeats(i).SeatNo
                     Next
 
-                    SetInfoTexts(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
-                                         {"مبدا: " & CurrentTravelCondition.OriginName, _
-                                          "مقصد :" & CurrentTravelCondition.DestinName, _
-                                          PersianDayNames(CurrentTravelCondition.DayofWeek - 1) & " - " & CurrentTravelCondition.Day & " - " & PersianMonthNames(CurrentTravelCondition.Month - 1) & "   " & CurrentTravel.MoveTime.Hour.ToString("00") & ":" & CurrentTravel.MoveTime.Minute.ToString("00"), _
-                                      CurrentTravel.SelectedSeats.Length.ToString & " صندلی " & If(CurrentTravel.SelectedSeats(0).Gender = Gender.Male, "آقای ", "خانم ") & CurrentTravel.FullName, _
+                    InfoFill(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
+                                         {"مبدا: " & theTravelCondition.OriginName, _
+                                          "مقصد :" & theTravelCondition.DestinName, _
+                                          WeekDays(theTravelCondition.DayofWeek - 1) & " - " & theTravelCondition.Day & " - " & DateModule.ArraySadeySmall(theTravelCondition.Month - 1) & "   " & theTravel.MoveTime.Hour.ToString("00") & ":" & theTravel.MoveTime.Minute.ToString("00"), _
+                                      theTravel.SelectedSeats.Length.ToString & " صندلی " & If(theTravel.SelectedSeats(0).Gender = Gender.Male, "آقای ", "خانم ") & theTravel.FullName, _
                                           "شماره صندلی :" & SeatNos})
                 End If
 
             End If
 
         Else
-            HintPlay(HintIma_Hand, CInt((theWidth / 2) - (HintIma_Hand.Width / 2)), CInt(thePhonePage.TxtInput.Margin.Top + thePhonePage.MainGrid.Margin.Top + thePhonePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+            HintPlay(HintIma_Hand, CInt((ScreenWidth / 2) - (HintIma_Hand.Width / 2)), CInt(thePhonePage.TxtInput.Margin.Top + thePhonePage.MainGrid.Margin.Top + thePhonePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
         End If
     End Sub
     Private Sub theEnterPassengerDataPage_ApproveDown(ByVal Travel As Travel) Handles theEnterPassengerDataPage.ApproveDown
         Try
 
             ' Demo kiosks skip reservation. Only MelliCode is taken from the page's Travel, and
-            ' the summary still uses CurrentTravel.
+            ' the summary still uses theTravel.
             If KioskConfig.KioskKind = KioskKinds.Demo Then
-                CurrentTravel.MelliCode = Travel.MelliCode
+                theTravel.MelliCode = Travel.MelliCode
                 CurrentStep = EnumSteps.AddPhone
                 thePhonePage = New InputPage(False)
                 thePhonePage.theInputType = InputPage.InputType.Phone
@@ -132,24 +138,24 @@ Partial Public Class MainWindow
                 theTransitionPresenter.ShowPage(thePhonePage)
                 InfoGrid.Visibility = Visibility.Visible
                 Dim SeatNos As String = ""
-                For i As Integer = 0 To CurrentTravel.SelectedSeats.Length - 1
+                For i As Integer = 0 To theTravel.SelectedSeats.Length - 1
                     If i > 0 Then
                         SeatNos += "-"
                     End If
-                    SeatNos += CurrentTravel.SelectedSeats(i).SeatNo
+                    SeatNos += theTravel.SelectedSeats(i).SeatNo
                 Next
 
-                SetInfoTexts(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
-                                     {"مبدا: " & CurrentTravelCondition.OriginName, _
-                                      "مقصد :" & CurrentTravelCondition.DestinName, _
-                                      PersianDayNames(CurrentTravelCondition.DayofWeek - 1) & " - " & CurrentTravelCondition.Day & " - " & PersianMonthNames(CurrentTravelCondition.Month - 1) & "   " & CurrentTravel.MoveTime.Hour.ToString("00") & ":" & CurrentTravel.MoveTime.Minute.ToString("00"), _
-                                      CurrentTravel.SelectedSeats.Length.ToString & " صندلی " & If(CurrentTravel.SelectedSeats(0).Gender = Gender.Male, "آقای ", "خانم ") & CurrentTravel.FullName, _
+                InfoFill(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
+                                     {"مبدا: " & theTravelCondition.OriginName, _
+                                      "مقصد :" & theTravelCondition.DestinName, _
+                                      WeekDays(theTravelCondition.DayofWeek - 1) & " - " & theTravelCondition.Day & " - " & DateModule.ArraySadeySmall(theTravelCondition.Month - 1) & "   " & theTravel.MoveTime.Hour.ToString("00") & ":" & theTravel.MoveTime.Minute.ToString("00"), _
+                                      theTravel.SelectedSeats.Length.ToString & " صندلی " & If(theTravel.SelectedSeats(0).Gender = Gender.Male, "آقای ", "خانم ") & theTravel.FullName, _
                                       "شماره صندلی :" & SeatNos})
 
             ElseIf Travel.MoveCode = 0 Then
                 ' A zero MoveCode is never reserved. The hint points below the active field and
                 ' LastClick is set to False.
-                HintPlay(HintIma_Hand, CInt((theWidth / 2) - (HintIma_Hand.Width / 2)), CInt(theEnterPassengerDataPage.ActiveTxt.Margin.Top + theEnterPassengerDataPage.MainGrid.Margin.Top + theEnterPassengerDataPage.ActiveTxt.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                HintPlay(HintIma_Hand, CInt((ScreenWidth / 2) - (HintIma_Hand.Width / 2)), CInt(theEnterPassengerDataPage.ActiveTxt.Margin.Top + theEnterPassengerDataPage.MainGrid.Margin.Top + theEnterPassengerDataPage.ActiveTxt.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
                 theEnterPassengerDataPage.LastClick = False
             Else
 
@@ -157,10 +163,10 @@ Partial Public Class MainWindow
                 ThreadActive = True
                 da_Finished = False
                 da1_Completed(Nothing, Nothing)
-                ' CurrentTravel is replaced before the summary below reads Description, so it
+                ' theTravel is replaced before the summary below reads Description, so it
                 ' shows the new travel's company.
-                CurrentTravel = Travel
-                AddHandler Reserved, AddressOf TravelReserved
+                theTravel = Travel
+                AddReservedHandler(Travel)
                 Dim TheTh As New Thread(AddressOf PerformReservation)
                 TheTh.Start(Travel)
 
@@ -192,16 +198,16 @@ Partial Public Class MainWindow
 
 
                 ' This summary has four lines, so the visibility array has four entries to match.
-                SetInfoTexts(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
-                      {"مبدا: " & CurrentTravelCondition.OriginName, _
-                       "مقصد :" & CurrentTravelCondition.DestinName, _
-                       "شرکت " & CurrentTravel.Description, _
+                InfoFill(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible}, _
+                      {"مبدا: " & theTravelCondition.OriginName, _
+                       "مقصد :" & theTravelCondition.DestinName, _
+                       "شرکت " & theTravel.Description, _
                        SeatNos})
             End If
         Catch ex As Exception
-            ' Shows the message with a code from GetErrorCode. This covers only failures raised on
+            ' Shows the message with the error's line. This covers only failures raised on
             ' this thread, not inside the reservation thread.
-            MsgShow("خطائی رخ داده است" & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorCode(ex, 0, "")))
+            MsgShow("خطائی رخ داده است" & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
 
         End Try
 

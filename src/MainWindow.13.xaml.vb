@@ -23,19 +23,24 @@ Partial Public Class MainWindow : Inherits Window
 #Region "Variables"
     Private theSelectedTab As MainWindow.TabNames
     Private myPageTransition As WpfPageTransitions.PageTransition
-    Dim _theTravel As TravelModule.Travel
+
+    Enum TabNames
+        Mobile
+    End Enum
 #End Region
 
     Private Sub theTicketNoPage_ApproveDown(ByVal InputValue As String) Handles theTicketNoPage.ApproveDown
 
         Dim Intlength As Integer = InputValue.Length
+        ' The menu chose the kind of number (SMS reservation or internet ticket) it asked for.
+        theTravel.ReserveType = ReservationCondition.ReserveType
 
         ' An unset MinMaxLength (Nothing, which is zero for a number) falls back to MaxLength as
         ' the length the input must reach.
         If Intlength >= If(theTicketNoPage.MinMaxLength <> Nothing, theTicketNoPage.MinMaxLength, theTicketNoPage.MaxLength) Then
             ReturnIma.Visibility = Windows.Visibility.Visible
-            If _theTravel.ReserveType = TravelModule.ReserveType.SMS Then
-                _theTravel.ReserveNo = InputValue
+            If theTravel.ReserveType = TravelModule.ReserveType.SMS Then
+                theTravel.ReserveNo = InputValue
                 ' Zero is Visibility.Visible; the hint grid is shown before the lookup runs.
                 HintGrid.Visibility = 0
                 ThreadActive = True
@@ -44,18 +49,18 @@ Partial Public Class MainWindow : Inherits Window
                 ' The handler is attached before the thread starts, so a result raised by the
                 ' worker cannot arrive unheard.
                 AddHandler ValnelorModule.SMSTicketDataRecieve, AddressOf TicketDataRecieved
-                Dim th1 As New Thread(AddressOf GetSMSTicketData)
-                th1.Start(_theTravel)
-            ElseIf _theTravel.ReserveType = TravelModule.ReserveType.Internet Then
+                Dim th1 As New Thread(AddressOf ValnelorModule.GetSMSReserveInfo)
+                th1.Start(theTravel)
+            ElseIf theTravel.ReserveType = TravelModule.ReserveType.Internet Then
 
-                _theTravel.TicketNo = InputValue
+                theTravel.TicketNo = InputValue
 
                 If gSettings.AskMobile Then
                     theSelectedTab = MainWindow.TabNames.Mobile
                     thePhonePage = New InputPage(0)
                     thePhonePage.theInputType = InputPage.InputType.Phone
                     thePhonePage.LastClick = False
-                    thePhonePage.InitialValue = If(_theTravel.Mobile Is Nothing, "", _theTravel.Mobile)
+                    thePhonePage.InitialValue = If(theTravel.Mobile Is Nothing, "", theTravel.Mobile)
                     ' Mobile input accepts 2 to 11 characters.
                     thePhonePage.MaxLength = 11
                     thePhonePage.MinLength = 2
@@ -66,14 +71,14 @@ Partial Public Class MainWindow : Inherits Window
                 Else
                     ' With no phone step, the print request carries an empty mobile instead of any
                     ' earlier value.
-                    _theTravel.Mobile = ""
+                    theTravel.Mobile = ""
                     HintGrid.Visibility = 0
                     ThreadActive = True
                     da_Finished = False
                     da1_Completed(Nothing, Nothing)
                     AddHandler ValnelorModule.TicketPrintDataRecieve, AddressOf TicketDataRecieved
-                    Dim th2 As New Thread(AddressOf GetTicketPrintData)
-                    th2.Start(_theTravel)
+                    Dim th2 As New Thread(AddressOf ValnelorModule.GetTicketInfo)
+                    th2.Start(theTravel)
                 End If
             End If
 
@@ -81,7 +86,7 @@ Partial Public Class MainWindow : Inherits Window
             theTicketNoPage.LastClick = False
             ' Centres the hand on the screen, e.g. width 1080 and hand 200 give left 440, and sets
             ' its top just below the input box.
-            HintPlay(HintIma_Hand, CInt(gScreenWidth / 2 - HintIma_Hand.Width / 2), CInt(theTicketNoPage.TxtInput.Margin.Top + theTicketNoPage.MainGrid.Margin.Top + theTicketNoPage.TxtInput.Height), 3, 0, -25, 0.25, System.Windows.Controls.Canvas.TopProperty, True, Nothing, 1)
+            HintPlay(HintIma_Hand, CInt(ScreenWidth / 2 - HintIma_Hand.Width / 2), CInt(theTicketNoPage.TxtInput.Margin.Top + theTicketNoPage.MainGrid.Margin.Top + theTicketNoPage.TxtInput.Height), 3, 0, -25, 0.25, System.Windows.Controls.Canvas.TopProperty, True, Nothing, 1)
 
         End If
 

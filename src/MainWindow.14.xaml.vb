@@ -31,7 +31,7 @@ Partial Public Class MainWindow
             ' animated just below the input box instead, so its top is the box's top plus the
             ' grid's top margin plus the box's height.
             If theTicketCodePage.InputVal.Length < 5 Then
-                HintPlay(HintIma, CInt((vCw / 2) - (HintIma.Width / 2)), CInt(theTicketCodePage.TxtInput.Margin.Top + theTicketCodePage.MainGrid.Margin.Top + theTicketCodePage.TxtInput.Height), 3, 0, -25, 0.25, System.Windows.Controls.Canvas.TopProperty, True, Nothing, 1)
+                HintPlay(HintIma, CInt((ScreenWidth / 2) - (HintIma.Width / 2)), CInt(theTicketCodePage.TxtInput.Margin.Top + theTicketCodePage.MainGrid.Margin.Top + theTicketCodePage.TxtInput.Height), 3, 0, -25, 0.25, System.Windows.Controls.Canvas.TopProperty, True, Nothing, 1)
             Else
                 Try
                     ' NullCount is reset before every seat selection, so a count left by an
@@ -175,12 +175,16 @@ Partial Public Class MainWindow
             Else
                 ' The Bought handler is attached before the thread starts, so a Bought event
                 ' raised by the worker cannot be missed.
+                ' A provider that cancels instead of selling reports on Canceled (TravelCancel).
                 If Valnelor.TravelType = Valnelor.TravelTypeEnum.FRP Then
                     AddHandler ValnelorModule.Bought, AddressOf TravelBought
+                    AddHandler ValnelorModule.Canceled, AddressOf TravelCancel
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NRA Then
                     AddHandler NiraModule.Bought, AddressOf TravelBought
+                    AddHandler NiraModule.Canceled, AddressOf TravelCancel
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NIRA Or Valnelor.TravelType = Valnelor.TravelTypeEnum.ATO Then
                     AddHandler IxmemexModule.Bought, AddressOf TravelBought
+                    AddHandler IxmemexModule.Canceled, AddressOf TravelCancel
                 End If
                 ' Status and PaymentData are set before the thread starts, because the thread
                 ' receives this same Travel object.

@@ -22,13 +22,17 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
     Dim wait As WaitState
+
+    Private Enum WaitState
+        NotWaiting
+    End Enum
     Dim mainGoodPage As PageTransition
 
     Private Sub PrintTicket(TInfo As TravelModule.Travel)
         Try
             Dim HtmlContent As String = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "TicketTemplate.txt", System.Text.Encoding.Default)
             If TInfo.IssueDate Is Nothing Then
-                TInfo.IssueDate = PersianDate.Standard.PersianDate.Now.ToString("yyyy/MM/dd")
+                TInfo.IssueDate = DateModule.GetFarsiDate(0).FarsiDate
             End If
             If TInfo.IssueTime Is Nothing Then TInfo.IssueTime = DateTime.Now.ToString("HH:mm")
             ' One browser and one print document per seat. The field is overwritten each pass, so
@@ -37,38 +41,31 @@ Partial Public Class MainWindow
                 Dim tmp As String = HtmlContent
 
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted3
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 ' The handler is attached to the fresh instance, so each seat's DocumentCompleted
                 ' is handled independently.
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted4
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
-                ' Each Replace scans the whole text, including values inserted by earlier lines. A
-                ' later marker that appears inside an inserted value is replaced as well, so
-                ' marker order matters.
-                tmp = tmp.Replace("NNNNN", TInfo.PaymentData.TerminalID)
-                tmp = tmp.Replace("RRRR", TInfo.PaymentData.RRN)
-                tmp = tmp.Replace("6219861018743083", TInfo.PaymentData.CardNumber)
-                ' "N0" groups digits with no decimals, e.g. 1250000 becomes "1,250,000" (the
-                ' separator follows the current culture).
-                tmp = tmp.Replace("XPrice", TInfo.SelectedSeats(index).Cost.ToString("N0"))
-                tmp = tmp.Replace("PSName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).FirstName))
-                tmp = tmp.Replace("PLName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).LastName))
-                tmp = tmp.Replace("XPrice", TInfo.SelectedSeats(index).Cost.ToString("N0"))
-                tmp = tmp.Replace("2222", TInfo.SelectedSeats(index).ExportGate)
-                tmp = tmp.Replace("135", TInfo.SelectedSeats(index).Title)
-                tmp = tmp.Replace("كوه بنان", TInfo.SelectedSeats(index).DownDes)
-                tmp = tmp.Replace("چارتر", TInfo.SelectedSeats(index).ShipTypeName)
-                tmp = tmp.Replace("مبدا - مقصد", TInfo.SelectedSeats(index).PathName)
-                tmp = tmp.Replace("بزرگسال", TInfo.SelectedSeats(index).PersonTypeName)
-
-                ' True selects the first literal and False the second.
-                tmp = tmp.Replace("Fsex", If(TInfo.SelectedSeats(index).Sex, "پسر", "دختر"))
-                ' Renders as "yyyy/MM/dd-HH:mm", using the Persian calendar date filled in above.
-                tmp = tmp.Replace("sdate", TInfo.IssueDate & "-" & TInfo.IssueTime)
-                tmp = tmp.Replace("1234567890", TInfo.PaymentData.RRN)
-                ' Gives "Number - TicketNo", e.g. "12 - 345", or just "12" when TicketNo is
-                ' Nothing.
-                tmp = tmp.Replace("numti", TInfo.SelectedSeats(index).Number & If(TInfo.SelectedSeats(index).TicketNo IsNot Nothing, " - " & TInfo.SelectedSeats(index).TicketNo, ""))
+                ' All markers are replaced in one pass over the template, so a marker that turns up
+                ' inside an inserted value (a terminal id holding "135", say) stays as it is.
+                Dim fields As New Dictionary(Of String, String) From {
+                    {"NNNNN", TInfo.PaymentData.TerminalID},
+                    {"RRRR", TInfo.PaymentData.RRN},
+                    {"6219861018743083", TInfo.PaymentData.CardNumber},
+                    {"XPrice", TInfo.SelectedSeats(index).Cost.ToString("N0")},
+                    {"PSName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).FirstName)},
+                    {"PLName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).LastName)},
+                    {"2222", TInfo.SelectedSeats(index).ExportGate},
+                    {"135", TInfo.SelectedSeats(index).Title},
+                    {"كوه بنان", TInfo.SelectedSeats(index).DownDes},
+                    {"چارتر", TInfo.SelectedSeats(index).ShipTypeName},
+                    {"مبدا - مقصد", TInfo.SelectedSeats(index).PathName},
+                    {"بزرگسال", TInfo.SelectedSeats(index).PersonTypeName},
+                    {"Fsex", If(TInfo.SelectedSeats(index).Sex, "پسر", "دختر")},
+                    {"sdate", TInfo.IssueDate & "-" & TInfo.IssueTime},
+                    {"1234567890", TInfo.PaymentData.RRN},
+                    {"numti", TInfo.SelectedSeats(index).Number & If(TInfo.SelectedSeats(index).TicketNo IsNot Nothing, " - " & TInfo.SelectedSeats(index).TicketNo, "")}}
+                tmp = Text.RegularExpressions.Regex.Replace(tmp, String.Join("|", fields.Keys), Function(m) fields(m.Value))
 
 
                 ' "BigQRLogo" must be replaced before "BigQR". Otherwise the shorter marker would
@@ -94,7 +91,7 @@ Partial Public Class MainWindow
             mainGoodPage.ShowPage(theRecipePage)
 
         Catch ex As Exception
-            MsgShow("Error Is : " + ex.Message, True, MsgBoxStyle.Exclamation, "", GetErrorLine(ex))
+            MsgShow("Error Is : " + ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
 
     End Sub
@@ -107,7 +104,7 @@ Partial Public Class MainWindow
         Try
             Dim HtmlContent As String = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "TicketTemplate.txt", System.Text.Encoding.Default)
             If TInfo.IssueDate Is Nothing Then
-                TInfo.IssueDate = PersianDate.Standard.PersianDate.Now.ToString("yyyy/MM/dd")
+                TInfo.IssueDate = DateModule.GetFarsiDate(0).FarsiDate
             End If
             If TInfo.IssueTime Is Nothing Then TInfo.IssueTime = DateTime.Now.ToString("HH:mm")
             Dim tmp As String = HtmlContent
@@ -155,8 +152,8 @@ Partial Public Class MainWindow
                 Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
                 tmp = tmp.Replace("BigQR", b64)
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted3
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted6
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
                 tmp = tmp.Replace("XPrice", TInfo.TPrice.ToString("N0"))
                 ' The block is cut from the raw template but searched for in tmp. Markers already
@@ -176,7 +173,7 @@ Partial Public Class MainWindow
                 Next
 
                 webBrowserForPrinting.DocumentText = tmp.Replace(peoplePart, newPart)
-                Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing3))
+                Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing))
             Else
                 ' tmp2 keeps the replacements shared by all seats, so every seat starts from the
                 ' same text.
@@ -190,8 +187,8 @@ Partial Public Class MainWindow
                     tmp = tmp.Replace("BigQR", b64)
 
                     webBrowserForPrinting = New System.Windows.Forms.WebBrowser
-                    RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted3
-                    AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted7
+                    RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                    AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                     webBrowserForPrinting.ScriptErrorsSuppressed = False
 
                     Dim peoplePart As String = HtmlContent.Substring(startIndex, endIndex - startIndex + EndTag.Length)
@@ -206,7 +203,7 @@ Partial Public Class MainWindow
                     ' The per-seat price gets the literal suffix appended, unlike the group
                     ' ticket, which shows TInfo.TPrice alone.
                     webBrowserForPrinting.DocumentText = tmp.Replace(peoplePart, newPart).Replace("XPrice", TInfo.SelectedSeats(pIndex).Cost.ToString("N0") & " )ریال(")
-                    Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing4))
+                    Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing))
                 Next
 
             End If
@@ -218,22 +215,29 @@ Partial Public Class MainWindow
             mainGoodPage.ShowPage(theRecipePage)
 
         Catch ex As Exception
-            MsgShow("Error Is : " + ex.Message, True, MsgBoxStyle.Exclamation, "", GetErrorLine(ex))
+            MsgShow("Error Is : " + ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
 
 
     End Sub
+    ''' <summary>
+    ''' Does nothing: invoked at Background priority, it returns once the dispatcher's queued
+    ''' higher-priority work (the browser's rendering) has run.
+    ''' </summary>
+    Private Sub DoNothing()
+    End Sub
+
     Private Sub PrintAgencyExpense()
         Try
             ' Detaches from the previous browser before the field is pointed at a new one.
             If webBrowserForPrinting IsNot Nothing Then
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted3
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
             End If
             Dim HtmlContent As String = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "TicketTemplate.txt", System.Text.Encoding.Default)
 
             Dim tmp As String = HtmlContent
             webBrowserForPrinting = New System.Windows.Forms.WebBrowser
-            AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf OnDocumentCompleted5
+            AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
             webBrowserForPrinting.ScriptErrorsSuppressed = False
             Dim BImg As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "logo.jpg")
             Dim b64 As String = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -262,7 +266,7 @@ Partial Public Class MainWindow
 
 
         Catch ex As Exception
-            MsgShow("Error Is: " + ex.Message, True, MsgBoxStyle.Exclamation, "", GetErrorLine(ex))
+            MsgShow("Error Is: " + ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
 
     End Sub

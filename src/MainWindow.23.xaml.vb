@@ -25,14 +25,14 @@ Partial Public Class MainWindow
         Try
             ' The browser instance is replaced below, so the handler comes off the old one first;
             ' otherwise a finished old document could still raise DocumentCompleted.
-            RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
+            RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
 
             ' Encoding.Default reads the template in the system ANSI code page, so Print.txt must
             ' be saved in that encoding for non-ASCII text to survive.
             Dim html As String = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "\Resources\Print.txt", System.Text.Encoding.Default)
 
             webBrowserForPrinting = New System.Windows.Forms.WebBrowser
-            AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
+            AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
             webBrowserForPrinting.ScriptErrorsSuppressed = False
 
 
@@ -50,7 +50,7 @@ Partial Public Class MainWindow
             Dim temp As Object = System.Windows.Application.Current.Dispatcher.Invoke(Windows.Threading.DispatcherPriority.Background,
                 New ThreadStart(Sub()
                                 End Sub))
-            CurrentStep = [Step].Idle
+            CurrentStep = EnumSteps.Idle
 
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = TrackingCode
@@ -59,7 +59,7 @@ Partial Public Class MainWindow
 
             pageHolder.ShowPage(theRecipePage)
         Catch ex As Exception
-            MsgShow("Problem in printing ticket: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CodeLines(ex, 0, ""))
+            MsgShow("Problem in printing ticket: " & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
     End Sub
 
@@ -83,12 +83,12 @@ Partial Public Class MainWindow
 
             '''*********************اگه خریدار از طریق کارت بانکی بود
             If theTravel.ReserveType = ReserveType.Internet Then
-                CurrentStep = [Step].Idle
-                PrintTravel(Travel)
+                CurrentStep = EnumSteps.Idle
+                PrintTravelTicket(Travel)
                 '''*********************اگه خریدار از طریق شارژ خطوط سیار بود
             ElseIf theTravel.ReserveType = ReserveType.SMS Then
 
-                CurrentStep = [Step].ShowAcceptPricePage
+                CurrentStep = EnumSteps.AcceptPrice
                 theAcceptPricePage = New AcceptPricePage
                 theAcceptPricePage.Travel = Travel
                 theAcceptPricePage.TravelCondition = theTravelCondition
@@ -105,15 +105,15 @@ Partial Public Class MainWindow
                 Next
                 ' SelectedSeats must hold at least one seat, because the first seat's gender picks
                 ' the title.
-                ShowMessage(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible,
+                InfoFill(New Visibility() {Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Visible,
                                        Visibility.Visible},
-                        "مبدا: " & theTravelCondition.OriginName,
+                        {"مبدا: " & theTravelCondition.OriginName,
                         "مقصد: " & If(theTravelCondition.DestinName Is Nothing, theTravel.DestinName, theTravelCondition.DestinName),
                         theTravel.MoveDate.Split("/")(0) & " " &
-                        MonthNames(theTravel.MoveDate.Split("/")(1) - 1) &
+                        DateModule.ArraySadeySmall(theTravel.MoveDate.Split("/")(1) - 1) &
                         " ساعت  " & theTravel.MoveTime.Hour.ToString("00") & ":" & theTravel.MoveTime.Minute.ToString("00"),
                         theTravel.SelectedSeats.Length & " بلیط (" & If(theTravel.SelectedSeats(0).Gender = TravelModule.Gender.Male, "آقای ", "خانم ") _
-                         & theTravel.FullName, "شماره صندلی ها: " & SeatNoStr)
+                         & theTravel.FullName, "شماره صندلی ها: " & SeatNoStr})
             End If
 
             '''*********************اگه خطا دریافت شده بود
@@ -123,15 +123,15 @@ Partial Public Class MainWindow
                 ' theTravel is not replaced on error, so the reserve type tested here is the one
                 ' from the last successful ticket data.
                 If Config.Settings.WithPhonePage = True Then
-                    CurrentStep = [Step].ShowInputPhonePage
+                    CurrentStep = EnumSteps.AddPhone
                 Else
-                    CurrentStep = [Step].ShowWaitPage
+                    CurrentStep = EnumSteps.ShowWaitPage
 
                 End If
                 thePhonePage.LastClick = False
                 '''*********************اگه خطا در پرداخت با سیمکارت سیار رخ داده بود
             ElseIf theTravel.ReserveType = TravelModule.ReserveType.SMS Then
-                CurrentStep = [Step].ShowWaitPage
+                CurrentStep = EnumSteps.ShowWaitPage
                 theTicketNoPage.LastClick = False
             End If
             MsgShow(Travel.Error, True, MsgBoxStyle.Exclamation, "", 0)

@@ -9,6 +9,69 @@ Partial Public Class MainWindow
 
     Private Type_Page As Pages
     Dim T_Travel As TravelModule.Travel
+    Private secondender As New System.Timers.Timer
+    Private FunResult As New System.Timers.Timer
+
+    Private Enum Pages
+        PayBillPage
+        SelectPassengerNumberIxmemex
+        EnterFullInfo
+        EnterTicket
+        EnterPhone
+    End Enum
+
+    ''' <summary>
+    ''' The passenger accepted the travel's price: the provider reserves it, and TravelReserved then
+    ''' opens the payment page.
+    ''' </summary>
+    Private Sub theAcceptPricePage_ApproveDown(ByVal Travel As TravelModule.Travel) Handles theAcceptPricePage.ApproveDown
+        HintGrid.Visibility = Visibility.Visible
+        ThreadActive = True
+        da_Finished = False
+        da1_Completed(Nothing, Nothing)
+        theTravel = Travel
+        AddReservedHandler(Travel)
+        Dim TheTh As New System.Threading.Thread(AddressOf PerformReservation)
+        TheTh.Start(Travel)
+    End Sub
+
+    ''' <summary>
+    ''' Attaches TravelReserved to the reservation event of the kiosk's provider, the one that
+    ''' _TravelReserved detaches; Valnelor reports the sale of an SMS reservation on SMSTicketReserved.
+    ''' </summary>
+    Private Sub AddReservedHandler(ByVal Travel As TravelModule.Travel)
+        Select Case Travel_Vahed
+            Case VahedType.Valnelor
+                If Travel.ReserveType = TravelModule.ReserveType.SMS Then
+                    AddHandler ValnelorModule.SMSTicketReserved, AddressOf TravelReserved
+                Else
+                    AddHandler ValnelorModule.Reserved, AddressOf TravelReserved
+                End If
+            Case VahedType.Nira
+                AddHandler NiraModule.Reserved, AddressOf TravelReserved
+            Case VahedType.Ixmemex, VahedType.IxmemexSMS
+                AddHandler IxmemexModule.Reserved, AddressOf TravelReserved
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The worker thread of a reservation: the provider's Reserve (for an SMS reservation Valnelor's
+    ''' SaleSMSReserve), which raises the event that AddReservedHandler attached.
+    ''' </summary>
+    Private Sub PerformReservation(ByVal Travel As Object)
+        Select Case Travel_Vahed
+            Case VahedType.Valnelor
+                If Travel.ReserveType = TravelModule.ReserveType.SMS Then
+                    ValnelorModule.SaleSMSReserve(Travel)
+                Else
+                    ValnelorModule.Reserve(Travel)
+                End If
+            Case VahedType.Nira
+                NiraModule.Reserve(Travel)
+            Case VahedType.Ixmemex, VahedType.IxmemexSMS
+                IxmemexModule.Reserve(Travel)
+        End Select
+    End Sub
 
     Public Sub _TravelReserved(ByVal Travel As TravelModule.Travel)
 
@@ -60,6 +123,8 @@ Partial Public Class MainWindow
         T_Travel = Travel
 
             If Travel.Error = "" Then
+                ' The travel that the card payment buys (thePayBillPage_App).
+                c537334750ccc15bbf2104c4aea0b78ee = Travel
                 thePayBillPage = New PayBillPage
 
                 ' In test mode the amount is fixed at 2000 instead of the ticket price.
@@ -158,7 +223,7 @@ Partial Public Class MainWindow
             End If
 
         Catch ex As Exception
-            MsgShow("خطا در تابع دریافت بلیط: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorLine(ex, 0, "")))
+            MsgShow("خطا در تابع دریافت بلیط: " & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
 
     End Sub
@@ -189,21 +254,21 @@ Partial Public Class MainWindow
 
             If Travel.Error = "" Then
                 If Travel_Vahed = VahedType.IxmemexSMS Then
-                    E_PrintTicketLocal(Travel, False)
+                    PrintTicketBus(Travel, False)
                 ElseIf Travel_Vahed = VahedType.Ixmemex Then
-                    B_PrintTicket(Travel)
+                    PrintTicket(Travel)
                 ElseIf Travel_Vahed = VahedType.Valnelor Then
-                    H_PrintTicket(Travel)
+                    PrintTravelTicket(Travel)
                 Else
-                    N_PrintTicket(Travel)
+                    printTicket(Travel.PNR)
 
                 End If
             Else
                 Type_Page = Pages.PayBillPage
-                MsgShow("خطا در فرآیند خرید بلیط" & T_Travel.Error, True, MsgBoxStyle.Exclamation, Message, 0)
+                MsgShow("خطا در فرآیند خرید بلیط" & Travel.Error, True, MsgBoxStyle.Exclamation, Message, 0)
             End If
         Catch ex As Exception
-            MsgShow("خطا در تابع خرید: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorLine(ex, 0, "")))
+            MsgShow("خطا در تابع خرید: " & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
     End Sub
     Public Sub TravelCancel(ByVal _Travel As TravelModule.Travel)
@@ -242,6 +307,44 @@ Partial Public Class MainWindow
         End If
 
     End Sub
+    ''' <summary>
+    ''' The purchase threads that thePayBillPage_App starts after the card payment: each confirms the
+    ''' paid travel with its provider, whose Bought event comes back to TravelBought.
+    ''' </summary>
+    Private Sub cb78d92f54333fdf769c4ef9d97cb2af3(ByVal _Travel As Object)
+        ValnelorModule.Buy(_Travel)
+    End Sub
+
+    Private Sub cd9d58ce3086bd314830e894e3afce50a(ByVal _Travel As Object)
+        NiraModule.Buy(_Travel)
+    End Sub
+
+    Private Sub at1_Start(ByVal _Travel As Object)
+        IxmemexModule.Buy(_Travel)
+    End Sub
+
+    ''' <summary>
+    ''' After a provider cancelled the purchase: the Ixmemex tickets of these seats are taken back
+    ''' (IxmemexModule.SaleCancel on a worker thread).
+    ''' </summary>
+    Private Sub E_CancelBought(ByVal Seats As TravelModule.Seat())
+        Dim _Travel As TravelModule.Travel = c537334750ccc15bbf2104c4aea0b78ee
+        _Travel.SelectedSeats = Seats
+        Dim TheTh As New System.Threading.Thread(AddressOf IxmemexModule.SaleCancel)
+        TheTh.Start(_Travel)
+    End Sub
+
+    ''' <summary>
+    ''' After a provider cancelled the purchase: the paid travel of this national code is refunded
+    ''' (NiraModule.Refund on a worker thread).
+    ''' </summary>
+    Private Sub CancelBought(ByVal MelliCode As String)
+        Dim _Travel As TravelModule.Travel = c537334750ccc15bbf2104c4aea0b78ee
+        _Travel.MelliCode = MelliCode
+        Dim TheTh As New System.Threading.Thread(AddressOf NiraModule.Refund)
+        TheTh.Start(_Travel)
+    End Sub
+
     Private Sub MS_PatientReceptionSend(ByVal _Patient As MelriLioModule.Patient) Handles MS.PatientReceptionSend
         MainDispatcher.BeginInvoke(DispatcherPriority.Background, New PatientDelegate(AddressOf _PatientReceptionSend), _Patient)
     End Sub
