@@ -41,7 +41,7 @@ Partial Public Class MainWindow
                 Catch ex As Exception
                     ' Failures in seat selection are shown with MsgShow here. Only failures
                     ' outside this block reach the plain MsgBox below.
-                    MsgShow("اشکال در انتخاب صندلی" & vbNewLine & ex.Message, True, 48, "", CInt(c2b2aac0e1b4610d2dafaef2083c496c0(ex, 0, "")))
+                    MsgShow("اشکال در انتخاب صندلی" & vbNewLine & ex.Message, True, 48, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
                 End Try
             End If
         Catch ex As Exception
@@ -212,7 +212,7 @@ Partial Public Class MainWindow
             MyGrid.Children.Remove(ca66a584564cc94ed8fd8dc2ffee7d005)
             cc5dda82c549304338228be8671b916ef()
         Catch ex As Exception
-            MsgShow("" & ex.Message, True, 48, "", CInt(c2b2aac0e1b4610d2dafaef2083c496c0(ex, 0, "")))
+            MsgShow("" & ex.Message, True, 48, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 
@@ -259,7 +259,7 @@ Partial Public Class MainWindow
             sender.Dispose()
 
         Catch ex As Exception
-            MsgShow("اشکال در چاپ" & vbNewLine & ex.Message, True, 48, "", CInt(c2b2aac0e1b4610d2dafaef2083c496c0(ex, 0, "")))
+            MsgShow("اشکال در چاپ" & vbNewLine & ex.Message, True, 48, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
 
     End Sub

@@ -161,7 +161,7 @@ Partial Public Class MainWindow
         Catch ex As Exception
             ' Any exception in the method, such as a missing template or image file, ends up here
             ' before the receipt page is shown.
-            MsgShow("خطا در چاپ: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorLineNumber(ex, 0, "")))
+            MsgShow("خطا در چاپ: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 
@@ -247,7 +247,7 @@ Partial Public Class MainWindow
 
             ca66a584564cc94ed8fd8dc2ffee7d005.ShowPage(theRecipePage)
         Catch ex As Exception
-            MsgShow("خطا در چاپ: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorLineNumber(ex, 0, "")))
+            MsgShow("خطا در چاپ: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 

@@ -227,7 +227,7 @@ Partial Public Class MainWindow
                     b = b.Replace("[#InsuranceRate#]", If(Pat.InsuranceRates IsNot Nothing AndAlso Pat.InsuranceRates.Count > i,
                                                           Pat.InsuranceRates(i).ToString("#,0"), ""))
                 Catch ex As Exception
-                    MsgShow("خطا در قسمت " & ipart & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", GetLineNumber(ex))
+                    MsgShow("خطا در قسمت " & ipart & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
                 End Try
                 Dim AS1 As String
                 ' M6.png must sit beside the executable. If it is missing, the outer Catch aborts
@@ -288,7 +288,7 @@ Partial Public Class MainWindow
                 Transitioner.ShowPage(theRecipePage)
             End If
         Catch ex As Exception
-            MsgShow("خطا در قسمت " & ipart & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", GetLineNumber(ex))
+            MsgShow("خطا در قسمت " & ipart & vbCrLf & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
 
 

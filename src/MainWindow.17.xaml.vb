@@ -350,7 +350,7 @@ Partial Public Class MainWindow
 
             ' The message has the form "LOG : line - C : counter Error : text", and the method
             ' ends here without showing the tracking page.
-            MsgShow("LOG : " + line.ToString + " - C : " + LOGICAL_PRESET_LOG.ToString + " Error : " + ex.Message, True, MsgBoxStyle.Exclamation, "", ex.CustomLogger())
+            MsgShow("LOG : " + line.ToString + " - C : " + LOGICAL_PRESET_LOG.ToString + " Error : " + ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
             Exit Sub
         End Try
 

@@ -85,7 +85,7 @@ Partial Public Class MainWindow
             InfoGrid.Visibility = System.Windows.Visibility.Hidden
             transitioner.ShowPage(theRecipePage)
         Catch ex As Exception
-            MsgShow(" error in printing is " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GeneralModule.GetErrorLine(ex, 0, "")))
+            MsgShow(" error in printing is " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 #End Region

@@ -17,7 +17,7 @@ Partial Public Class MainWindow
     Private State As AppState
     Private thePageTransitions As PageTransition
 
-    Private Sub PrintRecipePc(P As Patient)
+    Private Sub PrintRecipePc(P As MelriLioModule.Patient)
         Try
             Dim str As String
             ' Encoding.Default is the system ANSI code page, so the template file must be saved in
@@ -130,11 +130,11 @@ Partial Public Class MainWindow
         Catch ex As Exception
             ' Any failure stops the remaining copies and skips the tracking page. The error is
             ' logged, and its id goes to the message.
-            MsgShow("خطا در چاپ " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(Tools.LogError(ex, 0, "")))
+            MsgShow("خطا در چاپ " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 
-    Private Sub PrintRecipePcFromPc(P As Patient)
+    Private Sub PrintRecipePcFromPc(P As MelriLioModule.Patient)
         Try
             Dim str As String
             str = File.ReadAllText(
@@ -198,7 +198,7 @@ Partial Public Class MainWindow
             InfoGrid.Visibility = Windows.Visibility.Hidden
             Transitioner.ShowPage(theRecipePage)
         Catch ex As Exception
-            MsgShow("خطا در چاپ " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(Tools.LogError(ex, 0, "")))
+            MsgShow("خطا در چاپ " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 End Class

@@ -126,7 +126,7 @@ Partial Public Class MainWindow
             charindex = 40
 
         Catch ex As Exception
-            MsgShow("خطا در ساخت صفحه سند پزشک معالج  " & charindex & ": " & ex.Message, False, MsgBoxStyle.Exclamation, "", MsgToFile(ex, 0, ""))
+            MsgShow("خطا در ساخت صفحه سند پزشک معالج  " & charindex & ": " & ex.Message, False, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
 
         ' This runs even when building or printing failed, so the patient always reaches the

@@ -277,7 +277,7 @@ Partial Public Class MainWindow
                 ' Errors are reported per receipt, with the index j and the step marker i. The
                 ' loop then moves on to the next code, and the recipe page is shown even if every
                 ' receipt failed.
-                MsgShow("Lus1 : " & j & TBCS_ReadTextFa(TBConst.MessageErrorAccure) & i & " " & ex.Message, False, MsgBoxStyle.Exclamation, "", ex.TBExceptionAddNew(0, ""))
+                MsgShow("Lus1 : " & j & TBCS_ReadTextFa(TBConst.MessageErrorAccure) & i & " " & ex.Message, False, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
             End Try
         Next
         theActivePage = PageKinds.Recipe

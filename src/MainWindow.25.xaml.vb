@@ -86,7 +86,7 @@ Partial Public Class MainWindow
 
             End If
         Catch ex As Exception
-            MsgShow("در برنامه خطایی رخ داده است : " + ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorLine(ex, 0, "")))
+            MsgShow("در برنامه خطایی رخ داده است : " + ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 
@@ -169,33 +169,33 @@ Partial Public Class MainWindow
                 ' Tile i of page Countercz maps to patient Countercz*60 + i.
                 Dim index As Integer = Countercz * PageNum * 3 + i
 
-                Dim bitPatient As BitmapImage = GetBitmapImage("/Images/nouser.png", True) ' declare BitmapImage variable and set it to nouser.png image
+                Dim bitPatient As BitmapImage = LoadBitmap("/Images/nouser.png", True) ' declare BitmapImage variable and set it to nouser.png image
                 ' Tiles are drawn at two-thirds of nouser.png's pixel size, with a 5 px gap
                 ' between them.
                 Dim ss As Decimal = 1.5D
                 ' Column i\20 runs right to left around the screen centre. With 60 tiles the
                 ' offset is (3/2 - 0.5) = 1, so columns 0, 1 and 2 sit +1, 0 and -1 tile widths
                 ' from centre. The row is i Mod 20, starting at a tenth of the screen height.
-                Dim imgPatient As Image = GetImage(((ScreenWidth / 2) + (0 - i \ PageNum + (ImagEnd \ PageNum) / 2 - 0.5) * Convert.ToDouble(bitPatient.PixelWidth / ss + 5)), ((ScreenHeight / 10) + (i Mod PageNum) * (bitPatient.PixelHeight / ss + 5)), Convert.ToInt32(bitPatient.PixelWidth / ss), Convert.ToInt32(bitPatient.PixelHeight / ss), "photo" & index, "/Images/nouser.png", False)
+                Dim imgPatient As Image = NewImage(((ScreenWidth / 2) + (0 - i \ PageNum + (ImagEnd \ PageNum) / 2 - 0.5) * Convert.ToDouble(bitPatient.PixelWidth / ss + 5)), ((ScreenHeight / 10) + (i Mod PageNum) * (bitPatient.PixelHeight / ss + 5)), Convert.ToInt32(bitPatient.PixelWidth / ss), Convert.ToInt32(bitPatient.PixelHeight / ss), "photo" & index, "/Images/nouser.png", False)
                 ' The tile keeps its Patient in Tag so the tap handlers can read it.
                 imgPatient.Tag = thePatientsDataResp(index)
                 MainCanvas.Children.Add(imgPatient) ' add imgPatient to the canvas
                 Panel.SetZIndex(imgPatient, 10)
-                ' Only one input handler is attached, chosen by HasTouchScreen.
-                If HasTouchScreen Then
+                ' Only one input handler is attached, chosen by isTouch.
+                If isTouch Then
                     AddHandler imgPatient.TouchDown, AddressOf ImageDown
                 Else
                     AddHandler imgPatient.MouseDown, AddressOf ImageMouseDown
                 End If
 
-                Dim t = GetTextbox(imgPatient.Margin.Left, imgPatient.Margin.Top, imgPatient.Width, 250 * ScreenRate.orRate, thePatientsDataResp(index).FirstName + " " + thePatientsDataResp(index).LastName, "titel" & index, "Family", 36 * ScreenRate.WidthRate, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, TextBoxKind.Label, False) ' settings of the textbox which will contain the person's full name
-                Dim txtSize As Integer = MeasureString(t.Text, t.FontFamily, t.FontStyle, t.FontWeight, t.FontStretch, CInt(t.FontSize)).Width ' measure string for name textbox
+                Dim t = NewTextBox(imgPatient.Margin.Left, imgPatient.Margin.Top, imgPatient.Width, 250 * ScreenRatio.ResolutionY, thePatientsDataResp(index).FirstName + " " + thePatientsDataResp(index).LastName, "titel" & index, "Family", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, TextBoxStyle.Label, False) ' settings of the textbox which will contain the person's full name
+                Dim txtSize As Integer = MeasureText(t.Text, t.FontFamily, t.FontStyle, t.FontWeight, t.FontStretch, CInt(t.FontSize)).Width ' measure string for name textbox
 
                 ' The font shrinks one point at a time until the name fits the tile width. Each
                 ' step also moves the label down 1 px.
                 While txtSize > imgPatient.Width
                     t.FontSize -= 1 ' decrement Font Size
-                    txtSize = MeasureString(t.Text, t.FontFamily, t.FontStyle, t.FontWeight, t.FontStretch, CInt(t.FontSize)).Width ' measure again
+                    txtSize = MeasureText(t.Text, t.FontFamily, t.FontStyle, t.FontWeight, t.FontStretch, CInt(t.FontSize)).Width ' measure again
                     t.Margin = New Thickness(t.Margin.Left, t.Margin.Top + 1, t.Margin.Right, t.Margin.Bottom)
                 End While
 

@@ -225,17 +225,17 @@ Partial Public Class MainWindow
                     ' Columns hold m = 10 tiles and fill leftward from the centre. With n = 15, n
                     ' \ m = 1, so i = 0 gives offset 0 (x = PageWidth / 2) and i = 10 gives offset
                     ' -1 (one tile width plus 5 to the left). Rows step by bitmap height + 15.
-                    Dim ImaN = CreateImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
+                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
                     ImaN.Tag = ParaclinicList(i).ID
 
                     Dim C = MainCanvas.Children.Add(ImaN)
                     Panel.SetZIndex(ImaN, 10)
-                    If (UseTouchControl) Then
+                    If (isTouch) Then
                         AddHandler ImaN.TouchDown, AddressOf Circle_Down
                     Else
                         AddHandler ImaN.MouseDown, AddressOf Circle_Down
                     End If
-                    Me.MainCanvas.Children.Add(CreateTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenScale.HeightRatio), ImaN.Width, BNL + (250 * ScreenScale.HeightRatio), ParaclinicList(i).Topic, "WayTextIma" & i, "Black", 36 * ScreenScale.FontRatio, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, False))
+                    Me.MainCanvas.Children.Add(NewTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenRatio.ResolutionY), ImaN.Width, BNL + (250 * ScreenRatio.ResolutionY), ParaclinicList(i).Topic, "WayTextIma" & i, "Black", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, False))
 
                     Panel.SetZIndex(ImaN, 10)
                     ' With a single entry the list is skipped. The tile is fed back into this
@@ -290,17 +290,17 @@ Partial Public Class MainWindow
                         End If
                         Dim BN = LoadBitmap(ButtonImage, True)
                         Dim CalculatedSize As Decimal = 1.5D
-                        Dim ImaN = CreateImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
+                        Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
                         ImaN.Tag = ParaclinicList(i).ID
 
                         MainCanvas.Children.Add(ImaN)
                         Panel.SetZIndex(ImaN, 10)
-                        If (UseTouchControl) Then
+                        If (isTouch) Then
                             AddHandler ImaN.TouchDown, AddressOf Circle_Down
                         Else
                             AddHandler ImaN.MouseDown, AddressOf Circle_Down
                         End If
-                        Me.MainCanvas.Children.Add(CreateTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenScale.HeightRatio), ImaN.Width, BNL + (250 * ScreenScale.HeightRatio), ParaclinicList(i).Topic, "WayTextIma" & i, "Black", 36 * ScreenScale.FontRatio, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, True))
+                        Me.MainCanvas.Children.Add(NewTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenRatio.ResolutionY), ImaN.Width, BNL + (250 * ScreenRatio.ResolutionY), ParaclinicList(i).Topic, "WayTextIma" & i, "Black", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, True))
                         Panel.SetZIndex(ImaN, 10)
                         If (ParaclinicList.Length = 1) Then
                             Circle_Down(ImaN, Nothing)
@@ -326,17 +326,17 @@ Partial Public Class MainWindow
                         End If
                         Dim BN = LoadBitmap(ButtonImage, True)
                         Dim CalculatedSize As Decimal = 1.5D
-                        Dim ImaN = CreateImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight / CalculatedSize), "WayIma" & i, ButtonImage, False)
+                        Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight / CalculatedSize), "WayIma" & i, ButtonImage, False)
                         ImaN.Tag = ParaclinicList(i).ID
 
                         Dim C = MainCanvas.Children.Add(ImaN)
                         Panel.SetZIndex(ImaN, 10)
-                        If (UseTouchControl) Then
+                        If (isTouch) Then
                             AddHandler ImaN.TouchDown, AddressOf Circle_Down
                         Else
                             AddHandler ImaN.MouseDown, AddressOf Circle_Down
                         End If
-                        Me.MainCanvas.Children.Add(CreateTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenScale.HeightRatio), ImaN.Width, BNL + (250 * ScreenScale.HeightRatio), ParaclinicList(i).Topic, "WayTextIma" & i, "Black", 36 * ScreenScale.FontRatio, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, True))
+                        Me.MainCanvas.Children.Add(NewTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenRatio.ResolutionY), ImaN.Width, BNL + (250 * ScreenRatio.ResolutionY), ParaclinicList(i).Topic, "WayTextIma" & i, "Black", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, True))
                         Panel.SetZIndex(ImaN, 10)
                         If (ParaclinicList.Length = 1) Then
                             Circle_Down(ImaN, Nothing)
@@ -389,25 +389,25 @@ Partial Public Class MainWindow
                             ' This formula is mirrored from the other lists, so columns fill
                             ' rightward. With n = 15, i = 0 gives offset -1 (one tile left of
                             ' centre) and i = 10 gives offset 0.
-                            Dim ImaN = CreateImage((PageWidth / 2) + (((i \ m) - (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
+                            Dim ImaN = NewImage((PageWidth / 2) + (((i \ m) - (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
                             ImaN.Tag = TerminalsList(i).Token
 
                             Dim C = MainCanvas.Children.Add(ImaN)
                             Panel.SetZIndex(ImaN, 10)
-                            If (UseTouchControl) Then
+                            If (isTouch) Then
                                 AddHandler ImaN.TouchDown, AddressOf Circle_Down
                             Else
                                 AddHandler ImaN.MouseDown, AddressOf Circle_Down
                             End If
                             ' The text is shifted right by the tile height and narrowed by height
                             ' + 10, leaving a square on the left for the group icon.
-                            Me.MainCanvas.Children.Add(CreateTextBox(ImaN.Margin.Left + ImaN.Height, ImaN.Margin.Top, ImaN.Width - ImaN.Height - 10, (250 * ScreenScale.HeightRatio), TerminalsList(i).Name, "WayTextIma" & i, "Black", 20 * ScreenScale.FontRatio, TextAlignment.Left, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, False))
+                            Me.MainCanvas.Children.Add(NewTextBox(ImaN.Margin.Left + ImaN.Height, ImaN.Margin.Top, ImaN.Width - ImaN.Height - 10, (250 * ScreenRatio.ResolutionY), TerminalsList(i).Name, "WayTextIma" & i, "Black", 20 * ScreenRatio.ResolutionX, TextAlignment.Left, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, False))
                             ' The group icon is optional. When LoadBitmap returns Nothing no icon
                             ' is drawn. The icon reuses the "WayIma" name, so the next tap's
                             ' clean-up removes it with the tile.
                             BN = LoadBitmap(GroupImagePrefix & TerminalsList(i).GroupID, True)
                             If (BN IsNot Nothing) Then
-                                ImaN = CreateImage(ImaN.Margin.Left + 5, ImaN.Margin.Top + 5, ImaN.Height - 10, ImaN.Height - 10, "WayIma" & i, GroupImagePrefix & TerminalsList(i).GroupID, False)
+                                ImaN = NewImage(ImaN.Margin.Left + 5, ImaN.Margin.Top + 5, ImaN.Height - 10, ImaN.Height - 10, "WayIma" & i, GroupImagePrefix & TerminalsList(i).GroupID, False)
                                 Dim G = MainCanvas.Children.Add(ImaN)
                             End If
                             Panel.SetZIndex(ImaN, 10)
@@ -425,17 +425,17 @@ Partial Public Class MainWindow
                 For i As Integer = 0 To n - 1
                     Dim BN = LoadBitmap(ButtonImage, True)
                     Dim CalculatedSize As Decimal = 1.5D
-                    Dim ImaN = CreateImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "ParaclinicIma" & i, ButtonImage, False)
+                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "ParaclinicIma" & i, ButtonImage, False)
                     ImaN.Tag = WayList(i).ID
 
                     Dim C = MainCanvas.Children.Add(ImaN)
                     Panel.SetZIndex(ImaN, 10)
-                    If (UseTouchControl) Then
+                    If (isTouch) Then
                         AddHandler ImaN.TouchDown, AddressOf Circle_Down
                     Else
                         AddHandler ImaN.MouseDown, AddressOf Circle_Down
                     End If
-                    Me.MainCanvas.Children.Add(CreateTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenScale.HeightRatio), ImaN.Width, (250 * ScreenScale.HeightRatio), WayList(i).Topic, "ParaclinicTextIma" & i, "Black", 36 * ScreenScale.FontRatio, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, False))
+                    Me.MainCanvas.Children.Add(NewTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenRatio.ResolutionY), ImaN.Width, (250 * ScreenRatio.ResolutionY), WayList(i).Topic, "ParaclinicTextIma" & i, "Black", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.Wrap, FontSetting.MainFont, False))
 
                     Panel.SetZIndex(ImaN, 10)
                     If (WayList.Length = 1) Then
@@ -468,18 +468,18 @@ Partial Public Class MainWindow
                         BN = LoadBitmap(ButtonImage, True)
                     End If
                     Dim CalculatedSize As Decimal = 1.5D
-                    Dim ImaN = CreateImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight), "ParaclinicIma" & i, BBV, False)
+                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight), "ParaclinicIma" & i, BBV, False)
                     ImaN.Tag = ParaclinicList(i).ID
 
                     Dim C = MainCanvas.Children.Add(ImaN)
                     Panel.SetZIndex(ImaN, 10)
-                    If (UseTouchControl) Then
+                    If (isTouch) Then
                         AddHandler ImaN.TouchDown, AddressOf Circle_Down
                     Else
                         AddHandler ImaN.MouseDown, AddressOf Circle_Down
                     End If
-                    Dim TB = CreateTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenScale.HeightRatio), ImaN.Width, (250 * ScreenScale.HeightRatio), ParaclinicList(i).Topic, "ParaclinicTextIma" & i, "Black", 36 * ScreenScale.FontRatio, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
-                    Dim CalcSize = MeasureString(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
+                    Dim TB = NewTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenRatio.ResolutionY), ImaN.Width, (250 * ScreenRatio.ResolutionY), ParaclinicList(i).Topic, "ParaclinicTextIma" & i, "Black", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
+                    Dim CalcSize = MeasureText(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
                     Dim CalcInt As Integer = CalcSize.Width
                     ' The font shrinks one point at a time until the measured text fits the tile
                     ' width. The text moves down 1 for each step to stay roughly centred, so six
@@ -487,7 +487,7 @@ Partial Public Class MainWindow
                     ' before the comparison.
                     While CalcInt > ImaN.Width
                         TB.FontSize -= 1
-                        CalcSize = MeasureString(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
+                        CalcSize = MeasureText(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
                         CalcInt = CalcSize.Width
                         TB.Margin = New Thickness(TB.Margin.Left, TB.Margin.Top + 1, TB.Margin.Right, TB.Margin.Bottom)
                     End While
@@ -747,24 +747,24 @@ Partial Public Class MainWindow
                     Dim HeightSize As Decimal = 1.5D
                     ' Doctor tiles are 1.5 times the bitmap height and step by that height + 25,
                     ' so a column of 12 is taller than the other lists.
-                    Dim ImaN = CreateImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight * HeightSize + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight * HeightSize), "DoctorIma" & i, BBV, False)
+                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight * HeightSize + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight * HeightSize), "DoctorIma" & i, BBV, False)
                     ImaN.Tag = DoctorList(i).Code
 
                     Dim C = MainCanvas.Children.Add(ImaN)
                     Panel.SetZIndex(ImaN, 10)
-                    If (UseTouchControl) Then
+                    If (isTouch) Then
                         AddHandler ImaN.TouchDown, AddressOf Circle_Down
                     Else
                         AddHandler ImaN.MouseDown, AddressOf Circle_Down
                     End If
-                    Dim TB = CreateTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenScale.HeightRatio), ImaN.Width, (250 * ScreenScale.HeightRatio), DoctorList(i).FirstName & " " & DoctorList(i).LastName, "DoctorTextIma" & i, "Black", 36 * ScreenScale.FontRatio, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
-                    Dim CalcSize = MeasureString(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
+                    Dim TB = NewTextBox(ImaN.Margin.Left, ImaN.Margin.Top + (10 * ScreenRatio.ResolutionY), ImaN.Width, (250 * ScreenRatio.ResolutionY), DoctorList(i).FirstName & " " & DoctorList(i).LastName, "DoctorTextIma" & i, "Black", 36 * ScreenRatio.ResolutionX, TextAlignment.Center, Brushes.Black, False, FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
+                    Dim CalcSize = MeasureText(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
                     Dim CalcInt As Integer = CalcSize.Width
                     ' Same shrink-to-fit loop as the speciality list: one point smaller and one
                     ' lower per step until the name fits the tile width.
                     While CalcInt > ImaN.Width
                         TB.FontSize -= 1
-                        CalcSize = MeasureString(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
+                        CalcSize = MeasureText(TB.Text, TB.FontFamily, TB.FontStyle, TB.FontWeight, TB.FontStretch, TB.FontSize)
                         CalcInt = CalcSize.Width
                         TB.Margin = New Thickness(TB.Margin.Left, TB.Margin.Top + 1, TB.Margin.Right, TB.Margin.Bottom)
                     End While

@@ -60,12 +60,12 @@ Partial Public Class MainWindow
             Else
                 ' Plays the hand hint centred across the screen, just below the input box. For
                 ' example, ScreenWidth 1080 with a 100-wide image gives X = 540 - 50 = 490.
-                HintPlay(HintIma_Hand, CInt(E.ScreenWidth / 2 - (HintIma_Hand.Width) / 2), CInt(theReadBarcodePageInput.TxtInput.Margin.Top + theReadBarcodePageInput.MainGrid.Margin.Top + theReadBarcodePageInput.TxtInput.Height), 3, 0, -25, 0.25, System.Windows.Controls.Canvas.TopProperty, True, Nothing, 1)
+                HintPlay(HintIma_Hand, CInt(ScreenWidth / 2 - (HintIma_Hand.Width) / 2), CInt(theReadBarcodePageInput.TxtInput.Margin.Top + theReadBarcodePageInput.MainGrid.Margin.Top + theReadBarcodePageInput.TxtInput.Height), 3, 0, -25, 0.25, System.Windows.Controls.Canvas.TopProperty, True, Nothing, 1)
             End If
         Catch ex As Exception
             ' The message carries the full exception text plus the line number taken from the
             ' exception.
-            MsgShow(MSG1215() & ex.ToString, True, MsgBoxStyle.Exclamation, "", CInt(E.GetErrorLine(ex, 0, ""))) : Exit Sub
+            MsgShow(MSG1215() & ex.ToString, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, ""))) : Exit Sub
         End Try
     End Sub
 
@@ -154,7 +154,7 @@ Partial Public Class MainWindow
                 _thread.Start(inputCode)
             End If
         Catch ex As Exception
-            MsgShow(MSG1215() & ex.ToString, True, MsgBoxStyle.Exclamation, "", CInt(E.GetErrorLine(ex, 0, ""))) : Exit Sub
+            MsgShow(MSG1215() & ex.ToString, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, ""))) : Exit Sub
         End Try
     End Sub
 

@@ -50,6 +50,12 @@ Partial Public Class MainWindow
     Private Shared ReadOnly BMO_USESHETAB_PCPOS As Integer = SettingReader.Read("MainWindow.BMO_USESHETAB_PCPOS", 0)
     Private Shared ReadOnly BMO_TIMEDELAY As Decimal = SettingReader.Read("MainWindow.BMO_TIMEDELAY", 0D)
     Private Shared ReadOnly TestMode As Boolean = E.Config.TestMode
+    ''' <summary>The list tiles' pictures (a closed one for lists with no schedules; the company group's icon is the prefix and its id).</summary>
+    Private Shared ReadOnly ButtonImage As String = SettingReader.Read("MainWindow.ButtonImage", "Images\Button.png")
+    Private Shared ReadOnly ClosedButtonImage As String = SettingReader.Read("MainWindow.ClosedButtonImage", "Images\ClosedButton.png")
+    Private Shared ReadOnly GroupImagePrefix As String = SettingReader.Read("MainWindow.GroupImagePrefix", "Images\Group")
+    ''' <summary>Which ways of the list are offered (comma-separated True/False).</summary>
+    Private Shared ReadOnly EnabledWays As Boolean() = SettingReader.Read("MainWindow.EnabledWays", "True").Split(","c).Select(Function(x) CBool(x)).ToArray()
 
     Private CardPlusErrorPayZero As Boolean
     Private LastPatient As MelriLioModule.Patient

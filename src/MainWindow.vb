@@ -301,7 +301,7 @@ Partial Public Class MainWindow
         Catch ex As Exception
             ' Any failure above lands here with the line reported by GetExceptionLine. If it
             ' happens before ShowPage, the bill page is not shown.
-            MsgShow(sellanexLang.General_InvoiceNumber & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetExceptionLine(ex, 0, "")))
+            MsgShow(sellanexLang.General_InvoiceNumber & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
 
     End Sub
