@@ -23,6 +23,34 @@ Partial Public Class MainWindow
     Private theTransitionPresenter As WpfPageTransitions.PageTransition
     Private theTravelCondition As TravelModule.TravelCondition
 
+    ''' <summary>
+    ''' The origins that the terminal page's provider (Setting.Business) last read; each module keeps them
+    ''' under its own name.
+    ''' </summary>
+    Private ReadOnly Property terminals As TravelModule.Terminal()
+        Get
+            Select Case Setting.Business
+                Case eBusiness.Nira : Return MySetting.OriginList
+                Case eBusiness.MagicalTech, eBusiness.Fadak : Return Config.appconfig.TERMINALS
+                Case Else : Return ValnelorGlobals.Terminals
+            End Select
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The destinations of the chosen origin, as the terminal page's provider last read them.
+    ''' </summary>
+    Private ReadOnly Property destinationTerminals As TravelModule.Terminal()
+        Get
+            Select Case Setting.Business
+                Case eBusiness.Nira : Return MySetting.DestinationList
+                Case eBusiness.MagicalTech, eBusiness.Fadak : Return Config.appconfig.DESTINATIONTERMINALS
+                Case eBusiness.Brirezo724 : Return ValnelorGlobals.Terminals
+                Case Else : Return ValnelorGlobals.DestinTerminals
+            End Select
+        End Get
+    End Property
+
     Private Enum PageIndexEnum
         SelectTerminalPage
         SelectDatePage
@@ -43,11 +71,11 @@ Partial Public Class MainWindow
         If Ori_Des = False Then
             If KioskConfig.TravelType = TravelEnum.Flight Then
                 If terminals Is Nothing OrElse terminals.Length = 0 Then
-                    Companys = ValnelorModule.GetCompanies()
+                    Companies = ValnelorModule.GetCompanies()
                     ' A single company entry carrying a non-empty Error is a failure report, so
                     ' its own text is shown instead of the generic message.
-                    If Companys IsNot Nothing AndAlso Companys.Length = 1 AndAlso Companys(0).Error IsNot Nothing AndAlso Companys(0).Error <> "" Then
-                        Me.MsgShow(Companys(0).Error, True, MsgBoxStyle.Exclamation, "خطا", 0)
+                    If Companies IsNot Nothing AndAlso Companies.Length = 1 AndAlso Companies(0).Error IsNot Nothing AndAlso Companies(0).Error <> "" Then
+                        Me.MsgShow(Companies(0).Error, True, MsgBoxStyle.Exclamation, "خطا", 0)
                     Else
                         Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
 

@@ -80,7 +80,7 @@ Partial Public Class MainWindow
                 webBrowserForPrinting.DocumentText = tmp
                 ' A no-op invoked at Background priority returns only after queued higher-priority
                 ' dispatcher work has run.
-                Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing))
+                Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
             Next
             ' Blocks the calling thread for one second before the receipt page is shown.
             System.Threading.Thread.Sleep(1000)
@@ -148,7 +148,7 @@ Partial Public Class MainWindow
 
             If IsMainTicket Then
                 tmp = tmp.Replace("asas", TInfo.TicketNo)
-                Dim bimg As System.Drawing.Image = RStrCore.QR.GetBarCode(TInfo.TicketNo, 300, 60, False)
+                Dim bimg As System.Drawing.Image = GenerateBarCode39(TInfo.TicketNo, 300, 60, False)
                 Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
                 tmp = tmp.Replace("BigQR", b64)
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser
@@ -173,7 +173,7 @@ Partial Public Class MainWindow
                 Next
 
                 webBrowserForPrinting.DocumentText = tmp.Replace(peoplePart, newPart)
-                Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing))
+                Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
             Else
                 ' tmp2 keeps the replacements shared by all seats, so every seat starts from the
                 ' same text.
@@ -182,7 +182,7 @@ Partial Public Class MainWindow
                     tmp = tmp2
                     tmp = tmp.Replace("asas", TInfo.SelectedSeats(pIndex).TicketID)
 
-                    Dim bimg As System.Drawing.Image = RStrCore.QR.GetBarCode(TInfo.SelectedSeats(pIndex).TicketID, 300, 60, False)
+                    Dim bimg As System.Drawing.Image = GenerateBarCode39(TInfo.SelectedSeats(pIndex).TicketID, 300, 60, False)
                     Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
                     tmp = tmp.Replace("BigQR", b64)
 
@@ -203,7 +203,7 @@ Partial Public Class MainWindow
                     ' The per-seat price gets the literal suffix appended, unlike the group
                     ' ticket, which shows TInfo.TPrice alone.
                     webBrowserForPrinting.DocumentText = tmp.Replace(peoplePart, newPart).Replace("XPrice", TInfo.SelectedSeats(pIndex).Cost.ToString("N0") & " )ریال(")
-                    Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoNothing))
+                    Dim ctl = Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
                 Next
 
             End If
@@ -220,13 +220,6 @@ Partial Public Class MainWindow
 
 
     End Sub
-    ''' <summary>
-    ''' Does nothing: invoked at Background priority, it returns once the dispatcher's queued
-    ''' higher-priority work (the browser's rendering) has run.
-    ''' </summary>
-    Private Sub DoNothing()
-    End Sub
-
     Private Sub PrintAgencyExpense()
         Try
             ' Detaches from the previous browser before the field is pointed at a new one.
@@ -243,12 +236,12 @@ Partial Public Class MainWindow
             Dim b64 As String = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
             tmp = tmp.Replace("BigQR", b64)
 
-            BImg = RStrCore.QR.GetBarCode("Selam Brirezo", 300, 60, False)
+            BImg = GenerateBarCode39("Selam Brirezo", 300, 60, False)
             b64 = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
             tmp = tmp.Replace("Pelneriaimage", b64)
 
             ' Width 60 and height 500, for the vertical barcode marker.
-            BImg = RStrCore.QR.GetBarCode("0000000000", 60, 500, True)
+            BImg = GenerateBarCode39("0000000000", 60, 500, True)
             b64 = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
             tmp = tmp.Replace("VerticalBarcode", b64)
 
