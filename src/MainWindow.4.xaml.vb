@@ -564,7 +564,7 @@ Partial Public Class MainWindow
                 If (Not Ticket = "") Then
                     ' The origin name stays empty when no terminal ID matches OrginSelectId.
                     Dim l = Terminals.ToList.FindIndex(Function(xx As TravelModule.Terminal) As Boolean
-                                                           Return Convert.ToInt32(xx.ID) = OrginSelectId
+                                                           Return Convert.ToInt32(xx.CityCode) = OrginSelectId
                                                        End Function)
                     theTravelCondition.OriginName = If(l > -1, Terminals(l).CityName_Fa, "")
                 End If

@@ -229,6 +229,22 @@ Partial Public Class MainWindow
 #End Region
 
 #Region "Printing"
+    ''' <summary>The travel ticket's issue date and time when the provider gave none: now.</summary>
+    Private ReadOnly Property IssueDate As Date
+        Get
+            Return Date.Now
+        End Get
+    End Property
+
+    Private ReadOnly Property IssueTime As Date
+        Get
+            Return Date.Now
+        End Get
+    End Property
+
+    ''' <summary>The ticket's company details; nothing fills them, so the ticket's company name stays blank.</summary>
+    Private TravelCurrentInfo As Object
+
     ''' <summary>Lets the loading browser run between copies (queued at Background priority, it does nothing itself).</summary>
     Private Sub DoEvents()
     End Sub
