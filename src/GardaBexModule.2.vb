@@ -6,9 +6,8 @@ Imports Newtonsoft.Json
 
 Namespace Brirezo
 Partial Public Class GardaBexModule
-    Private [AuthorizationToken] As String
     Public Function GetSpecialities() As MelriLioModule.Paraclinic()
-        If CustomSettings.Testing Then
+        If GlobalParameters.CurrentProfile.TotalTestMode Then
             Dim Specialities As New List(Of MelriLioModule.Paraclinic)
             Dim SpecCodes As String() = {"5421", "5222", "5214", "5207", "5203", "5201", "5221",
                                          "5215", "5274"}
@@ -21,14 +20,14 @@ Partial Public Class GardaBexModule
             If Specialities.Count = 0 Then Throw New Exception("هیچ خدمتی یافت نشد")
             Return Specialities.ToArray
         End If
-        Dim URI As String = WebserviceAddress & "/api/v2/specialties"
+        Dim URI As String = GlobalParameters.WebserviceAddress & "/api/v2/specialties"
         Dim W As WebRequest = WebRequest.Create(URI)
         Dim R As String = String.Empty
         Try
-            W.Method = "GET"
+            W.Method = "POST"
             W.ContentType = "application/json"
-            W.Headers("Authorization") = "Bearer" & [AuthorizationToken]
-            Dim data As String = [AuthorizationToken]
+            W.Headers("Authorization") = "Bearer " & AccessCode
+            Dim data As String = AccessCode
             Dim byteData As Byte() = Encoding.UTF8.GetBytes(data)
             W.ContentLength = byteData.Length
             Dim postreqstream As Stream = W.GetRequestStream()
@@ -82,7 +81,7 @@ Partial Public Class GardaBexModule
                 NewSpec.Error = "هیچ خدمتی یافت نشد"
             Else
                 Dim MyEx As New Exception(ex.Message & vbCrLf & URI & If(R Is Nothing, "", vbCrLf & R))
-                ErrorLogging(MyEx, False)
+                GlobalParameters.WriteLog(MyEx, False)
                 NewSpec.Error = ex.Message
             End If
             ' Errors never propagate; the caller gets a one-item array with Error set.

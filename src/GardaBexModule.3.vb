@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Net
 Imports System.Text
-Imports Brirezo.Models
 Imports Brirezo.MelriLioModule
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Converters
@@ -10,14 +9,13 @@ Imports System.Xml
 Namespace Brirezo
 Partial Public Class GardaBexModule
 
-    Dim AuthB As String
 
     ''' <summary>
     ''' Never throws: in test mode it returns sample doctors, otherwise parsed records, and any
     ''' failure becomes a one-element array whose Error is set.
     ''' </summary>
     Public Function GetDoctorList(ParaclinicID As Integer) As MelriLioModule.Doctor()
-        If MySetting.TestMode Then
+        If GlobalParameters.CurrentProfile.TotalTestMode Then
             Dim List As New List(Of MelriLioModule.Doctor)
             Dim DoctorListName As String() = {"کاظمی", "ذبیحی", "مداحی", "احمدی", "جمادی", "مظفری", "احمدی", "احمدلو", "شراهی"}
             Dim DoctorListname2 As String() = {"محمدرضا", "حجت", "رضا", "سمیرا", "مهدی", "ابوالفضل", "جواد", "نیکی", "وحید"}
@@ -39,7 +37,7 @@ Partial Public Class GardaBexModule
             End If
             Return List.ToArray
         Else
-            Dim Url = MySetting.UrlSoltavan & "/SelectDoctor?ParaclinicID=" & ParaclinicID
+            Dim Url = GlobalParameters.UrlSoltavan & "/SelectDoctor?ParaclinicID=" & ParaclinicID
             Dim req As WebRequest = WebRequest.Create(Url)
             Dim res As WebResponse
 
@@ -47,10 +45,10 @@ Partial Public Class GardaBexModule
             Try
                 req.Method = "POST"
                 req.ContentType = "application/x-www-form-urlencoded"
-                req.Headers("Authorization") = "Bearer " & AuthB
+                req.Headers("Authorization") = "Bearer " & AccessCode
 
                 ' The request body carries the same token that the Authorization header does.
-                Dim pr = AuthB
+                Dim pr = AccessCode
                 Dim Data() As Byte = Encoding.UTF8.GetBytes(pr)
                 req.ContentLength = Data.Length
                 Dim stream As Stream = req.GetRequestStream
@@ -135,7 +133,7 @@ Partial Public Class GardaBexModule
                     ' Only unrecognised errors are logged, together with the URL and any reply
                     ' text.
                     Dim e As New Exception(ex.Message & vbCrLf & Url & If(Content Is Nothing, "", vbCrLf & Content))
-                    SendToLogServiceBrirezo(e, False)
+                    GlobalParameters.WriteLog(e, False)
                     dd.Error = ex.Message
                 End If
                 Return {dd}

@@ -4,7 +4,6 @@ Imports System.Xml
 Imports Newtonsoft.Json
 Namespace Brirezo
 Partial Public Class GardaBexModule
-    Private token As String
 
     ''' <summary>
     ''' Fills thePatient from three web calls in a fixed order: the schedule code, then the
@@ -13,7 +12,7 @@ Partial Public Class GardaBexModule
     ''' exception leaving the method.
     ''' </summary>
     Public Function ReserveScheduling(thePatient As MelriLioModule.Patient) As MelriLioModule.Patient
-        If SSLModule.IsTesting Then
+        If GlobalParameters.CurrentProfile.TotalTestMode Then
             Dim allDoctors As New List(Of MelriLioModule.Doctor)
 
             thePatient.InsuranceNames = New List(Of String)
@@ -50,15 +49,15 @@ Partial Public Class GardaBexModule
             Return thePatient
         End If
         Dim allDoctorsJSON As String = String.Empty
-        Dim urlEndPoint As String = SSLModule.RootUrl & "/SoltavanModule/ReturnDoctorList3.aspx?docsCode=" & thePatient.DoctorCode
+        Dim urlEndPoint As String = GlobalParameters.RootUrl & "/SoltavanModule/ReturnDoctorList3.aspx?docsCode=" & thePatient.DoctorCode
         Try
             Dim getDoctorListRequest As WebRequest = WebRequest.Create(urlEndPoint)
-            getDoctorListRequest.Method = "GET"
+            getDoctorListRequest.Method = "POST"
             getDoctorListRequest.ContentType = "application/json; charset=utf-8"
-            getDoctorListRequest.Headers("ClientAuthenticationToken") = "Bearer " & token
+            getDoctorListRequest.Headers("ClientAuthenticationToken") = "Bearer " & AccessCode
             ' The token is sent as the request body as well as the header. These bytes are reused
             ' as the body of every later request.
-            Dim params = token
+            Dim params = AccessCode
             Dim byteArray As Byte() = System.Text.Encoding.UTF8.GetBytes(params)
             getDoctorListRequest.ContentLength = byteArray.Length
             Dim dataStream As Stream = getDoctorListRequest.GetRequestStream()
@@ -98,12 +97,12 @@ Partial Public Class GardaBexModule
             If thePatient.ScheduleCode = "false" Then
                 Throw New Exception("کد زمانبندی برای دکتر انتخابی موجود نیست")
             End If
-            urlEndPoint = SSLModule.RootUrl & "/SoltavanModule/PatientInsuranceList.aspx?nationalCode=" & thePatient.MelliCode
+            urlEndPoint = GlobalParameters.RootUrl & "/SoltavanModule/PatientInsuranceList.aspx?nationalCode=" & thePatient.MelliCode
             getDoctorListRequest = WebRequest.Create(urlEndPoint)
             allDoctorsJSON = String.Empty
-            getDoctorListRequest.Method = "GET"
+            getDoctorListRequest.Method = "POST"
             getDoctorListRequest.ContentType = "application/json; charset=utf-8"
-            getDoctorListRequest.Headers("ClientAuthenticationToken") = "Bearer " & token
+            getDoctorListRequest.Headers("ClientAuthenticationToken") = "Bearer " & AccessCode
             getDoctorListRequest.ContentLength = byteArray.Length
             dataStream = getDoctorListRequest.GetRequestStream()
             dataStream.Write(byteArray, 0, byteArray.Length)
@@ -149,16 +148,16 @@ Partial Public Class GardaBexModule
                 ' A 10-character national code is also sent as patientCode. Other codes are priced
                 ' by insurance and schedule only.
                 If thePatient.MelliCode.Length = 10 Then
-                    urlEndPoint = SSLModule.RootUrl & "/SoltavanModule/GetPatientCost3.aspx?insCode=" & thePatient.InsuranceCodes(index) & "&scheduleCode=" & thePatient.ScheduleCode & "&patientCode=" & thePatient.MelliCode
+                    urlEndPoint = GlobalParameters.RootUrl & "/SoltavanModule/GetPatientCost3.aspx?insCode=" & thePatient.InsuranceCodes(index) & "&scheduleCode=" & thePatient.ScheduleCode & "&patientCode=" & thePatient.MelliCode
                 Else
-                    urlEndPoint = SSLModule.RootUrl & "/SoltavanModule/GetPatientCost3.aspx?insCode=" & thePatient.InsuranceCodes(index) & "&scheduleCode=" & thePatient.ScheduleCode
+                    urlEndPoint = GlobalParameters.RootUrl & "/SoltavanModule/GetPatientCost3.aspx?insCode=" & thePatient.InsuranceCodes(index) & "&scheduleCode=" & thePatient.ScheduleCode
                 End If
 
                 getDoctorListRequest = WebRequest.Create(urlEndPoint)
                 allDoctorsJSON = String.Empty
-                getDoctorListRequest.Method = "GET"
+                getDoctorListRequest.Method = "POST"
                 getDoctorListRequest.ContentType = "application/json; charset=utf-8"
-                getDoctorListRequest.Headers("ClientAuthenticationToken") = "Bearer " & token
+                getDoctorListRequest.Headers("ClientAuthenticationToken") = "Bearer " & AccessCode
                 getDoctorListRequest.ContentLength = byteArray.Length
                 dataStream = getDoctorListRequest.GetRequestStream()
                 dataStream.Write(byteArray, 0, byteArray.Length)
@@ -232,7 +231,7 @@ Partial Public Class GardaBexModule
                 ' last response text read.
                 Dim theEx = New Exception(ex.Message & vbNewLine & urlEndPoint &
                                    If(allDoctorsJSON Is Nothing, "", vbNewLine & allDoctorsJSON))
-                SSLModule.InsertExceptionLog(theEx, False)
+                GlobalParameters.WriteLog(theEx, False)
 
                 thePatient.Error = ex.Message
             End If

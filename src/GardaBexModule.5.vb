@@ -2,17 +2,15 @@ Imports System.Net
 Imports System.Xml
 Imports Newtonsoft.Json
 Imports System.IO
-Imports Brirezo.A
 Namespace Brirezo
 Partial Public Class GardaBexModule
-    Dim GardaBexIP As String
     ''' <summary>
     ''' Always returns a Patient; failures inside the Try come back in its Error field instead of
     ''' being thrown. A Nothing ReceptionCode, or a URL that HttpWebRequest.Create rejects, still
     ''' throws to the caller, because those steps run before the Try.
     ''' </summary>
     Public Function GetPatientData(ByVal ReceptionCode As String) As Object
-        If GlobalVariables.Settings.TestMode = True Then
+        If GlobalParameters.CurrentProfile.TotalTestMode = True Then
             ' A code containing this marker still yields a result but raises no
             ' PatientDataRecieved event. Test mode makes no network call.
             Dim SendPatientDataEvent As Boolean = If(ReceptionCode.Contains(StringStore.GetString(9119)), False, True)
@@ -69,9 +67,9 @@ Partial Public Class GardaBexModule
         ' A 10-character code uses one endpoint. Any other code uses the second endpoint and sends
         ' only the text before its first comma.
         If ReceptionCode.Length = 10 Then
-            GetPatientDataUrl = GlobalVariables.ServerUrl + StringStore.GetString(27108) + ReceptionCode
+            GetPatientDataUrl = GlobalParameters.ServerUrl + StringStore.GetString(27108) + ReceptionCode
         Else
-            GetPatientDataUrl = GlobalVariables.ServerUrl + StringStore.GetString(27169) + ReceptionCode.Split(",")(0)
+            GetPatientDataUrl = GlobalParameters.ServerUrl + StringStore.GetString(27169) + ReceptionCode.Split(",")(0)
         End If
 
         Dim objhttprequest As WebRequest = System.Net.HttpWebRequest.Create(GetPatientDataUrl)
@@ -81,12 +79,12 @@ Partial Public Class GardaBexModule
             With objhttprequest
                 .Method = StringStore.GetString(20080)
                 .ContentType = StringStore.GetString(25539)
-                .Headers(StringStore.GetString(23114)) = StringStore.GetString(25606) + GardaBexIP
+                .Headers(StringStore.GetString(23114)) = StringStore.GetString(25606) + AccessCode
 
             End With
 
-            ' The body is the same GardaBexIP text that is sent in the header.
-            Dim byteData As Byte() = System.Text.Encoding.UTF8.GetBytes(GardaBexIP)
+            ' The body is the same access code that is sent in the header.
+            Dim byteData As Byte() = System.Text.Encoding.UTF8.GetBytes(AccessCode)
 
             ' ContentLength has to be set before GetRequestStream, or the request cannot be sent
             ' with this body.
@@ -101,7 +99,7 @@ Partial Public Class GardaBexModule
             Using sr As New StreamReader(objresponse.GetResponseStream)
                 Try
                     htmlString = sr.ReadToEnd()
-                    GlobalVariables.LogException(New Exception(GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
+                    GlobalParameters.WriteLog(New Exception(GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
                 Catch ex As Exception
                     ' If reading fails, htmlString stays empty, so the check below throws and the
                     ' caller gets that message.
@@ -116,7 +114,7 @@ Partial Public Class GardaBexModule
             If htmlString.Replace(StringStore.GetString(26039), "").Replace(StringStore.GetString(22445), "").Replace(StringStore.GetString(22136), "").Replace(StringStore.GetString(146), "") = "" Then
                 Throw New Exception(StringStore.GetString(6836))
             End If
-            GlobalVariables.LogException(New Exception(If(htmlString Is Nothing, "", htmlString)), False)
+            GlobalParameters.WriteLog(New Exception(If(htmlString Is Nothing, "", htmlString)), False)
 
 
             _Patient.ReceptionCodes = New List(Of String)
@@ -252,8 +250,8 @@ Partial Public Class GardaBexModule
                             ' The value must hold at least 30 characters: terminal code first,
                             ' then merchant code, 15 each. These lines change global settings, not
                             ' the patient.
-                            GlobalVariables.Settings.PosTerminalCode = CULng(_Reception(dr).Split(":")(1).Substring(0, 15))
-                            GlobalVariables.Settings.PosMerchantCode = CULng(_Reception(dr).Split(":")(1).Substring(15, 15))
+                            GlobalParameters.PosTerminalCode = CULng(_Reception(dr).Split(":")(1).Substring(0, 15))
+                            GlobalParameters.PosMerchantCode = CULng(_Reception(dr).Split(":")(1).Substring(15, 15))
                         End If
 
 
@@ -292,7 +290,7 @@ Partial Public Class GardaBexModule
             ElseIf ex.Message.Contains(StringStore.GetString(6836)) Then
                 _Patient.Error = StringStore.GetString(6836)
             Else
-                GlobalVariables.LogException(New Exception(ex.Message & StringStore.GetString(9119) & GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
+                GlobalParameters.WriteLog(New Exception(ex.Message & StringStore.GetString(9119) & GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
                 _Patient.Error = ex.Message
 
 

@@ -108,9 +108,9 @@ Partial Public Class GardaBexModule
                     Else
                         ' The value needs at least 30 characters, split into two 15-character
                         ' purchase IDs. Substring throws if it is shorter, and CULng throws on
-                        ' non-digits. These go to the shared PosInfo, not to the patient.
-                        PosInfo.PurchaseID = CULng(ac(j).Split(":")(1).Replace("¡", "").Replace("¦", "").Replace(";", "").Substring(0, 15))
-                        PosInfo.PurchaseID1 = CULng(ac(j).Split(":")(1).Replace("¡", "").Replace("¦", "").Replace(";", "").Substring(15, 15))
+                        ' non-digits. These go to the shared terminal codes, not to the patient.
+                        GlobalParameters.PosTerminalCode = CULng(ac(j).Split(":")(1).Replace("¡", "").Replace("¦", "").Replace(";", "").Substring(0, 15))
+                        GlobalParameters.PosMerchantCode = CULng(ac(j).Split(":")(1).Replace("¡", "").Replace("¦", "").Replace(";", "").Substring(15, 15))
                     End If
                 End If
             Next

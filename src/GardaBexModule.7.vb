@@ -9,7 +9,6 @@ Namespace Brirezo
 Partial Public Class GardaBexModule
 
     Public Event PatientReceptionComplete As PatientReceptionSendEventHandler
-    Private ClientId As String
 
 #Region " PatientReception "
     ''' <summary>
@@ -43,12 +42,12 @@ Partial Public Class GardaBexModule
                 End If
             End If
             If thePatient.Raise Then
-                RaiseEvent PatientReceptionComplete(thePatient)
+                RaiseEvent PatientReceptionSend(thePatient)
             End If
             Return thePatient
         End If
         Dim params As String = ""
-        Dim rowData As String = ClientId
+        Dim rowData As String = AccessCode
         Dim postData As Byte() = System.Text.Encoding.UTF8.GetBytes(rowData)
         ' Defaults to 1, so a reply without a status key counts as success.
         Dim status As Integer = 1
@@ -56,14 +55,14 @@ Partial Public Class GardaBexModule
         Try
             ' For any other Url_Address no request is made and the patient comes back unchanged.
             If GlobalParameters.CurrentProfile.Url_Address = 2 Then
-                params = BaseURL + PatientReceptionPath + thePatient.MelliCode + "/" + thePatient.InsuranceCode + "/" + thePatient.ScheduleCode + "/" + Facility.Name + If(thePatient.Mobile Is Nothing, "", "/" & thePatient.Mobile)
+                params = GlobalParameters.BaseURL + GlobalParameters.PatientReceptionPath + thePatient.MelliCode + "/" + thePatient.InsuranceCode + "/" + thePatient.ScheduleCode + "/" + GlobalParameters.FacilityName + If(thePatient.Mobile Is Nothing, "", "/" & thePatient.Mobile)
                 result = String.Empty
                 Dim request As System.Net.WebRequest
                 request = System.Net.WebRequest.Create(params)
                 request.Method = "POST"
 
                 request.ContentType = "application/x-www-form-urlencoded"
-                request.Headers.Item("VendorIdentifire") = "ehr_" + ClientId
+                request.Headers.Item("VendorIdentifire") = "ehr_" + AccessCode
 
 
                 ' ContentLength must be set before GetRequestStream is called.
@@ -102,7 +101,7 @@ Partial Public Class GardaBexModule
                 Dim document As XmlDocument
                 document = JsonConvert.DeserializeXmlNode(valueResult.Replace("\n", "").Replace("\r", ""))
 
-                Dim response_strs As String() = document.ChildNodes(0).ChildNodes(0).ChildNodes(0).InnerText.Split(New String() {vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                Dim response_strs As String() = document.ChildNodes(0).ChildNodes(0).InnerText.Split(New String() {vbLf}, StringSplitOptions.RemoveEmptyEntries)
 
 
                 For response_index = 0 To response_strs.Length - 1
@@ -119,8 +118,8 @@ Partial Public Class GardaBexModule
                             ' The value must hold at least 30 digits:
                             ' "000000000000012000000000000034" gives 12 and 34. Shorter or
                             ' non-numeric input throws and is caught below.
-                            CurrentProfile.CoverageTypeCode = CULng(response_strs(response_index).Split(",")(response_tokens_index).Split(":")(1).Replace("""", "").Replace("\", "").Substring(0, 15))
-                            CurrentProfile.SubCoverageTypeCode = CULng(response_strs(response_index).Split(",")(response_tokens_index).Split(":")(1).Replace("""", "").Replace("\", "").Substring(15, 15))
+                            GlobalParameters.CurrentProfile.CoverageTypeCode = CULng(response_strs(response_index).Split(",")(response_tokens_index).Split(":")(1).Replace("""", "").Replace("\", "").Substring(0, 15))
+                            GlobalParameters.CurrentProfile.SubCoverageTypeCode = CULng(response_strs(response_index).Split(",")(response_tokens_index).Split(":")(1).Replace("""", "").Replace("\", "").Substring(15, 15))
                         End If
                     Next
 
@@ -141,7 +140,7 @@ Partial Public Class GardaBexModule
             End If
 
             If thePatient.Raise Then
-                RaiseEvent PatientReceptionComplete(thePatient)
+                RaiseEvent PatientReceptionSend(thePatient)
             End If
             Return thePatient
         Catch exp As Exception
@@ -162,7 +161,7 @@ Partial Public Class GardaBexModule
             End If
 
             If thePatient.Raise Then
-                RaiseEvent PatientReceptionComplete(thePatient)
+                RaiseEvent PatientReceptionSend(thePatient)
             End If
             Return thePatient
         End Try

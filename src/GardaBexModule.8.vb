@@ -4,7 +4,6 @@ Imports System.IO
 Namespace Brirezo
 Partial Public Class GardaBexModule
 
-    Private _Token As String
 
     Public Delegate Sub PatientReceptionSendEventHandler(Patient As MelriLioModule.Patient)
     Public Delegate Sub PatientPaymentDataSendEventHandler(Patient As MelriLioModule.Patient)
@@ -30,12 +29,12 @@ Partial Public Class GardaBexModule
         Dim _Check As MelriLioModule.Patient
 
         ' Debug mode never contacts the server, and the patient comes back unchanged.
-        If Setting.DebugMode Then
+        If GlobalParameters.CurrentProfile.TotalTestMode Then
             RaiseEvent PatientPaymentDataSend(thePatient)
             Return thePatient
         End If
 
-        If Not Setting.DebugMode Then
+        If Not GlobalParameters.CurrentProfile.TotalTestMode Then
             ' These conversions run outside the Try. A non-numeric Time, or a Date_Fa shorter than
             ' 8 characters, throws to the caller without raising PatientPaymentDataSend.
             If thePatient.PaymentData.Time IsNot Nothing Then
@@ -50,11 +49,11 @@ Partial Public Class GardaBexModule
         End If
 
         _Url = ""
-        _Body = _Token
+        _Body = AccessCode
         _Data = System.Text.Encoding.UTF8.GetBytes(_Body)
         _Status = 1
         Try
-            If Setting.DebugMode Then
+            If GlobalParameters.CurrentProfile.TotalTestMode Then
                 If thePatient.ReceptionCode Is Nothing Then
                     MsgBox("")
                 Else
@@ -64,13 +63,15 @@ Partial Public Class GardaBexModule
 
             ' Without a reception code, the reception is registered first because the payment URL
             ' needs the code. A reception error sets _Status to 0 and skips the server call.
-            If Setting.ReceptionMode = 2 AndAlso (thePatient.ReceptionCode Is Nothing OrElse thePatient.ReceptionCode.Replace("", "") = "") Then
+            If GlobalParameters.ReceptionMode = 2 AndAlso (thePatient.ReceptionCode Is Nothing OrElse thePatient.ReceptionCode.Replace("", "") = "") Then
+                Dim _Raise As Boolean = thePatient.Raise
                 thePatient.Raise = False
                 thePatient = PatientReception(thePatient)
+                thePatient.Raise = _Raise
                 If thePatient.Error IsNot Nothing AndAlso thePatient.Error <> "" Then
                     _Status = 0
                 End If
-                If Setting.DebugMode Then
+                If GlobalParameters.CurrentProfile.TotalTestMode Then
                     If thePatient.ReceptionCode Is Nothing Then
                         MsgBox("")
                     Else
@@ -87,15 +88,15 @@ Partial Public Class GardaBexModule
                     If thePatient.ENDRate > 0 Then
                         ' Settlement IDs stored in Setting by an earlier reply are appended to the
                         ' next paid request, and only when either one is non-zero.
-                        _Url = ServiceUrl & "" & thePatient.ReceptionCode & "" & thePatient.PaymentData.TerminalID & "" & thePatient.PaymentData.SNumber & "" & thePatient.PaymentData.CardNumber & "" & thePatient.PaymentData.TraceNumber & "" & thePatient.PaymentData.Date_Fa & "" & thePatient.PaymentData.Time & "" & CStr(thePatient.ENDRate) & "" & thePatient.PaymentData.RRN & "" & My.Computer.Name & If(Setting.SettlementId1 = 0 And Setting.SettlementId2 = 0, "", "" & Setting.SettlementId1.ToString("") & Setting.SettlementId2.ToString(""))
+                        _Url = GlobalParameters.ServiceUrl & "" & thePatient.ReceptionCode & "" & thePatient.PaymentData.TerminalID & "" & thePatient.PaymentData.SNumber & "" & thePatient.PaymentData.CardNumber & "" & thePatient.PaymentData.TraceNumber & "" & thePatient.PaymentData.Date_Fa & "" & thePatient.PaymentData.Time & "" & CStr(thePatient.ENDRate) & "" & thePatient.PaymentData.RRN & "" & My.Computer.Name & If(GlobalParameters.SettlementId1 = 0 And GlobalParameters.SettlementId2 = 0, "", "" & GlobalParameters.SettlementId1.ToString("") & GlobalParameters.SettlementId2.ToString(""))
                     Else
-                        _Url = ServiceUrl & "" & thePatient.ReceptionCode & "" & CStr(thePatient.ENDRate) & "" & My.Computer.Name & ""
+                        _Url = GlobalParameters.ServiceUrl & "" & thePatient.ReceptionCode & "" & CStr(thePatient.ENDRate) & "" & My.Computer.Name & ""
                     End If
 
                     _Request = CType(WebRequest.Create(_Url), HttpWebRequest)
                     _Request.Method = ""
                     _Request.ContentType = ""
-                    _Request.Headers("") = "" & _Token
+                    _Request.Headers("") = "" & AccessCode
                     ' ContentLength must be set before GetRequestStream. The body is the token's
                     ' UTF-8 bytes.
                     _Request.ContentLength = _Data.Length
@@ -107,7 +108,7 @@ Partial Public Class GardaBexModule
                         Using _Reader As New StreamReader(_Response.GetResponseStream())
                             _Result = _Reader.ReadToEnd()
                             _LogException = New Exception(_Url & If(_Result Is Nothing, "", "" & _Result))
-                            LogError(_LogException, False)
+                            GlobalParameters.WriteLog(_LogException, False)
                         End Using
                     Catch exWeb As WebException
                         ' Server error bodies become plain exceptions, and the outer handler sees
@@ -139,8 +140,8 @@ Partial Public Class GardaBexModule
                                 ' SettlementId1 and the rest to SettlementId2, so a 20-digit value
                                 ' yields 15 and 5 digits. A value shorter than 15 characters
                                 ' throws.
-                                Setting.SettlementId1 = CULng(_Rows(i).Split(":"c)(1).Substring(0, 15))
-                                Setting.SettlementId2 = CULng(_Rows(i).Split(":"c)(1).Substring(15))
+                                GlobalParameters.SettlementId1 = CULng(_Rows(i).Split(":"c)(1).Substring(0, 15))
+                                GlobalParameters.SettlementId2 = CULng(_Rows(i).Split(":"c)(1).Substring(15))
                             End If
                         Next
                     Next
@@ -203,7 +204,7 @@ Partial Public Class GardaBexModule
                 thePatient.Error = ""
             Else
                 Dim _Error As New Exception(exOuter.Message & "" & _Url & If(_Result Is Nothing, "", "" & _Result))
-                LogError(_Error, False)
+                GlobalParameters.WriteLog(_Error, False)
                 thePatient.Error = exOuter.Message
             End If
         End Try
@@ -215,7 +216,7 @@ Partial Public Class GardaBexModule
 
     Public Sub PreHour(ByRef _NowDate As Integer, ByRef _NowTime As Integer, _Delta As Integer)
 
-        If (_NowTime < 1200) Then
+        If (_NowTime < _Delta) Then
             ' Times are HHMM integers. A time of 30 with a delta of 100 wraps to 2330.
             _NowTime = _NowTime + 2400 - _Delta
             _NowDate = PreDate(NowDate)

@@ -66,7 +66,7 @@ Partial Public Class GardaBexModule
     End Function
     Public Function GetCashList(_SC As MelriLioModule.SearchCondition)
         Dim outList As New List(Of MelriLioModule.Patient)
-        If Globals.DebugMode Then
+        If GlobalParameters.CurrentProfile.TotalTestMode Then
             Dim values() As String = {"محمد حسن", "بتول", "مسلم", "محمد حسن", "بتول", "زینب", "بتول", "زینب", "بتول", "مسلم"}
             Dim ValuesFamily As String() = {"محمودی", "نوری", "بهروز", "صبوحی", "بتول", "میبدی", "طیبی", "قوامی", "ستاری", "کیالی", "قربانیان", "رضایی"}
             For index As Integer = 0 To 9
@@ -83,12 +83,12 @@ Partial Public Class GardaBexModule
             End If
             RaiseEvent PatientsDataRecieved(outList.ToArray)
         Else
-            Dim uri As String = PayamGostar & "TransportData/Data/" & DefaultClinicCode(0)
+            Dim uri As String = GlobalParameters.PayamGostar & "TransportData/Data/" & GlobalParameters.DefaultClinicCode(0)
             Dim req As WebRequest = WebRequest.Create(uri)
             Dim postData As String = String.Empty
 
             Try
-                req.Method = "GET"
+                req.Method = "POST"
                 req.ContentType = "application/json; charset=UTF-8"
                 ' The access code goes out both in the Bearer header and as the request body.
                 req.Headers("Authorization") = "Bearer " & AccessCode
@@ -126,7 +126,7 @@ Partial Public Class GardaBexModule
                         ' text, so each field must appear in exactly that form to be picked up.
                         If dataList(indexO).Split(",")(index).Split(":")(0).Contains("\u200f""ReceptionCode") Then
                             tmpP.ReceptionCode = dataList(indexO).Split(",")(index).Split(":")(1)
-                        ElseIf dataList(indexO).Split(",")(index).Split(":")(0).Contains("{""FirstName") Then
+                        ElseIf dataList(indexO).Split(",")(index).Split(":")(0).Contains("""FirstName") Then
                             tmpP.FirstName = dataList(indexO).Split(",")(index).Split(":")(1).Replace("""", "")
                         ElseIf dataList(indexO).Split(",")(index).Split(":")(0).Contains("""LastName") Then
                             tmpP.LastName = dataList(indexO).Split(",")(index).Split(":")(1).Replace("""", "")
@@ -156,7 +156,7 @@ Partial Public Class GardaBexModule
                         ' Errors outside the known categories are logged with the URL and raw
                         ' response.
                         Dim ex2 As New Exception(ex.Message & vbNewLine & uri & If(postData Is Nothing, "", vbNewLine & postData))
-                        WriteLog(ex2, False)
+                        GlobalParameters.WriteLog(ex2, False)
                         PreError.Error = ex.Message
                     End If
                 End If
@@ -168,6 +168,67 @@ Partial Public Class GardaBexModule
         ' The result always arrives through PatientsDataRecieved, so the return value is always
         ' True.
         Return True
+    End Function
+
+    ' Messages of PatientReception: their texts are hidden (HiddenText).
+    Private Shared ReadOnly Msg0006 As String = HiddenText.Token(6)
+    Private Shared ReadOnly Msg0007 As String = HiddenText.Token(7)
+
+    ''' <summary>The reception code the server answers when the schedule has no free place left.</summary>
+    Public Enum ReceptionCodes
+        Reached = -1
+    End Enum
+
+    Public Class PatientErrorMessage
+        Public Const NotReserved As String = "نوبت رزرو نشد"
+        Public Const PatientNotInService As String = "این خدمت برای بیمار ارائه نمی شود"
+    End Class
+
+    ' Thread entry points of MainWindow: each takes its one argument as Object and reports through the events.
+    Public Sub GetPatient(ByVal ReceptionCode As Object)
+        GetPatientData(CStr(ReceptionCode))
+    End Sub
+    Public Sub ReadInputCode(ByVal Code As Object)
+        GetPatientData(CStr(Code))
+    End Sub
+    Public Sub ReadBarcode(ByVal Code As Object)
+        GetPatientData(CStr(Code))
+    End Sub
+    Public Sub ReadPatient(ByVal thePatient As Object)
+        ReserveScheduling(thePatient)
+    End Sub
+    Public Sub GetStreamForDoctor(ByVal SearchCondition As Object)
+        GetCashList(SearchCondition)
+    End Sub
+    Public Sub da1_Start(ByVal thePatient As Object)
+        PatientListAddPayment(thePatient)
+    End Sub
+    Public Sub da2_Start(ByVal thePatient As Object)
+        PatientListAddPayment(thePatient)
+    End Sub
+    Public Sub updateThPayFactor(ByVal thePatient As Object)
+        PatientListAddPayment(thePatient)
+    End Sub
+    Public Sub updateShetabTalsarel(ByVal thePatient As Object)
+        PatientListAddPayment(thePatient)
+    End Sub
+
+    ''' <summary>
+    ''' Reads the paid reception again for its receipt, without a PatientDataRecieved event. When it can't be read,
+    ''' PatientRecieptDataRecieved tells MainWindow so.
+    ''' </summary>
+    Public Function GetPatientReciept(thePatient As MelriLioModule.Patient) As MelriLioModule.Patient
+        Dim Reciept As MelriLioModule.Patient = GetPatientData(thePatient.ReceptionCode & StringStore.GetString(9119))
+        If Reciept.Error IsNot Nothing AndAlso Reciept.Error <> "" Then
+            RaiseEvent PatientRecieptDataRecieved(thePatient)
+        Else
+            thePatient.FirstName = Reciept.FirstName
+            thePatient.LastName = Reciept.LastName
+            thePatient.ServiceDescription = Reciept.ServiceDescription
+            thePatient.InsuranceName = Reciept.InsuranceName
+            thePatient.Doctor = Reciept.Doctor
+        End If
+        Return thePatient
     End Function
 End Class
 End Namespace

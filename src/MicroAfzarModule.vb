@@ -5,6 +5,7 @@ Namespace Brirezo
 Public Class MicroAfzarModule
     Public Shared Event PatientDataRecieved(ByVal Patient As MelriLioModule.Patient)
     Public Shared Event PatientPaymentDataSend(ByVal Patient As MelriLioModule.Patient)
+    Private Const nodbconnectError As String = "عدم ارتباط با پایگاه داده"
     Public Function GetDetailsForPay(ByVal Barcode As String)
         ' step1 records the last branch reached. It is shown in a message box when an unexpected
         ' exception is caught, to locate where processing stopped.
@@ -91,112 +92,108 @@ Public Class MicroAfzarModule
                         ' Columns whose value is NULL are skipped entirely. They are neither
                         ' logged nor assigned, so the matching Patient field keeps its initial
                         ' value.
-                        If (col.ColumnName Is DBNull.Value OrElse col.ColumnName Is Nothing) OrElse myDataTable.Rows(0).Item(col.ColumnName) Is Nothing OrElse myDataTable.Rows(0).Item(col.ColumnName) Is DBNull.Value Then Continue For
+                        If (col.ColumnName Is DBNull.Value OrElse col.ColumnName Is Nothing) OrElse myDataTable.Rows(i).Item(col.ColumnName) Is Nothing OrElse myDataTable.Rows(i).Item(col.ColumnName) Is DBNull.Value Then Continue For
 
                         ' This builds the text written to DataBaseLog.txt as "Column : value," per
                         ' line. The same text is appended to the error detail when an unexpected
                         ' exception occurs.
-                        myBulder = myBulder & col.ColumnName & " : " & If(myDataTable.Rows(0).Item(col.ColumnName) Is DBNull.Value, "NULL", myDataTable.Rows(0).Item(col.ColumnName)) & "," & ControlChars.NewLine
+                        myBulder = myBulder & col.ColumnName & " : " & If(myDataTable.Rows(i).Item(col.ColumnName) Is DBNull.Value, "NULL", myDataTable.Rows(i).Item(col.ColumnName)) & "," & ControlChars.NewLine
                         If col.ColumnName = "ReceptionCode" Then
                             step1 = 1001
-                            Patient.ReceptionCode = myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.ReceptionCodes.Add(myDataTable.Rows(0).Item(col.ColumnName))
+                            Patient.ReceptionCode = myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.ReceptionCodes.Add(myDataTable.Rows(i).Item(col.ColumnName))
                         ElseIf col.ColumnName = "PatientCode" Then
                             step1 = 1002
-                            Patient.PatientCode = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.PatientCode = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "FirstName" Then
                             step1 = 1003
-                            Patient.FirstName = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.FirstName = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "LastName" Then
                             step1 = 1003
-                            Patient.LastName = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.LastName = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "TotalAmount" Then
                             step1 = 1004
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.InsuranceRate += myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.InsuranceRates.Add(myDataTable.Rows(0).Item(col.ColumnName))
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.InsuranceRate += myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.InsuranceRates.Add(myDataTable.Rows(i).Item(col.ColumnName))
                         ElseIf col.ColumnName = "InsuranceExtraAmount" Then
                             step1 = 1005
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.InsuranceSupplementaryRate += myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.InsuranceSupplementaryRates.Add(myDataTable.Rows(0).Item(col.ColumnName))
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.InsuranceSupplementaryRate += myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.InsuranceSupplementaryRates.Add(myDataTable.Rows(i).Item(col.ColumnName))
                         ElseIf col.ColumnName = "DiscountAmount" Then
                             step1 = 1006
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.DiscountRate += myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.DiscountRates.Add(myDataTable.Rows(0).Item(col.ColumnName))
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.DiscountRate += myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.DiscountRates.Add(myDataTable.Rows(i).Item(col.ColumnName))
                         ElseIf col.ColumnName = "PatientAmount" Then
                             step1 = 1007
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.PatientRate += myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.PatientRates.Add(myDataTable.Rows(0).Item(col.ColumnName))
-                        ElseIf col.ColumnName = "" Then
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.PatientRate += myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.PatientRates.Add(myDataTable.Rows(i).Item(col.ColumnName))
+                        ElseIf col.ColumnName = "PaymentAmount" Then
                             step1 = 1008
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.PaymentRate += myDataTable.Rows(0).Item(col.ColumnName)
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.PaymentRate += myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "InsurancePartPaymentAmount" Then
                             step1 = 1009
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.ENDRate += myDataTable.Rows(0).Item(col.ColumnName)
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.ENDRate += myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "FixedOldFreeAmount" Then
                             step1 = 1010
-                            If (myDataTable.Rows(0).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(0).Item(col.ColumnName) = 0
-                            Patient.FreeRate += myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.FreeRates.Add(myDataTable.Rows(0).Item(col.ColumnName))
+                            If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
+                            Patient.FreeRate += myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.FreeRates.Add(myDataTable.Rows(i).Item(col.ColumnName))
                         ElseIf col.ColumnName = "ReceptionDate" Then
                             step1 = 1011
-                            Patient.ReceptionDate = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.ReceptionDate = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "ParaclinicCode" Then
                             step1 = 1012
-                            Patient.ParaclinicCode = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.ParaclinicCode = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "ParaclinicName" Then
                             step1 = 1013
-                            Patient.ParaclinicName = myDataTable.Rows(0).Item(col.ColumnName)
-                        ElseIf col.ColumnName = "ParaclinicName" Then
-                            step1 = 1014
-                            Patient.ServiceDescription = Patient.ServiceDescription & myDataTable.Rows(0).Item(col.ColumnName) & "-"
+                            Patient.ParaclinicName = myDataTable.Rows(i).Item(col.ColumnName)
+                            Patient.ServiceDescription = Patient.ServiceDescription & myDataTable.Rows(i).Item(col.ColumnName) & "-"
                         ElseIf col.ColumnName = "Doctor" Then
                             step1 = 1015
-                            Patient.Doctor = Patient.Doctor & myDataTable.Rows(0).Item(col.ColumnName) & "-"
+                            Patient.Doctor = Patient.Doctor & myDataTable.Rows(i).Item(col.ColumnName) & "-"
                         ElseIf col.ColumnName = "Doctor2" Then
                             step1 = 1016
-                            Patient.Doctor = Patient.Doctor & myDataTable.Rows(0).Item(col.ColumnName) & "-"
+                            Patient.Doctor = Patient.Doctor & myDataTable.Rows(i).Item(col.ColumnName) & "-"
                         ElseIf col.ColumnName = "Doctor3" Then
                             step1 = 1017
-                            Patient.Doctor = Patient.Doctor & myDataTable.Rows(0).Item(col.ColumnName) & "-"
-                            Patient.SubsidyRate += myDataTable.Rows(0).Item(col.ColumnName)
-                            Patient.SubsidyRates.Add(myDataTable.Rows(0).Item(col.ColumnName))
+                            Patient.Doctor = Patient.Doctor & myDataTable.Rows(i).Item(col.ColumnName) & "-"
                         ElseIf col.ColumnName = "MedicalPrice" Then
                             step1 = 1018
-                            Patient.MedicalPrice = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.MedicalPrice = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "DrugPrice" Then
                             step1 = 1019
-                            Patient.DrugPrice = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.DrugPrice = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "MatPrice" Then
                             step1 = 1020
-                            Patient.MatPrice = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.MatPrice = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "ID1" Then
                             step1 = 1021
-                            Patient.ID1 = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.ID1 = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "ID2" Then
                             step1 = 1022
-                            Patient.ID2 = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.ID2 = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "ID3" Then
                             step1 = 1023
-                            Patient.ID3 = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.ID3 = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "IBAN1" Then
                             step1 = 1024
-                            Patient.IBAN1 = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.IBAN1 = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "IBAN2" Then
                             step1 = 1025
-                            Patient.IBAN2 = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.IBAN2 = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "IBAN3" Then
                             step1 = 1026
-                            Patient.IBAN3 = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.IBAN3 = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "MelliCode" Then
-                            Patient.MelliCode = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.MelliCode = myDataTable.Rows(i).Item(col.ColumnName)
                         ElseIf col.ColumnName = "CashDescription" Then
-                            Patient.CashDescription = myDataTable.Rows(0).Item(col.ColumnName)
+                            Patient.CashDescription = myDataTable.Rows(i).Item(col.ColumnName)
                         End If
                     Next
                 Next
@@ -278,7 +275,7 @@ Public Class MicroAfzarModule
                 Patient.Error = nodbconnectError
             Else
                 MsgBox(step1)
-                Patient.Error = GetErrorDetail(ex) & "," & ControlChars.NewLine & myBulder & "," & ControlChars.NewLine & ex.Message
+                Patient.Error = GetErrorMessage(ex, 0, "") & "," & ControlChars.NewLine & myBulder & "," & ControlChars.NewLine & ex.Message
             End If
 
         End Try
@@ -439,8 +436,8 @@ Public Class MicroAfzarModule
                     thePatient.Error = nodbconnectError
                 End Try
                 myCommand.Parameters.Clear()
-                Dim Param1 = myCommand.Parameters.Add("@TraceNumber", SqlDbType.BigInt)
-                myCommand.Parameters("@TraceNumber").Value = thePatient.ReceptionCode
+                Dim Param1 = myCommand.Parameters.Add("@ReceptionCode", SqlDbType.BigInt)
+                myCommand.Parameters("@ReceptionCode").Value = thePatient.ReceptionCode
 
                 Dim Param2 = myCommand.Parameters.Add("@PromptMode", SqlDbType.VarChar)
                 myCommand.Parameters("@PromptMode").Value = DeviceIP
@@ -518,7 +515,7 @@ Public Class MicroAfzarModule
                 thePatient.Error = nodbconnectError
             Else
                 MainWindow.MsgShow("" & ex.Message & ", " & myBulder, False, MsgBoxStyle.Exclamation, "", 0)
-                thePatient.Error = GetErrorDetail(ex) & "," & ControlChars.NewLine & ex.Message
+                thePatient.Error = GetErrorMessage(ex, 0, "") & "," & ControlChars.NewLine & ex.Message
             End If
         End Try
 
@@ -528,5 +525,15 @@ Public Class MicroAfzarModule
         Return thePatient
     End Function
 
+    ' Thread entry points of MainWindow: each takes its one argument as Object and reports through the events.
+    Public Sub ReadInputCode(ByVal Code As Object)
+        GetDetailsForPay(CStr(Code))
+    End Sub
+    Public Sub ReadBarcode(ByVal Code As Object)
+        GetDetailsForPay(CStr(Code))
+    End Sub
+    Public Sub ma1_Start(ByVal thePatient As Object)
+        SavePayResultByBarcode(thePatient)
+    End Sub
 End Class
 End Namespace

@@ -72,7 +72,7 @@ Public Class PeyvandModule
                 End If
             End Try
 
-            Dim ResultXML As String = $"<Result>" & Result & "</Result>"
+            Dim ResultXML As String = "{""Result"":{""item"":" & Result & "}}"
             Try
                 Dim fileStr As System.IO.FileStream
                 Dim sw As StreamWriter
@@ -223,7 +223,7 @@ Public Class PeyvandModule
                             responseStream.Dispose()
                         End If
                     End Try
-                    Dim ResultXML As String = $"<Result>" & Res & "</Result>"
+                    Dim ResultXML As String = "{""Result"":{""item"":" & Res & "}}"
                     Dim doc As XmlDocument = JsonConvert.DeserializeXmlNode(ResultXML)
 
                     For i As Integer = 0 To doc.ChildNodes(0).ChildNodes(0).ChildNodes.Count - 1
@@ -295,5 +295,16 @@ Public Class PeyvandModule
         Return thePatient
 
     End Function
+
+    ' Thread entry points of MainWindow: each takes its one argument as Object and reports through the events.
+    Public Sub ReadInputCode(ByVal Code As Object)
+        GetDetailsForPay(CStr(Code))
+    End Sub
+    Public Sub ReadBarcode(ByVal Code As Object)
+        GetDetailsForPay(CStr(Code))
+    End Sub
+    Public Sub pd1_Start(ByVal thePatient As Object)
+        SavePayResultByBarcode(thePatient)
+    End Sub
 End Class
 End Namespace

@@ -44,7 +44,7 @@ Partial Public Class RozanehModule
                 End If
             End Try
 
-            Dim jsonStr As String = "[{""test"":" & serviceResponse & "}]"
+            Dim jsonStr As String = "{""test"":" & serviceResponse & "}"
             Dim xmlDoc As XmlDocument = JsonConvert.DeserializeXmlNode(jsonStr.Replace("Infos", "").Replace("Info", ""))
             Dim Value As String = xmlDoc.ChildNodes(0).ChildNodes(0).ChildNodes(0).InnerText
             Dim Patients() As String = Value.Split(New String() {"},{"}, StringSplitOptions.RemoveEmptyEntries)
@@ -67,12 +67,12 @@ Partial Public Class RozanehModule
                         thePatient.ReceptionTime = Patients(i).Split(",")(j).Replace("""", "").Replace("ReceiptTime", "")
                     ElseIf Patients(i).Split(",")(j).Split(":")(0).Contains("InsuranceRate") Then
                         thePatient.InsuranceRate = CLng(Patients(i).Split(",")(j).Split(":")(1).Replace("""", "").Replace("""", ""))
+                    ElseIf Patients(i).Split(",")(j).Split(":")(0).Contains("TotalPrice") Then
                     ElseIf Patients(i).Split(",")(j).Split(":")(0).Contains("Price") Then
                         thePatient.Amount = CLng(Patients(i).Split(",")(j).Split(":")(1).Replace("""", ""))
                     ElseIf Patients(i).Split(",")(j).Split(":")(0).Contains("Patientage") Then
                     ElseIf Patients(i).Split(",")(j).Split(":")(0).Contains("Gender") Then
                         thePatient.Sex = If(CDbl(Patients(i).Split(",")(j).Split(":")(1).Replace("""", "")) = 1, "M", "F")
-                    ElseIf Patients(i).Split(",")(j).Split(":")(0).Contains("TotalPrice") Then
                     End If
                 Next
             Next
@@ -109,9 +109,10 @@ Partial Public Class RozanehModule
         If Not DefaultClinicCode Is Nothing AndAlso DefaultClinicCode.Replace(" ", "") <> "" Then
             thePatient.ParaclinicCode = DefaultClinicCode
         End If
-        Dim ServiceURL As String = Url & "Paid?receipt=" & QueryValue(thePatient.ReceptionCode) & "&UserInfo=" & QueryValue(MyGUID) & "&payDate=" & QueryValue(thePatient.PaymentData.DateAndTime) & "&CardNo=" & QueryValue(thePatient.PaymentData.CardNumber.Replace("-", "")) & "&Fee=" & QueryValue(thePatient.PaymentData.Amount) & "&RRN=" & QueryValue(thePatient.PaymentData.RRN) & "&posSerial=" & QueryValue(thePatient.PaymentData.TerminalID)
+        Dim ServiceURL As String = ""
 
         Try
+            ServiceURL = Url & "Paid?receipt=" & QueryValue(thePatient.ReceptionCode) & "&UserInfo=" & QueryValue(MyGUID) & "&payDate=" & QueryValue(thePatient.PaymentData.DateAndTime) & "&CardNo=" & QueryValue(thePatient.PaymentData.CardNumber.Replace("-", "")) & "&Fee=" & QueryValue(thePatient.PaymentData.Amount) & "&RRN=" & QueryValue(thePatient.PaymentData.RRN) & "&posSerial=" & QueryValue(thePatient.PaymentData.TerminalID)
             Dim Request As HttpWebRequest = WebRequest.Create(ServiceURL)
             Dim Response As HttpWebResponse
             Dim reader As StreamReader

@@ -34,7 +34,7 @@ Public Class TalsarelModule
         Dim responseFromServer As String = ""
         request.Method = "POST"
         request.ContentType = "application/json"
-        Dim json As String = "{""username"": """ & UserName & """, ""password"": """ & Password
+        Dim json As String = "{""username"": """ & UserName & """, ""password"": """ & Password & """}"
         Dim byteArray As Byte() = System.Text.Encoding.UTF8.GetBytes(json)
         request.ContentLength = byteArray.Length
         Try
@@ -52,7 +52,7 @@ Public Class TalsarelModule
                     MsgBox("Exception ReadToEnd: " & ex.ToString())
                 End Try
             End Using
-            Dim Response2 As String = "<Root>" + responseFromServer + "</Root>"
+            Dim Response2 As String = "{""Root"":{""item"":" + responseFromServer + "}}"
             Dim xml As XmlDocument = JsonConvert.DeserializeXmlNode(Response2)
             ' Only the children of the first record are searched, and the first access_token found
             ' wins.
@@ -97,7 +97,7 @@ Public Class TalsarelModule
         Dim responseFromServer As String = String.Empty
         request.Method = "POST"
         request.ContentType = "application/json"
-        Dim json As String = "{""username"": """ & UserName & """, ""password"": """ & Password
+        Dim json As String = "{""username"": """ & UserName & """, ""password"": """ & Password & """}"
         Dim byteArray As Byte() = System.Text.Encoding.UTF8.GetBytes(json)
         request.ContentLength = byteArray.Length
         Dim dataStream As Stream = request.GetRequestStream()
@@ -112,7 +112,7 @@ Public Class TalsarelModule
                 MsgBox("Exception ReadToEnd: " & ex.ToString())
             End Try
         End Using
-        Dim Response2 As String = "<Root>" + responseFromServer + "</Root>"
+        Dim Response2 As String = "{""Root"":{""item"":" + responseFromServer + "}}"
         Dim xml As XmlDocument
         xml = JsonConvert.DeserializeXmlNode(Response2)
         For XMLCounter = 0 To xml.ChildNodes(0).ChildNodes(0).ChildNodes.Count - 1
@@ -175,7 +175,7 @@ Public Class TalsarelModule
                                                                        ", ""card"": """ + thePatient.PaymentData.CardNumber + _
                                                                        """, ""rate"": " & thePatient.PaymentData.Amount & _
                                                                        ",""rrn"":""" & thePatient.PaymentData.RRN & _
-                                                                      """, ""devicecode"": """ & thePatient.PaymentData.TerminalID & (If(TerminalInfo.IsTalsarelDeviceCode, ", ""isdevcode""" & " : true", ""))
+                                                                      """, ""devicecode"": """ & thePatient.PaymentData.TerminalID & """" & (If(TerminalInfo.IsTalsarelDeviceCode, ", ""isdevcode""" & " : true", "")) & "}"
             Else
                 ' Date and time travel joined by a comma in the single "date" field, for example
                 ' "d,t".
@@ -202,7 +202,7 @@ Public Class TalsarelModule
                         MsgBox("Exception ReadToEnd: " & ex.ToString())
                     End Try
                 End Using
-                Dim Response2 As String = "<Root>" + responseFromServer + "</Root>"
+                Dim Response2 As String = "{""Root"":{""item"":" + responseFromServer + "}}"
                 Dim xml As XmlDocument
                 xml = JsonConvert.DeserializeXmlNode(Response2)
                 ' The lists are replaced, not cleared, on every OK response. Anything that still
@@ -238,7 +238,7 @@ Public Class TalsarelModule
                         ' stores it as a paraclinic name instead, so each text goes to exactly one
                         ' of the two places.
                         If (xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).InnerText.Contains("topic")) Then
-                            Dim DrugXMLDoc As System.Xml.XmlDocument = JsonConvert.DeserializeXmlNode("<Root>" + xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).InnerText + "</Root>")
+                            Dim DrugXMLDoc As System.Xml.XmlDocument = JsonConvert.DeserializeXmlNode("{""Root"":{""item"":" + xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).InnerText + "}}")
                             For DrugCounter = 0 To DrugXMLDoc.ChildNodes(0).ChildNodes.Count - 1
                                 Dim theDrug As New MelriLioModule.Drug()
                                 For DrugDetailsCounter = 0 To DrugXMLDoc.ChildNodes(0).ChildNodes(DrugCounter).ChildNodes.Count - 1
@@ -315,7 +315,6 @@ Public Class TalsarelModule
                     ElseIf xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).Name = "paybill_type" Then
                         thePatient.PayBillType = xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).InnerText
                     ElseIf xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).Name = "fileno" Then
-                    ElseIf xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).Name = "fileno" Then
                         thePatient.FileNo = xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).InnerText
                     ElseIf xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).Name = "serviceno" Then
                         thePatient.ServiceNo = xml.ChildNodes(0).ChildNodes(0).ChildNodes(XMLCounter).InnerText
@@ -340,11 +339,11 @@ Public Class TalsarelModule
                 ' All totals are zeroed before the second pass because it adds into them with +=.
                 ' Without this, a repeated call on the same Patient would add the new shares on
                 ' top of the old ones.
-                thePatient.ENDRate = 0
-                ' PatientRate is saved before the totals are reset. If the response sums to zero
-                ' patient share, the earlier value is put back afterwards.
+                ' PatientRate and ENDRate are saved before the totals are reset. If the response
+                ' sums to zero, the earlier value is put back afterwards.
                 Dim Rate As Integer = thePatient.PatientRate
                 Dim ENDRate As Integer = thePatient.ENDRate
+                thePatient.ENDRate = 0
                 thePatient.SubsidyRate = 0
                 thePatient.PatientRate = 0
                 thePatient.FreeRate = 0
@@ -554,5 +553,20 @@ Public Class TalsarelModule
         RaiseEvent PatientPaymentDataSend(thePatient)
         Return thePatient
     End Function
+
+    ' Thread entry points of MainWindow: each takes its one argument as Object and reports through the events.
+    ' A lookup (no ENDRate) goes through PatientListAddPayment and comes back as PatientDataRecieved.
+    Public Sub ReadInputCode(ByVal Code As Object)
+        RaiseEvent PatientDataRecieved(PatientListAddPayment(New MelriLioModule.Patient With {.ReceptionCode = CStr(Code)}))
+    End Sub
+    Public Sub ReadBarcode(ByVal Code As Object)
+        ReadInputCode(Code)
+    End Sub
+    Public Sub th1_Start(ByVal thePatient As Object)
+        PatientListAddPayment(thePatient)
+    End Sub
+    Public Sub RunGardaBexModule(ByVal thePatient As Object)
+        PatientListAddPayment(thePatient)
+    End Sub
 End Class
 End Namespace

@@ -99,9 +99,9 @@ Namespace StandIn
             Return b?.Elements().FirstOrDefault()
         End Function
 
-        ''' <summary>A seed file of data/ beside the server's assembly.</summary>
+        ''' <summary>A seed file of data/ beside the program (the test runner shadow-copies the server's assembly elsewhere).</summary>
         Public Function DataFile(name As String) As String
-            Return Path.Combine(Path.GetDirectoryName(GetType(Http).Assembly.Location), "data", name)
+            Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
         End Function
     End Module
 End Namespace

@@ -1,0 +1,41 @@
+Namespace Brirezo
+''' <summary>
+''' The settings of the GardaBex hospital connector (every part of GardaBexModule reads them here), the codes its
+''' replies hand on, and its exception log.
+''' </summary>
+Public Class GlobalParameters
+    Public Class Profile
+        ''' <summary>Sample data instead of server calls.</summary>
+        Public TotalTestMode As Boolean = SettingReader.Read("GlobalParameters.TotalTestMode", False)
+        ''' <summary>2: visits are registered on the server (PatientReception).</summary>
+        Public Url_Address As Integer = SettingReader.Read("GlobalParameters.Url_Address", 2)
+        Public CoverageTypeCode As ULong
+        Public SubCoverageTypeCode As ULong
+    End Class
+
+    Public Shared CurrentProfile As New Profile
+    Public Shared PayamGostar As String = SettingReader.Read("GlobalParameters.PayamGostar", "http://127.0.0.1:8765/gardabex/")
+    Public Shared WebserviceAddress As String = SettingReader.Read("GlobalParameters.WebserviceAddress", "http://127.0.0.1:8765/gardabex")
+    Public Shared UrlSoltavan As String = SettingReader.Read("GlobalParameters.UrlSoltavan", "http://127.0.0.1:8765/gardabex")
+    Public Shared RootUrl As String = SettingReader.Read("GlobalParameters.RootUrl", "http://127.0.0.1:8765/gardabex")
+    Public Shared ServerUrl As String = SettingReader.Read("GlobalParameters.ServerUrl", "http://127.0.0.1:8765/gardabex/")
+    Public Shared BaseURL As String = SettingReader.Read("GlobalParameters.BaseURL", "http://127.0.0.1:8765/gardabex")
+    Public Shared PatientReceptionPath As String = SettingReader.Read("GlobalParameters.PatientReceptionPath", "/PatientReception/")
+    Public Shared ServiceUrl As String = SettingReader.Read("GlobalParameters.ServiceUrl", "http://127.0.0.1:8765/gardabex/")
+    ''' <summary>The clinics whose day lists the kiosk shows, comma-separated in the setting.</summary>
+    Public Shared DefaultClinicCode As String() = SettingReader.Read("GlobalParameters.DefaultClinicCode", "").Split(","c)
+    Public Shared FacilityName As String = SettingReader.Read("GlobalParameters.FacilityName", "")
+    ''' <summary>2: a payment without a reception code registers the visit first.</summary>
+    Public Shared ReceptionMode As Integer = SettingReader.Read("GlobalParameters.ReceptionMode", 2)
+    Public Shared SettlementId1, SettlementId2, PosTerminalCode, PosMerchantCode As ULong
+
+    ''' <summary>Appends the exception to Errors.log beside the program; shows it too when show is True.</summary>
+    Public Shared Sub WriteLog(ex As Exception, show As Boolean)
+        Try
+            IO.File.AppendAllText(AppDomain.CurrentDomain.BaseDirectory & "Errors.log", Now.ToString("s") & " " & ex.Message & vbCrLf)
+        Catch
+        End Try
+        If show Then MsgBox(ex.Message)
+    End Sub
+End Class
+End Namespace
