@@ -1,7 +1,7 @@
 Namespace My.Resources
     ''' <summary>The strings of Resource1.resx.</summary>
     Friend Class Resource1
-        Private Shared ReadOnly Manager As New Global.System.Resources.ResourceManager("My.Resources.Resource1", GetType(Resource1).Assembly)
+        Private Shared ReadOnly Manager As New Global.System.Resources.ResourceManager("Resource1", GetType(Resource1).Assembly)
 
         Friend Shared ReadOnly Property ET3HTTPServSettings As String
             Get
