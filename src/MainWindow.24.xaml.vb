@@ -346,7 +346,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub MS_PatientReceptionSend(ByVal _Patient As MelriLioModule.Patient) Handles MS.PatientReceptionSend
-        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New PatientDelegate(AddressOf _PatientReceptionSend), _Patient)
+        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New PatientDelegate(AddressOf ReceptionOnExecuted), _Patient)
     End Sub
 End Class
 
