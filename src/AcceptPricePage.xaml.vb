@@ -29,11 +29,11 @@ Public Class AcceptPricePage
             ' Patient is used here even for a flight, so it must be set before the page loads; if
             ' it is Nothing, the error goes to the Catch and the page is left unbuilt.
             Patient.SelectedItems = New List(Of String)
-            Brirezo.MainWindow.DBGridInvoker.Invoke(System.Windows.Threading.DispatcherPriority.Background, New Brirezo.MainWindow.DBGridDelegate(AddressOf Brirezo.MainWindow.DBGrid), Brirezo.MainWindow.DBGridState.Accept)
+            MainDispatcher.Invoke(System.Windows.Threading.DispatcherPriority.Background, New Brirezo.MainWindow.DBGridDelegate(AddressOf Brirezo.MainWindow.DBGrid), Brirezo.MainWindow.DBGridState.Accept)
 
 
-            Me.Width = MainWindow.ScreenWidth
-            Me.Height = MainWindow.ScreenHeight
+            Me.Width = ScreenWidth
+            Me.Height = ScreenHeight
 
             Dim bg As New ImageBrush(New BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory + "\images\AcceptTemplate.png")))
             Me.Background = bg
@@ -41,7 +41,7 @@ Public Class AcceptPricePage
 
 
             Dim SY As Integer = 200
-            Title.Margin = New Thickness(0, (SY + 220) * MainWindow.BaseVerSalce, 0, 0)
+            Title.Margin = New Thickness(0, (SY + 220) * ScreenRatio.ResolutionY, 0, 0)
 
             BackIma = NewImage(0, SY + 186, 0, 0, "arrow.png", "Green", True)
             MainGrid.Children.Add(BackIma)
@@ -49,11 +49,11 @@ Public Class AcceptPricePage
             ' same area.
             Panel.SetZIndex(BackIma, -1)
 
-            MainGrid.Width = MainWindow.ScreenWidth
-            MainGrid.Height = MainWindow.ScreenHeight
+            MainGrid.Width = ScreenWidth
+            MainGrid.Height = ScreenHeight
             ' This is 60% of the screen width divided by BaseHorSalce, and it is the common width
             ' for all text rows.
-            Dim TextW As Integer = MainWindow.ScreenWidth * 0.6 / MainWindow.BaseHorSalce
+            Dim TextW As Integer = ScreenWidth * 0.6 / ScreenRatio.ResolutionX
 
 
             If Travel.OriginName Is Nothing AndAlso TravelCondition.OriginName IsNot Nothing Then
@@ -118,17 +118,17 @@ Public Class AcceptPricePage
                     ' one used must be at least that long. ENDRates has no Nothing check and must
                     ' always be present.
                     For J As Integer = 0 To Patient.PatientRates.Count - 1
-                        MainGrid.Children.Add(NewImage(0, SY + 50, Convert.ToInt32(MainWindow.ScreenWidth / MainWindow.BaseHorSalce), 100, "بیمار شماره " & J, "B Roya Bold", True))
+                        MainGrid.Children.Add(NewImage(0, SY + 50, Convert.ToInt32(ScreenWidth / ScreenRatio.ResolutionX), 100, "بیمار شماره " & J, "B Roya Bold", True))
                         Dim SubButton As Image
                         ' The only difference between the modes is the button colour: blue for
                         ' toggle (multi-select), green for pick-and-go.
                         If MainWindow.MultiSelect Then
-                            SubButton = NewImage(Convert.ToInt32(-MainWindow.ScreenWidth / MainWindow.BaseHorSalce + 180), SY + 65, 160, 70, "-" & J, "Blue", True)
+                            SubButton = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "Blue", True)
                         Else
-                            SubButton = NewImage(Convert.ToInt32(-MainWindow.ScreenWidth / MainWindow.BaseHorSalce + 180), SY + 65, 160, 70, "-" & J, "Green", True)
+                            SubButton = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "Green", True)
                         End If
                         SubButton.Tag = J
-                        If MainWindow.MF Then
+                        If isTouch Then
                             AddHandler SubButton.TouchUp, AddressOf Page_AppDown
                         Else
                             AddHandler SubButton.MouseUp, AddressOf Page_AppDown
@@ -185,10 +185,10 @@ Public Class AcceptPricePage
                     BackIma.Visibility = Visibility.Hidden
                     SY += 130
                     For J As Integer = 0 To Patient.PatientRates.Count - 1
-                        MainGrid.Children.Add(NewImage(0, SY + 50, Convert.ToInt32(MainWindow.ScreenWidth / MainWindow.BaseHorSalce), 100, "بیمار شماره " & J, "B Roya Bold", True))
-                        Dim SubButton As Image = NewImage(Convert.ToInt32(-MainWindow.ScreenWidth / MainWindow.BaseHorSalce + 180), SY + 65, 160, 70, "-" & J, "Blue", True)
+                        MainGrid.Children.Add(NewImage(0, SY + 50, Convert.ToInt32(ScreenWidth / ScreenRatio.ResolutionX), 100, "بیمار شماره " & J, "B Roya Bold", True))
+                        Dim SubButton As Image = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "Blue", True)
                         SubButton.Tag = J
-                        If MainWindow.MF Then
+                        If isTouch Then
                             AddHandler SubButton.TouchUp, AddressOf Page_AppDown
                         Else
                             AddHandler SubButton.MouseUp, AddressOf Page_AppDown
@@ -215,15 +215,12 @@ Public Class AcceptPricePage
                     ' per-visit row.
                     SY = Wi + SY - 996 + 380
 
-                    If MainWindow.NetOp = MainWindow.NetOper.Bimeh_Mostaghim Then
-                        Me.ApproveIma.Visibility = Visibility.Hidden
-                    End If
                 End If
 
             Else
                 ' The origin, the flight label and the destination share one row on purpose, kept
                 ' apart only by their left, centre and right alignment.
-                Dim OriginText As System.Windows.Controls.TextBox = NewTextBox(0, SY + 290, TextW, 70, Travel.OriginName & " به " & Travel.MoveTime.Hour.ToString("00") & ":" & Travel.MoveTime.Minute & "", "B Roya Bold", "", 24, TextAlignment.Left, Brushes.Black, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
+                Dim OriginText As System.Windows.Controls.TextBox = NewTextBox(0, SY + 290, TextW, 70, Travel.OriginName & " به " & Travel.MoveTime.Hour.ToString("00") & ":" & Travel.MoveTime.Minute.ToString("00") & "", "B Roya Bold", "", 24, TextAlignment.Left, Brushes.Black, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
                 Dim TextSize As Size = MeasureText(OriginText.Text, OriginText.FontFamily, OriginText.FontStyle, OriginText.FontWeight, OriginText.FontStretch, OriginText.FontSize)
                 Dim TextWidth As Integer = TextSize.Width
                 ' The origin line shrinks one point at a time until it is at most TextW / 2.2
@@ -242,7 +239,7 @@ Public Class AcceptPricePage
                 ' Month is 1-based here and indexes Month_Names at Month - 1, so 0 means "no date"
                 ' and skips the line. Month_En follows the same rule below.
                 If TravelCondition.Month > 0 Then
-                    MainGrid.Children.Add(NewTextBox(0, SY + 350, TextW, 70, TravelCondition.Day & " " & Month_Names(TravelCondition.Month - 1) & " " & TravelCondition.Year, "B Roya Bold", "", 32, TextAlignment.Left, Brushes.LimeGreen, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+                    MainGrid.Children.Add(NewTextBox(0, SY + 350, TextW, 70, TravelCondition.Day & " " & ArraySadeySmall(TravelCondition.Month - 1) & " " & TravelCondition.Year, "B Roya Bold", "", 32, TextAlignment.Left, Brushes.LimeGreen, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                 End If
                 If TravelCondition.Month_En > 0 Then
                     MainGrid.Children.Add(NewTextBox(0, SY + 354, TextW, 70, TravelCondition.Day_En & " " & Month_En_Names(TravelCondition.Month_En - 1) & " " & TravelCondition.Year_En, "B Roya Bold", "", 32, TextAlignment.Left, Brushes.LimeGreen, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
@@ -281,7 +278,7 @@ Public Class AcceptPricePage
             MainGrid.Children.Add(ApproveIma)
             ' Only one of TouchUp or MouseUp is wired, because WPF promotes an unhandled touch to
             ' mouse events. Wiring both would run Page_AppDown twice for a single touch.
-            If MainWindow.MF Then
+            If isTouch Then
                 AddHandler ApproveIma.TouchUp, AddressOf Page_AppDown
             Else
                 AddHandler ApproveIma.MouseUp, AddressOf Page_AppDown
@@ -290,6 +287,7 @@ Public Class AcceptPricePage
             ' hidden. Tapping a visit's own button is then the only way on, because that tap both
             ' records the visit and raises ApproveDown_Patient.
             If MainWindow.MDPCCheck = MainWindow.VIPCCheck.MP AndAlso Not MainWindow.MultiSelect AndAlso Patient.PatientRates.Count > 1 Then ApproveIma.Visibility = Visibility.Hidden
+            If MainWindow.MDPCCheck = MainWindow.VIPCCheck.Arrived AndAlso Patient.PatientRates.Count >= 2 AndAlso MainWindow.NetOp = MainWindow.NetOper.Bimeh_Mostaghim Then ApproveIma.Visibility = Visibility.Hidden
             Brirezo.MainWindow.HintGrid.Margin = New Thickness(0, 0, 0, 0)
 
         Catch ex As Exception
@@ -309,9 +307,9 @@ Public Class AcceptPricePage
             ' Every patient mode is handled here; any other MDPCCheck value is treated as a
             ' flight.
             If MainWindow.MDPCCheck = MainWindow.VIPCCheck.TPO Or MainWindow.MDPCCheck = MainWindow.VIPCCheck.TP Or MainWindow.MDPCCheck = MainWindow.VIPCCheck.TCO Or MainWindow.MDPCCheck = MainWindow.VIPCCheck.MPO Or MainWindow.MDPCCheck = MainWindow.VIPCCheck.MP Or MainWindow.MDPCCheck = MainWindow.VIPCCheck.Arrived Or MainWindow.MDPCCheck = MainWindow.VIPCCheck.TC Then
-                ' Per-visit buttons are built from "-" & J and the approve image from
-                ' "Button_Approve.png". This dash test is what separates the two kinds of sender.
-                If sender.Name.Contains("-") Then
+                ' Per-visit buttons carry their visit index J in Tag; the approve image has no Tag.
+                ' This test is what separates the two kinds of sender.
+                If TypeOf sender.Tag Is Integer Then
                     If MainWindow.MultiSelect Then
                         ' Tag holds the visit index J as an Integer, while SelectedItems stores it
                         ' as a String, so this lookup relies on VB's loose comparison between the
@@ -321,10 +319,10 @@ Public Class AcceptPricePage
                         Dim bi As New BitmapImage
                         If RemoveIndex = -1 Then
                             Patient.SelectedItems.Add(CStr(sender.Tag))
-                            bi = NewBitmapImage("+.png", True)
+                            bi = LoadBitmap("+.png", True)
                         Else
                             Patient.SelectedItems.RemoveAt(RemoveIndex)
-                            bi = NewBitmapImage("-.png", True)
+                            bi = LoadBitmap("-.png", True)
                         End If
                         sender.Source = bi
                     Else

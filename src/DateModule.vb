@@ -8,17 +8,9 @@ Namespace Brirezo
 Public Module DateModule
     Private ReadOnly Persian As New PersianCalendar
 
-    ''' <summary>Today as a Persian yyyymmdd.</summary>
-    Public ReadOnly Property NowValue As Integer
-        Get
-            Dim today = Date.Today
-            Return Persian.GetYear(today) * 10000 + Persian.GetMonth(today) * 100 + Persian.GetDayOfMonth(today)
-        End Get
-    End Property
-
     ''' <summary>The Persian date yyyymmdd (0 = today) with its month's name and length and its weekday.</summary>
     Public Function GetFarsiDate(yyyymmdd As Integer) As DateInfo
-        If yyyymmdd = 0 Then yyyymmdd = NowValue
+        If yyyymmdd = 0 Then yyyymmdd = NowDate
         Dim info As New DateInfo With {.Year = yyyymmdd \ 10000, .Month = yyyymmdd \ 100 Mod 100, .FirstDay = yyyymmdd Mod 100}
         Dim day As Date = Persian.ToDateTime(info.Year, info.Month, info.FirstDay, 0, 0, 0, 0)
         info.FarsiDate = info.Year.ToString("0000") & "/" & info.Month.ToString("00") & "/" & info.FirstDay.ToString("00")

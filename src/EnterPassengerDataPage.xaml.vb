@@ -62,8 +62,8 @@ Public Class EnterPassengerDataPage
         ' -3 \ 3 is -1, which differs from passenger 0, so the first call to Butt_Down loads
         ' passenger 0's stored fields into the text boxes.
         _lastStep = -3
-        Me.Width = PageWidth
-        Me.Height = PageHeight
+        Me.Width = ScreenWidth
+        Me.Height = ScreenHeight
         ' Children added to MainGrid later have z-index 0 and would otherwise draw over earlier
         ' ones. A value of 10 keeps these fields and both keyboards above the background and tab
         ' images.
@@ -82,7 +82,7 @@ Public Class EnterPassengerDataPage
         '-------------------------------------------------------
         '---------- Calculating Size of Window -----------------
         '-------------------------------------------------------
-        Dim imageBrush As New Media.ImageBrush(New Media.Imaging.BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory + FindFileForWindth(24))))
+        Dim imageBrush As New Media.ImageBrush(LoadBitmap(FindFileForWindth(24)))
         Me.Background = imageBrush
         Me.MainGrid.VerticalAlignment = Windows.VerticalAlignment.Top
         Me.MainGrid.HorizontalAlignment = Windows.HorizontalAlignment.Center
@@ -112,7 +112,7 @@ Public Class EnterPassengerDataPage
             TxtLastName.Margin = New Thickness(0, (Topp + 500) * ScreenRatio.ResolutionY, 0, 0)
             ImaLastName.Margin = New Thickness(-600 * ScreenRatio.ResolutionX, (Topp + 500) * ScreenRatio.ResolutionY, 0, 0)
         End If
-        Img = FindFileForWrittingImg(FindFileForWindth(1063), True)
+        Img = LoadBitmap(FindFileForWindth(1063), True)
         ImaMelliCode.Width = Img.PixelWidth
         ImaMelliCode.Height = Img.PixelHeight
         ImaMelliCode.Source = Img
@@ -124,15 +124,15 @@ Public Class EnterPassengerDataPage
         ImaFirstName.Source = Img
 
         ImaSelectedTab.Margin = New Thickness(0, Topp * ScreenRatio.ResolutionY, 0, 0)
-        Img = FindFileForWrittingImg(FindFileForWindth(1096), True)
+        Img = LoadBitmap(FindFileForWindth(1096), True)
         ImaSelectedTab.Width = Img.PixelWidth
         ImaSelectedTab.Height = Img.PixelHeight
         ImaSelectedTab.Source = Img
-        Dim BackImage As Image = CreateimgWithTranslate(0, Topp + ImaSelectedTab.Height / ScreenRatio.ResolutionY, 0, 0, FindFileForWindth(1129), FindFileForWindth(1144), True)
+        Dim BackImage As Image = NewImage(0, Topp + ImaSelectedTab.Height / ScreenRatio.ResolutionY, 0, 0, FindFileForWindth(1129), FindFileForWindth(1144), True)
         BackWidth = BackImage.Width
         Dim StartOfSelectedTabs As Integer = (BackWidth - ImaSelectedTab.Width) / ScreenRatio.ResolutionX
         MainGrid.Children.Add(BackImage)
-        WhiteBoxIma = CreateimgWithTranslate(0, 5 + Topp + ImaSelectedTab.Height / ScreenRatio.ResolutionY, 0, 0, FindFileForWindth(1161), FindFileForWindth(1184), True)
+        WhiteBoxIma = NewImage(0, 5 + Topp + ImaSelectedTab.Height / ScreenRatio.ResolutionY, 0, 0, FindFileForWindth(1161), FindFileForWindth(1184), True)
         WhiteBoxIma.Width /= 1.2
         MainGrid.Children.Add(WhiteBoxIma)
 
@@ -179,15 +179,15 @@ Public Class EnterPassengerDataPage
         ' branch of Butt_Down parses back. With a single passenger the first-tab image is used.
         For i = 1 To PassengerCount
             If i = 1 Then
-                FinalImage = CreateimgWithTranslate(StartOfSelectedTabs, Topp, 0, 0, FindFileForWindth(1215) & i, FindFileForWindth(1234), True)
+                FinalImage = NewImage(StartOfSelectedTabs, Topp, 0, 0, FindFileForWindth(1215) & i, FindFileForWindth(1234), True)
             ElseIf i = PassengerCount Then
-                FinalImage = CreateimgWithTranslate(StartOfSelectedTabs, Topp, 0, 0, FindFileForWindth(1215) & i, FindFileForWindth(1253), True)
+                FinalImage = NewImage(StartOfSelectedTabs, Topp, 0, 0, FindFileForWindth(1215) & i, FindFileForWindth(1253), True)
             Else
-                FinalImage = CreateimgWithTranslate(StartOfSelectedTabs, Topp, 0, 0, FindFileForWindth(1215) & i, FindFileForWindth(1270), True)
+                FinalImage = NewImage(StartOfSelectedTabs, Topp, 0, 0, FindFileForWindth(1215) & i, FindFileForWindth(1270), True)
             End If
             MainGrid.Children.Add(FinalImage)
             If isTouch Then AddHandler FinalImage.TouchUp, AddressOf Butt_Down Else AddHandler FinalImage.MouseUp, AddressOf Butt_Down
-            MainGrid.Children.Add(CreateTextBoxWithTranslate(StartOfSelectedTabs, Topp + 50, FinalImage.Width / ScreenRatio.ResolutionX, 50, Places(i - 1), FindFileForWindth(1285) & i, FindFileForWindth(158), 26, TextAlignment.Center, Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
+            MainGrid.Children.Add(NewTextBox(StartOfSelectedTabs, Topp + 50, FinalImage.Width / ScreenRatio.ResolutionX, 50, Places(i - 1), FindFileForWindth(1285) & i, FindFileForWindth(158), 26, TextAlignment.Center, Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
             ' Each tab steps left by 2 * width + 1, matching the 2 * (W + 0.5) spacing used for
             ' ImaSelectedTab in Butt_Down.
             StartOfSelectedTabs -= (2 * FinalImage.Width / ScreenRatio.ResolutionX + 1)
@@ -197,7 +197,7 @@ Public Class EnterPassengerDataPage
         '---------- Making and drawing Approve Button ----------
         '-------------------------------------------------------
 
-        Approve = CreateimgWithTranslate(0, Topp + 600, 0, 0, FindFileForWindth(819), FindFileForWindth(493), True)
+        Approve = NewImage(0, Topp + 600, 0, 0, FindFileForWindth(819), FindFileForWindth(493), True)
         If isTouch Then AddHandler Approve.TouchUp, AddressOf Butt_Down Else AddHandler Approve.MouseUp, AddressOf Butt_Down
         MainGrid.Children.Add(Approve)
         Approve.Visibility = Visibility.Hidden
@@ -206,7 +206,7 @@ Public Class EnterPassengerDataPage
         '---------- Making and drawing Delete Button -----------
         '-------------------------------------------------------
 
-        ImageDel = CreateimgWithTranslate(0, Topp + 500, 60, 60, FindFileForWindth(1304), FindFileForWindth(1317), True)
+        ImageDel = NewImage(0, Topp + 500, 60, 60, FindFileForWindth(1304), FindFileForWindth(1317), True)
         MainGrid.Children.Add(ImageDel)
         If isTouch Then
             AddHandler ImaMelliCode.TouchDown, AddressOf Butt_Down
@@ -233,13 +233,13 @@ Public Class EnterPassengerDataPage
 
         CreateFaaleKey(Topp + 740)
         CreateNumberKey(Topp + 410)
-        MainGrid.Children.Add(CreateTextBoxWithTranslate(690 * ScreenRatio.ResolutionX, TxtMelliCode.Margin.Top + 5 * ScreenRatio.ResolutionY, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1358), FindFileForWindth(1371), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
+        MainGrid.Children.Add(NewTextBox(690 * ScreenRatio.ResolutionX, TxtMelliCode.Margin.Top + 5 * ScreenRatio.ResolutionY, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1358), FindFileForWindth(1371), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
         If isSampleLastName = True Then
-            MainGrid.Children.Add(CreateTextBoxWithTranslate(690 * ScreenRatio.ResolutionX, TxtLastName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1402), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
-            MainGrid.Children.Add(CreateTextBoxWithTranslate(690 * ScreenRatio.ResolutionX, TxtFirstName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1458), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
+            MainGrid.Children.Add(NewTextBox(690 * ScreenRatio.ResolutionX, TxtLastName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1402), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+            MainGrid.Children.Add(NewTextBox(690 * ScreenRatio.ResolutionX, TxtFirstName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1458), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
         Else
-            MainGrid.Children.Add(CreateTextBoxWithTranslate(690 * ScreenRatio.ResolutionX, TxtFirstName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1458), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
-            MainGrid.Children.Add(CreateTextBoxWithTranslate(690 * ScreenRatio.ResolutionX, TxtLastName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1402), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
+            MainGrid.Children.Add(NewTextBox(690 * ScreenRatio.ResolutionX, TxtFirstName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1458), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+            MainGrid.Children.Add(NewTextBox(690 * ScreenRatio.ResolutionX, TxtLastName.Margin.Top + 5, 200 * ScreenRatio.ResolutionX, 50 * ScreenRatio.ResolutionY, FindFileForWindth(1402), FindFileForWindth(1429), FindFileForWindth(158), 24 * ScreenRatio.ResolutionX, TextAlignment.Left, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
         End If
         ' Upper bound for regrowing the name font after a delete.
         MaxTitleSize = TxtLastName.FontSize
@@ -371,7 +371,7 @@ AfterStep3:
                     End If
                     ' For DraravoTour only the ID is required, and the IDs are joined onto
                     ' Travel.MelliCode separated by FindWord(1651).
-                    If AppConfig.ProjectRefrence = Projects.DraravoTour Then
+                    If AppConfig.ProjectRefrence = Projects.DraravoTour OrElse MelliCodeOnly Then
                         If i > 0 Then Travel.MelliCode = Travel.MelliCode & FindWord(1651)
                         Travel.MelliCode = Travel.MelliCode & Passengers(i).MelliCode
                     Else
@@ -442,7 +442,7 @@ AfterStep3:
                     ' and the label re-enters the Mod 0 handling without repeating the validation
                     ' above. Example: _Step 4 becomes 6, which saves passenger index 1 when the
                     ' press was real.
-                    If AppConfig.ProjectRefrence = Projects.DraravoTour Then
+                    If AppConfig.ProjectRefrence = Projects.DraravoTour OrElse MelliCodeOnly Then
                         Passengers(_Step \ 3).MelliCode = TxtMelliCode.Text
                         Travel.SelectedSeats(_Step \ 3).MelliCode = TxtMelliCode.Text
                         _Step += 2
@@ -564,24 +564,24 @@ AfterStep3:
                 ' Each field frame shows FindFileForWindth(1063) when its field is active and
                 ' FindFileForWindth(1983) otherwise, read from the same black-foreground flag.
                 If TxtMelliCode.Foreground Is Brushes.Black Then
-                    Dim Img As BitmapImage = FindFileForWrittingImg(FindFileForWindth(1063), True)
+                    Dim Img As BitmapImage = LoadBitmap(FindFileForWindth(1063), True)
                     ImaMelliCode.Source = Img
                 Else
-                    Dim Img As BitmapImage = FindFileForWrittingImg(FindFileForWindth(1983), True)
+                    Dim Img As BitmapImage = LoadBitmap(FindFileForWindth(1983), True)
                     ImaMelliCode.Source = Img
                 End If
                 If TxtLastName.Foreground Is Brushes.Black Then
-                    Dim Img As BitmapImage = FindFileForWrittingImg(FindFileForWindth(1063), True)
+                    Dim Img As BitmapImage = LoadBitmap(FindFileForWindth(1063), True)
                     ImaLastName.Source = Img
                 Else
-                    Dim Img As BitmapImage = FindFileForWrittingImg(FindFileForWindth(1983), True)
+                    Dim Img As BitmapImage = LoadBitmap(FindFileForWindth(1983), True)
                     ImaLastName.Source = Img
                 End If
                 If TxtFirstName.Foreground Is Brushes.Black Then
-                    Dim Img As BitmapImage = FindFileForWrittingImg(FindFileForWindth(1063), True)
+                    Dim Img As BitmapImage = LoadBitmap(FindFileForWindth(1063), True)
                     ImaFirstName.Source = Img
                 Else
-                    Dim Img As BitmapImage = FindFileForWrittingImg(FindFileForWindth(1983), True)
+                    Dim Img As BitmapImage = LoadBitmap(FindFileForWindth(1983), True)
                     ImaFirstName.Source = Img
                 End If
 
@@ -591,9 +591,9 @@ AfterStep3:
                 If SelectedKey IsNot Nothing AndAlso SelectedKey.Name <> "" Then
                     Dim Img As BitmapImage
                     If SelectedKey.Name.Contains(FindWord(2020)) Then
-                        Img = FindFileForWrittingImg(KeyDelImaName, True)
+                        Img = LoadBitmap(KeyDelImaName, True)
                     Else
-                        Img = FindFileForWrittingImg(KeyImaName, True)
+                        Img = LoadBitmap(KeyImaName, True)
                     End If
                     SelectedKey.Source = Img
                 End If
@@ -689,17 +689,17 @@ AfterStep3:
             Dim Img As New BitmapImage
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name.Contains(FindWord(2020)) Then
-                    Img = FindFileForWrittingImg(KeyDelImaName, True)
+                    Img = LoadBitmap(KeyDelImaName, True)
                 ElseIf SelectedKey.Name.Contains(FindWord(2073)) Then
-                    Img = FindFileForWrittingImg(KeySpaceImaName, True)
+                    Img = LoadBitmap(KeySpaceImaName, True)
                 Else
-                    Img = FindFileForWrittingImg(KeyImaName, True)
+                    Img = LoadBitmap(KeyImaName, True)
                 End If
                 SelectedKey.Source = Img
             End If
             Dim i As Integer
             Img = New BitmapImage
-            Img = FindFileForWrittingImg(KeyDelImaName & FindWord(2076), True)
+            Img = LoadBitmap(KeyDelImaName & FindWord(2076), True)
             ImageDel.Source = Img
             SelectedKey = sender
             ' Delete on empty input only repaints.
@@ -718,22 +718,22 @@ AfterStep3:
 
     Private Sub Ima_MelliCode_Del_Down(sender As Image, e As EventArgs)
         firstclick = True
-        timer1.Stop()
-        timer_2.Stop()
+        ClickPlayer.Stop()
+        VoicePlayer.Stop()
         MainDispatcher.Invoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.DeleteKey)
         Dim Img As New BitmapImage
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains(FindWord(2020)) Then
-                Img = FindFileForWrittingImg(KeyDelImaName, True)
+                Img = LoadBitmap(KeyDelImaName, True)
             ElseIf SelectedKey.Name.Contains(FindWord(2073)) Then
-                Img = FindFileForWrittingImg(KeySpaceImaName, True)
+                Img = LoadBitmap(KeySpaceImaName, True)
             Else
-                Img = FindFileForWrittingImg(KeyImaName, True)
+                Img = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = Img
         End If
         Img = New BitmapImage
-        Img = FindFileForWrittingImg(KeyDelImaName & FindWord(2076), True)
+        Img = LoadBitmap(KeyDelImaName & FindWord(2076), True)
         ImageDel.Source = Img
     End Sub
 
@@ -741,16 +741,16 @@ AfterStep3:
         ' Arms Ima_Key_Up. The previously pressed key gets its normal image, and this key shows
         ' the pressed one.
         firstclick = True
-        timer1.Stop()
-        timer_2.Stop()
+        ClickPlayer.Stop()
+        VoicePlayer.Stop()
         Dim Img As New BitmapImage
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains(FindWord(2020)) Then
-                Img = FindFileForWrittingImg(KeyDelImaName, True)
+                Img = LoadBitmap(KeyDelImaName, True)
             ElseIf SelectedKey.Name.Contains(FindWord(2073)) Then
-                Img = FindFileForWrittingImg(KeySpaceImaName, True)
+                Img = LoadBitmap(KeySpaceImaName, True)
             Else
-                Img = FindFileForWrittingImg(KeyImaName, True)
+                Img = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = Img
         End If
@@ -758,9 +758,9 @@ AfterStep3:
         MainDispatcher.Invoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.KeyPress)
         Img = New BitmapImage
         If sender.Name.Contains(FindWord(2073)) Then
-            Img = FindFileForWrittingImg(KeySpaceImaName & FindWord(2076), True)
+            Img = LoadBitmap(KeySpaceImaName & FindWord(2076), True)
         Else
-            Img = FindFileForWrittingImg(KeyImaName & FindWord(2076), True)
+            Img = LoadBitmap(KeyImaName & FindWord(2076), True)
         End If
         sender.Source = Img
     End Sub
@@ -770,11 +770,11 @@ AfterStep3:
             Dim Img As New BitmapImage
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name.Contains(FindWord(2020)) Then
-                    Img = FindFileForWrittingImg(KeyDelImaName, True)
+                    Img = LoadBitmap(KeyDelImaName, True)
                 ElseIf SelectedKey.Name.Contains(FindWord(2073)) Then
-                    Img = FindFileForWrittingImg(KeySpaceImaName, True)
+                    Img = LoadBitmap(KeySpaceImaName, True)
                 Else
-                    Img = FindFileForWrittingImg(KeyImaName, True)
+                    Img = LoadBitmap(KeyImaName, True)
                 End If
                 SelectedKey.Source = Img
             End If
@@ -783,9 +783,9 @@ AfterStep3:
             Img = New BitmapImage
 
             If sender.Name.Contains(FindWord(2073)) Then
-                Img = FindFileForWrittingImg(KeySpaceImaName & FindWord(2076), True)
+                Img = LoadBitmap(KeySpaceImaName & FindWord(2076), True)
             Else
-                Img = FindFileForWrittingImg(KeyImaName & FindWord(2076), True)
+                Img = LoadBitmap(KeyImaName & FindWord(2076), True)
             End If
 
             sender.Source = Img
@@ -818,7 +818,7 @@ AfterStep3:
                 ' Sounds the alarm and sets Complete whenever the ID has no padding left,
                 ' including on every further press once it is full.
                 If ActiveTxt.Text.Contains(FindWord(1600)) = False Then
-                    MainDispatcher.Invoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetAlarm), Alarms.Complete)
+                    MainDispatcher.Invoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Complete)
                     Complete = True
                 Else
                     Complete = False
@@ -830,7 +830,7 @@ AfterStep3:
 
     Private Sub CreateNumberKey(ByVal Topp As Integer)
         Dim Img As New BitmapImage
-        Dim CorrectTextImg As Image = CreateimgWithTranslate(0, Topp - 10, 0, 0, FindFileForWindth(2090), FindFileForWindth(2105), True)
+        Dim CorrectTextImg As Image = NewImage(0, Topp - 10, 0, 0, FindFileForWindth(2090), FindFileForWindth(2105), True)
         NumGrid.Children.Add(CorrectTextImg)
 
         Dim i As Integer
@@ -850,7 +850,7 @@ AfterStep3:
         Dim RowNumApp() As Integer = {RowPoint(0), RowPoint(1), RowPoint(2), RowPoint(0), RowPoint(1), RowPoint(2), RowPoint(0), RowPoint(1), RowPoint(2), RowPoint(1)}
         Dim ColumnNumApp() As Integer = {ColumnPoint(0), ColumnPoint(0), ColumnPoint(0), ColumnPoint(1), ColumnPoint(1), ColumnPoint(1), ColumnPoint(2), ColumnPoint(2), ColumnPoint(2), ColumnPoint(3)}
         For i = 0 To ImageKeyArr.Length - 1
-            ImageKeyArr(i) = CreateimgWithTranslate(RowNumApp(i), ColumnNumApp(i), 0, 0, ImaName(i), FindWord(2027), True)
+            ImageKeyArr(i) = NewImage(RowNumApp(i), ColumnNumApp(i), 0, 0, ImaName(i), FindWord(2027), True)
             NumGrid.Children.Add(ImageKeyArr(i))
             If isTouch Then
                 AddHandler ImageKeyArr(i).TouchDown, AddressOf Ima_Key_Down
@@ -859,7 +859,7 @@ AfterStep3:
                 AddHandler ImageKeyArr(i).MouseDown, AddressOf Ima_Key_Down
                 AddHandler ImageKeyArr(i).MouseUp, AddressOf Ima_Key_Up
             End If
-            NumGrid.Children.Add(CreateTextBoxWithTranslate(RowNumApp(i) * ScreenRatio.ResolutionX, ColumnNumApp(i) * ScreenRatio.ResolutionY, ImageKeyArr(i).Width, ImageKeyArr(i).Height, ImaName(i).Replace(FindWord(2083), ""), FindWord(2224) & ImaName(i).Replace(FindWord(2083), ""), FindWord(158), 64 * ScreenRatio.ResolutionX, TextAlignment.Center, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxKind.Normal, False))
+            NumGrid.Children.Add(NewTextBox(RowNumApp(i) * ScreenRatio.ResolutionX, ColumnNumApp(i) * ScreenRatio.ResolutionY, ImageKeyArr(i).Width, ImageKeyArr(i).Height, ImaName(i).Replace(FindWord(2083), ""), FindWord(2224) & ImaName(i).Replace(FindWord(2083), ""), FindWord(158), 64 * ScreenRatio.ResolutionX, TextAlignment.Center, Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
         Next
 
     End Sub
@@ -867,7 +867,7 @@ AfterStep3:
 
     Private Sub CreateKeyBoardKey(ByVal Topp As Integer)
         Dim Img As New BitmapImage
-        Dim CorrectTextImg As Image = CreateimgWithTranslate(0, Topp - 10, 0, 0, FindFileForWindth(2090), FindFileForWindth(2105), True)
+        Dim CorrectTextImg As Image = NewImage(0, Topp - 10, 0, 0, FindFileForWindth(2090), FindFileForWindth(2105), True)
         KeyGrid.Children.Add(CorrectTextImg)
 
         Dim i As Integer
@@ -897,7 +897,7 @@ AfterStep3:
             ImageKeysArr(i).Width = 75 * ScreenRatio.ResolutionX
             ImageKeysArr(i).Height = 150 * ScreenRatio.ResolutionY
             Img = New BitmapImage
-            Img = FindFileForWrittingImg(FindWord(2491), True)
+            Img = LoadBitmap(FindWord(2491), True)
             ImageKeysArr(i).Source = Img
             ImageKeysArr(i).Margin = New Thickness(RowNumApp(i), ColumnNumApp(i), 0, 0)
             KeyGrid.Children.Add(ImageKeysArr(i))
@@ -932,7 +932,7 @@ AfterStep3:
 
     Private Sub CreateFaaleKey(ByVal Topp As Integer)
         Dim Img As New BitmapImage
-        Dim CorrectTextImg As Image = CreateimgWithTranslate(0, Topp - 10, 0, 0, FindFileForWindth(2090), FindFileForWindth(2105), True)
+        Dim CorrectTextImg As Image = NewImage(0, Topp - 10, 0, 0, FindFileForWindth(2090), FindFileForWindth(2105), True)
         KeyGrid.Children.Add(CorrectTextImg)
 
         Dim i As Integer
@@ -967,10 +967,10 @@ AfterStep3:
             ' The space key is 525 wide, the width of seven 75-wide keys, and is labelled
             ' FindWord(146).
             If ImageKeysArr(i).Name = FindWord(2824) Then
-                Img = FindFileForWrittingImg(FindWord(1044), True)
+                Img = LoadBitmap(FindWord(1044), True)
                 ImageKeysArr(i).Width = 525 * ScreenRatio.ResolutionX
             Else
-                Img = FindFileForWrittingImg(FindWord(2048), True)
+                Img = LoadBitmap(FindWord(2048), True)
                 ImageKeysArr(i).Width = 75 * ScreenRatio.ResolutionX
             End If
             ImageKeysArr(i).Source = Img
@@ -1016,16 +1016,16 @@ AfterStep3:
         ' Runs for every text change, including loads. The font only narrows to fit, except after
         ' a delete press: then it first grows while the text is narrower than the box and below
         ' MaxTitleSize, and the shrink loop brings it back under Width - 5.
-        Dim Size As Integer = FormattedText(sender.Text, sender.FontFamily, sender.FontStyle, sender.FontWeight, sender.FontStretch, sender.FontSize).Width
+        Dim Size As Integer = MeasureText(sender.Text, sender.FontFamily, sender.FontStyle, sender.FontWeight, sender.FontStretch, sender.FontSize).Width
         If SelectedKey IsNot Nothing AndAlso SelectedKey.Name = ImageDel.Name Then
             Do While Size < sender.Width + 5 And sender.FontSize < MaxTitleSize
                 sender.FontSize += 1
-                Size = FormattedText(sender.Text, sender.FontFamily, sender.FontStyle, sender.FontWeight, sender.FontStretch, sender.FontSize).Width
+                Size = MeasureText(sender.Text, sender.FontFamily, sender.FontStyle, sender.FontWeight, sender.FontStretch, sender.FontSize).Width
             Loop
         End If
         Do While Size > sender.Width - 5
             sender.FontSize -= 1
-            Size = FormattedText(sender.Text, sender.FontFamily, sender.FontStyle, sender.FontWeight, sender.FontStretch, sender.FontSize).Width
+            Size = MeasureText(sender.Text, sender.FontFamily, sender.FontStyle, sender.FontWeight, sender.FontStretch, sender.FontSize).Width
         Loop
 
     End Sub

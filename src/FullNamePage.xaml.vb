@@ -44,8 +44,8 @@ Public Class FullNamePage
     Private Sub FullName_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
 
-        Width = GlobalModule.ScreenWidth
-        Height = GlobalModule.ScreenHeight
+        Width = ScreenWidth
+        Height = ScreenHeight
 
         ' Z-index 10 keeps these text boxes above the images added to MainGrid later. Without it,
         ' those images would draw on top of the text.
@@ -54,7 +54,7 @@ Public Class FullNamePage
         Panel.SetZIndex(HintTxt, 10)
 
         Dim BackGrBackCol As New ImageBrush With {
-            .ImageSource = New BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory & StringTable.GetString(24)))
+            .ImageSource = LoadBitmap(StringTable.GetString(24))
         }
         Background = BackGrBackCol
 
@@ -68,43 +68,43 @@ Public Class FullNamePage
         Dim GraphicBmpImg As New BitmapImage
         ' Offsets are in design units scaled by ScaleY. For example, the title sits at (80 + 280)
         ' × ScaleY = 360 × ScaleY.
-        Title.Margin = New Thickness(0, CType(((TopMargin + 280) * GlobalModule.Ratio.ScaleY), Double), 0, 0)
-        InputTxt.Margin = New Thickness(0, CType(((TopMargin + 380 + 5) * GlobalModule.Ratio.ScaleY), Double), 0, 0)
-        HintTxt.Margin = New Thickness(0, CType(((TopMargin + 460) * GlobalModule.Ratio.ScaleY), Double), 0, 0)
+        Title.Margin = New Thickness(0, CType(((TopMargin + 280) * ScreenRatio.ResolutionY), Double), 0, 0)
+        InputTxt.Margin = New Thickness(0, CType(((TopMargin + 380 + 5) * ScreenRatio.ResolutionY), Double), 0, 0)
+        HintTxt.Margin = New Thickness(0, CType(((TopMargin + 460) * ScreenRatio.ResolutionY), Double), 0, 0)
 
         Title.Text = StringTable.GetString(2922)
         HintTxt.Text = StringTable.GetString(2993)
         HintTxt.FontFamily = New FontFamily(StringTable.GetString(158))
         InputTxt.FontFamily = New FontFamily(StringTable.GetString(158))
 
-        InputTxt.FontSize = CType((32 * GlobalModule.Ratio.ScaleX), Double)
-        HintTxt.FontSize = CType((32 * GlobalModule.Ratio.ScaleX), Double)
+        InputTxt.FontSize = CType((32 * ScreenRatio.ResolutionX), Double)
+        HintTxt.FontSize = CType((32 * ScreenRatio.ResolutionX), Double)
         HintTxt.Foreground = Brushes.LimeGreen
 
         HintTxt.FlowDirection = FlowDirection.RightToLeft
 
 
-        Dim MainForm1 As Image = GlobalModule.CreateImage(0, TopMargin + 240, 0, 0, StringTable.GetString(1129), StringTable.GetString(3038), True)
+        Dim MainForm1 As Image = NewImage(0, TopMargin + 240, 0, 0, StringTable.GetString(1129), StringTable.GetString(3038), True)
         MainGrid.Children.Add(MainForm1)
 
-        WhiteBoxIma = GlobalModule.CreateImage(0, TopMargin + 375, 0, 0, StringTable.GetString(1161), StringTable.GetString(1184), True)
+        WhiteBoxIma = NewImage(0, TopMargin + 375, 0, 0, StringTable.GetString(1161), StringTable.GetString(1184), True)
         MainGrid.Children.Add(WhiteBoxIma)
 
-        ImageDel = GlobalModule.CreateImage(500, TopMargin + 375, 70, 70, StringTable.GetString(1304), StringTable.GetString(1317), True)
+        ImageDel = NewImage(500, TopMargin + 375, 70, 70, StringTable.GetString(1304), StringTable.GetString(1317), True)
         MainGrid.Children.Add(ImageDel)
 
-        Approve = GlobalModule.CreateImage(0, TopMargin + 530, 0, 0, StringTable.GetString(819), StringTable.GetString(493), True)
+        Approve = NewImage(0, TopMargin + 530, 0, 0, StringTable.GetString(819), StringTable.GetString(493), True)
 
         ' Only one event family is hooked. On a touch screen, a touch that WPF also promotes to
         ' mouse events is therefore handled once.
-        If GlobalModule.IsTouchScreen = True Then
+        If isTouch = True Then
             AddHandler Approve.TouchUp, AddressOf Approve_Down
         Else
             AddHandler Approve.MouseUp, AddressOf Approve_Down
         End If
         MainGrid.Children.Add(Approve)
 
-        If GlobalModule.IsTouchScreen = True Then
+        If isTouch = True Then
             AddHandler ImageDel.TouchDown, AddressOf Ima_Del_Down
             AddHandler ImageDel.TouchUp, AddressOf Ima_Del_Up
         Else
@@ -169,17 +169,18 @@ Public Class FullNamePage
             Dim GraphicBmpImg As New BitmapImage
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name.Contains(StringTable.GetString(2020)) Then
-                    GraphicBmpImg = GlobalModule.LoadBitmap(KeyDelImaName, True)
+                    GraphicBmpImg = LoadBitmap(KeyDelImaName, True)
                 ElseIf SelectedKey.Name.Contains(StringTable.GetString(2073)) Then
-                    GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName, True)
+                    GraphicBmpImg = LoadBitmap(KeySpaceImaName, True)
                 Else
-                    GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName, True)
+                    GraphicBmpImg = LoadBitmap(KeyImaName, True)
                 End If
+                SelectedKey.Source = GraphicBmpImg
             End If
 
             GraphicBmpImg = New BitmapImage
 
-            GraphicBmpImg = GlobalModule.LoadBitmap(KeyDelImaName + StringTable.GetString(2076), True)
+            GraphicBmpImg = LoadBitmap(KeyDelImaName + StringTable.GetString(2076), True)
             ImageDel.Source = GraphicBmpImg
 
             SelectedKey = sender
@@ -199,11 +200,11 @@ Public Class FullNamePage
 
     Private Sub Ima_Del_Down(sender As Image, e As EventArgs)
         KeyPressed = True
-        SoundModule.ClickPlayer.Stop()
-        SoundModule.VoicePlayer.Stop()
+        ClickPlayer.Stop()
+        VoicePlayer.Stop()
         ' Both players are stopped first so sounds from fast presses do not overlap. The sound is
         ' queued through the dispatcher at Background priority.
-        CallByName(SoundModule.UiDispatcher, StringTable.GetString(1), CallType.Method, DispatcherPriority.Background, New SoundModule.PlaySoundHandler(AddressOf SoundModule.PlaySound), SoundModule.Sounds.Delete)
+        CallByName(MainDispatcher, StringTable.GetString(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.DeleteKey)
 
         Dim GraphicBmpImg As New BitmapImage
 
@@ -212,11 +213,11 @@ Public Class FullNamePage
         ' is a letter key.
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains(StringTable.GetString(2020)) Then
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeyDelImaName, True)
+                GraphicBmpImg = LoadBitmap(KeyDelImaName, True)
             ElseIf SelectedKey.Name.Contains(StringTable.GetString(2073)) Then
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName, True)
+                GraphicBmpImg = LoadBitmap(KeySpaceImaName, True)
             Else
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName, True)
+                GraphicBmpImg = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = GraphicBmpImg
         End If
@@ -225,38 +226,38 @@ Public Class FullNamePage
 
         GraphicBmpImg = New BitmapImage
 
-        GraphicBmpImg = GlobalModule.LoadBitmap(KeyDelImaName + StringTable.GetString(2076), True)
+        GraphicBmpImg = LoadBitmap(KeyDelImaName + StringTable.GetString(2076), True)
         ImageDel.Source = GraphicBmpImg
     End Sub
 
 
     Private Sub Ima_Key_Down(sender As Image, e As EventArgs)
         KeyPressed = True
-        SoundModule.ClickPlayer.Stop()
-        SoundModule.VoicePlayer.Stop()
+        ClickPlayer.Stop()
+        VoicePlayer.Stop()
         Dim GraphicBmpImg As New BitmapImage
 
 
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains(StringTable.GetString(2020)) Then
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeyDelImaName, True)
+                GraphicBmpImg = LoadBitmap(KeyDelImaName, True)
             ElseIf SelectedKey.Name.Contains(StringTable.GetString(2073)) Then
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName, True)
+                GraphicBmpImg = LoadBitmap(KeySpaceImaName, True)
             Else
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName, True)
+                GraphicBmpImg = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = GraphicBmpImg
         End If
 
         SelectedKey = sender
-        CallByName(SoundModule.UiDispatcher, StringTable.GetString(1), CallType.Method, DispatcherPriority.Background, New SoundModule.PlaySoundHandler(AddressOf SoundModule.PlaySound), SoundModule.Sounds.Key)
+        CallByName(MainDispatcher, StringTable.GetString(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.KeyPress)
 
         GraphicBmpImg = New BitmapImage
 
         If sender.Name.Contains(StringTable.GetString(2073)) Then
-            GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName + StringTable.GetString(2076), True)
+            GraphicBmpImg = LoadBitmap(KeySpaceImaName + StringTable.GetString(2076), True)
         Else
-            GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName + StringTable.GetString(2076), True)
+            GraphicBmpImg = LoadBitmap(KeyImaName + StringTable.GetString(2076), True)
         End If
 
         sender.Source = GraphicBmpImg
@@ -274,21 +275,22 @@ Public Class FullNamePage
             Dim GraphicBmpImg As New BitmapImage
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name.Contains(StringTable.GetString(2020)) Then
-                    GraphicBmpImg = GlobalModule.LoadBitmap(KeyDelImaName, True)
+                    GraphicBmpImg = LoadBitmap(KeyDelImaName, True)
                 ElseIf SelectedKey.Name.Contains(StringTable.GetString(2073)) Then
-                    GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName, True)
+                    GraphicBmpImg = LoadBitmap(KeySpaceImaName, True)
                 Else
-                    GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName, True)
+                    GraphicBmpImg = LoadBitmap(KeyImaName, True)
                 End If
+                SelectedKey.Source = GraphicBmpImg
 
             End If
 
             GraphicBmpImg = New BitmapImage
 
             If sender.Name.Contains(StringTable.GetString(2073)) Then
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName + StringTable.GetString(2076), True)
+                GraphicBmpImg = LoadBitmap(KeySpaceImaName + StringTable.GetString(2076), True)
             Else
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName + StringTable.GetString(2076), True)
+                GraphicBmpImg = LoadBitmap(KeyImaName + StringTable.GetString(2076), True)
             End If
 
             sender.Source = GraphicBmpImg
@@ -331,7 +333,7 @@ Public Class FullNamePage
         Dim GraphicBmpImg As New BitmapImage
 
 
-        Dim Image_Key_34 As Image = GlobalModule.CreateImage(0, TopMargin - 10, 0, 0, StringTable.GetString(2090), StringTable.GetString(2105), True)
+        Dim Image_Key_34 As Image = NewImage(0, TopMargin - 10, 0, 0, StringTable.GetString(2090), StringTable.GetString(2105), True)
 
         KeyGrid.Children.Add(Image_Key_34)
 
@@ -414,16 +416,16 @@ Public Class FullNamePage
         Dim IntVal3(4) As Integer
 
         For i1 = 0 To 10
-            IntVal(i1) = CType(((-750 + 158 * i1) * GlobalModule.Ratio.ScaleX), Integer)
+            IntVal(i1) = CType(((-750 + 158 * i1) * ScreenRatio.ResolutionX), Integer)
         Next
         For i1 = 11 To 21
-            IntVal(i1) = CType(((-800 + 158 * (i1 - 11)) * GlobalModule.Ratio.ScaleX), Integer)
+            IntVal(i1) = CType(((-800 + 158 * (i1 - 11)) * ScreenRatio.ResolutionX), Integer)
         Next
 
 
         ' Row tops are 138 units apart from TopMargin. Only rows 0–3 are used.
         For i3 = 0 To 4
-            IntVal3(i3) = CType(((TopMargin + 138 * i3) * GlobalModule.Ratio.ScaleY), Integer)
+            IntVal3(i3) = CType(((TopMargin + 138 * i3) * ScreenRatio.ResolutionY), Integer)
         Next
 
         ' Row 0 holds keys 0–9 at columns 0–9. Row 1 holds keys 10–20 at columns 11–21. Row 2
@@ -503,17 +505,17 @@ Public Class FullNamePage
             Image_Key_Nam(i1).Name = Image_Key_Val(i1)
             Image_Key_Nam(i1).VerticalAlignment = VerticalAlignment.Top
             Image_Key_Nam(i1).HorizontalAlignment = HorizontalAlignment.Center
-            Image_Key_Nam(i1).Height = CType((150 * GlobalModule.Ratio.ScaleY), Double)
+            Image_Key_Nam(i1).Height = CType((150 * ScreenRatio.ResolutionY), Double)
             GraphicBmpImg = New BitmapImage
 
             ' Only key 32, whose Name is string 2824, gets the space image and a width of 525
             ' instead of 75. The wide key must stay at that index.
             If Image_Key_Nam(i1).Name = StringTable.GetString(2824) Then
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeySpaceImaName, True)
-                Image_Key_Nam(i1).Width = CType((525 * GlobalModule.Ratio.ScaleX), Double)
+                GraphicBmpImg = LoadBitmap(KeySpaceImaName, True)
+                Image_Key_Nam(i1).Width = CType((525 * ScreenRatio.ResolutionX), Double)
             Else
-                GraphicBmpImg = GlobalModule.LoadBitmap(KeyImaName, True)
-                Image_Key_Nam(i1).Width = CType((75 * GlobalModule.Ratio.ScaleX), Double)
+                GraphicBmpImg = LoadBitmap(KeyImaName, True)
+                Image_Key_Nam(i1).Width = CType((75 * ScreenRatio.ResolutionX), Double)
             End If
 
             Image_Key_Nam(i1).Source = GraphicBmpImg
@@ -522,7 +524,7 @@ Public Class FullNamePage
             Image_Key_Nam(i1).Margin = New Thickness(IntValX(i1), IntYX(i1), 0, 0)
             KeyGrid.Children.Add(Image_Key_Nam(i1))
 
-            If GlobalModule.IsTouchScreen = True Then
+            If isTouch = True Then
                 AddHandler Image_Key_Nam(i1).TouchDown, AddressOf Ima_Key_Down
                 AddHandler Image_Key_Nam(i1).TouchUp, AddressOf Ima_Key_Up
             Else
@@ -550,7 +552,7 @@ Public Class FullNamePage
             TxKey.HorizontalAlignment = HorizontalAlignment.Center
 
             ' The label is placed 40 × ScaleY below the key's top.
-            TxKey.Margin = New Thickness(IntValX(i1), CType((IntYX(i1) + (40 * GlobalModule.Ratio.ScaleY)), Double), 0, 0)
+            TxKey.Margin = New Thickness(IntValX(i1), CType((IntYX(i1) + (40 * ScreenRatio.ResolutionY)), Double), 0, 0)
             ' Hit testing is off so touches and clicks pass through to the key image underneath.
             ' The box is also read-only and cannot take focus, so the label cannot be edited.
             TxKey.IsHitTestVisible = False
@@ -559,7 +561,7 @@ Public Class FullNamePage
 
             TxKey.FontFamily = New FontFamily(StringTable.GetString(158))
 
-            TxKey.FontSize = CType((42 * GlobalModule.Ratio.ScaleX), Double)
+            TxKey.FontSize = CType((42 * ScreenRatio.ResolutionX), Double)
             TxKey.BorderThickness = New Thickness(0)
             KeyGrid.Children.Add(TxKey)
 

@@ -75,28 +75,28 @@ Partial Public Class InputPage : Inherits UserControl
         Try
             Dim LeftTitle As Integer = 200
             If theInputType = InputType.Phone Then
-                CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.Delay), CarModule.DelayTimes.PhonePage)
+                MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.PhoneFirstHint)
             ElseIf theInputType = InputType.MelliCode Then
-                CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.Delay), CarModule.DelayTimes.MelliCodePage)
+                MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.FirstHint)
             End If
-            Me.Width = DefaultWidth
-            Me.Height = DefaultHeight
+            Me.Width = ScreenWidth
+            Me.Height = ScreenHeight
 
             Dim mySourceBrush13 As New ImageBrush(New Media.Imaging.BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory & "Background1.png")))
             Me.Background = mySourceBrush13
             MainGrid.Margin = New Thickness(0, 0, 0, 0)
             NumGrid.Margin = New Thickness(0, 0, 0, 0)
 
-            BackIma = MainModule.ImageMaker(0, LeftTitle + 286, 0, 0, 69, 3116, True)
+            BackIma = NewImage(0, LeftTitle + 286, 0, 0, 69, 3116, True)
             MainGrid.Children.Add(BackIma)
             Panel.SetZIndex(BackIma, -1)
 
-            Dim TextBackIma = MainModule.ImageMaker(0, LeftTitle + 240, 0, 0, 1161, 3137, True)
+            Dim TextBackIma = NewImage(0, LeftTitle + 240, 0, 0, 1161, 3137, True)
             Dim Index3 = MainGrid.Children.Add(TextBackIma)
             Panel.SetZIndex(TextBackIma, -1)
 
 
-            Approve = MainModule.ImageMaker(0, LeftTitle + 896, 0, 0, 819, 493, True)
+            Approve = NewImage(0, LeftTitle + 896, 0, 0, 819, 493, True)
             Dim Index11 = MainGrid.Children.Add(Approve)
             If isTouch Then
                 AddHandler Approve.TouchUp, AddressOf CheckApprove
@@ -104,7 +104,7 @@ Partial Public Class InputPage : Inherits UserControl
                 AddHandler Approve.MouseUp, AddressOf CheckApprove
             End If
 
-            Ima_MelliCode_Del = MainModule.ImageMaker(370, LeftTitle + 260, 0, 0, 1304, "Ima_KeyDelBack", True)
+            Ima_MelliCode_Del = NewImage(370, LeftTitle + 260, 0, 0, 1304, "Ima_KeyDelBack", True)
             MainGrid.Children.Add(Ima_MelliCode_Del)
             If isTouch Then
                 AddHandler Ima_MelliCode_Del.TouchDown, AddressOf Ima_MelliCode_Del_Down
@@ -115,12 +115,12 @@ Partial Public Class InputPage : Inherits UserControl
             End If
 
 
-            Title.Margin = New Thickness(0, Convert.ToDouble(150 * ScreenSetting.TextHeightRate), 0, 0)
-            TxtInput.Width = Convert.ToDouble(330 * ScreenSetting.Scale)
-            TxtInput.Height = Convert.ToDouble(64 * ScreenSetting.TextHeightRate)
-            TxtInput.Margin = New Thickness(Convert.ToDouble(-60 * ScreenSetting.Scale), Convert.ToDouble(240 + 2) * ScreenSetting.TextHeightRate, 0, 0)
+            Title.Margin = New Thickness(0, Convert.ToDouble(150 * ScreenRatio.ResolutionY), 0, 0)
+            TxtInput.Width = Convert.ToDouble(330 * ScreenRatio.ResolutionX)
+            TxtInput.Height = Convert.ToDouble(64 * ScreenRatio.ResolutionY)
+            TxtInput.Margin = New Thickness(Convert.ToDouble(-60 * ScreenRatio.ResolutionX), Convert.ToDouble(240 + 2) * ScreenRatio.ResolutionY, 0, 0)
             TxtInput.FontFamily = New System.Windows.Media.FontFamily(New Uri("pack://application:,,,/"), " /font/#B Nazanin")
-            TxtInput.FontSize = Convert.ToDouble(48 * ScreenSetting.Scale)
+            TxtInput.FontSize = Convert.ToDouble(48 * ScreenRatio.ResolutionX)
 
 
             TxtInput.Text = InitialValue
@@ -211,15 +211,15 @@ Partial Public Class InputPage : Inherits UserControl
         ' highlight.
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains("Ima_key") Then
-                mySourceDel = ResourceImage(KeyDelImaName, True)
+                mySourceDel = LoadBitmap(KeyDelImaName, True)
             Else
-                mySourceDel = ResourceImage(KeyImaName, True)
+                mySourceDel = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = mySourceDel
         End If
 
         mySourceDel = New Media.Imaging.BitmapImage
-        mySourceDel = ResourceImage(KeyDelImaName & "Selected", True)
+        mySourceDel = LoadBitmap(KeyDelImaName & "Selected", True)
         Ima_MelliCode_Del.Source = mySourceDel
         SelectedKey = sender
 
@@ -239,67 +239,69 @@ Partial Public Class InputPage : Inherits UserControl
 
     Private Sub Ima_MelliCode_Del_Down(ByVal sender As Image, ByVal e As System.EventArgs)
         MelliCodeMouseDown = True
-        Delay_Timer.Stop() 'Enter aktinve ashtebah
-        LastClick_Delay_Timer.Stop()
+        ClickPlayer.Stop() 'Enter aktinve ashtebah
+        VoicePlayer.Stop()
         ' Same press and release handling as the digit keys, but with the delete key's own images
         ' and key delay.
-        CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.KeyDelay), CarModule.KeyDelayTimes.DelKey)
+        MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.DeleteKey)
 
         Dim mySourceDel As New Media.Imaging.BitmapImage
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains("Ima_key") Then
-                mySourceDel = ResourceImage(KeyDelImaName, True)
+                mySourceDel = LoadBitmap(KeyDelImaName, True)
             Else
-                mySourceDel = ResourceImage(KeyImaName, True)
+                mySourceDel = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = mySourceDel
         End If
 
         mySourceDel = New Media.Imaging.BitmapImage
-        mySourceDel = ResourceImage(KeyDelImaName & "Selected", True)
+        mySourceDel = LoadBitmap(KeyDelImaName & "Selected", True)
         Ima_MelliCode_Del.Source = mySourceDel
         SelectedKey = sender
     End Sub
 
     Private Sub Ima_MelliCode_Down(ByVal sender As Image, ByVal e As System.EventArgs)
+        If sender.Name.EndsWith("Del") Then Ima_MelliCode_Del_Down(sender, e) : Return
         MelliCodeMouseDown = True
-        Delay_Timer.Stop() 'Enter aktinve ashtebah
-        LastClick_Delay_Timer.Stop()
+        ClickPlayer.Stop() 'Enter aktinve ashtebah
+        VoicePlayer.Stop()
 
         Dim mySourceDel As New Media.Imaging.BitmapImage
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains("Ima_key") Then
-                mySourceDel = ResourceImage(KeyDelImaName, True)
+                mySourceDel = LoadBitmap(KeyDelImaName, True)
             Else
-                mySourceDel = ResourceImage(KeyImaName, True)
+                mySourceDel = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = mySourceDel
         End If
 
-        CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.KeyDelay), CarModule.KeyDelayTimes.NumKey)
+        MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.KeyPress)
         mySourceDel = New Media.Imaging.BitmapImage
-        mySourceDel = ResourceImage(KeyImaName & "Selected", True)
+        mySourceDel = LoadBitmap(KeyImaName & "Selected", True)
         sender.Source = mySourceDel
 
         SelectedKey = sender
     End Sub
 
     Private Sub Ima_MelliCode_Up(ByVal sender As Image, ByVal e As System.EventArgs)
+        If sender.Name.EndsWith("Del") Then Ima_MelliCode_Del_Up(sender, e) : Return
         If Not MelliCodeMouseDown Then Exit Sub
 
         MelliCodeMouseDown = False
         Dim mySourceDel As New Media.Imaging.BitmapImage
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name.Contains("Ima_key") Then
-                mySourceDel = ResourceImage(KeyDelImaName, True)
+                mySourceDel = LoadBitmap(KeyDelImaName, True)
             Else
-                mySourceDel = ResourceImage(KeyImaName, True)
+                mySourceDel = LoadBitmap(KeyImaName, True)
             End If
             SelectedKey.Source = mySourceDel
         End If
 
         mySourceDel = New Media.Imaging.BitmapImage
-        mySourceDel = ResourceImage(KeyImaName & "Selected", True)
+        mySourceDel = LoadBitmap(KeyImaName & "Selected", True)
         sender.Source = mySourceDel
         SelectedKey = sender
         ' Digits pressed once Num reaches MaxLength are ignored.
@@ -314,7 +316,7 @@ Partial Public Class InputPage : Inherits UserControl
         End If
         ' No underscore left means the required width is reached, so the input is marked complete.
         If Not TxtInput.Text.Contains("_") Then
-            CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.Delay), CarModule.DelayTimes.InputComplete)
+            MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Complete)
             Complete = True
         Else
             Complete = False
@@ -323,9 +325,9 @@ Partial Public Class InputPage : Inherits UserControl
 
     Private Sub CheckApprove()
         Try
-            Delay_Timer.Stop() 'Enter aktinve ashtebah
-            LastClick_Delay_Timer.Stop()
-            CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.KeyDelay), CarModule.KeyDelayTimes.ApproveKey)
+            ClickPlayer.Stop() 'Enter aktinve ashtebah
+            VoicePlayer.Stop()
+            MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Approve)
 
             ' Num is rebuilt from the text box so that scanned input, which never passes through
             ' the digit keys, is also used.
@@ -333,16 +335,16 @@ Partial Public Class InputPage : Inherits UserControl
             ' Too-short input raises ApproveDown with "0" as the rejection value instead of the
             ' entry.
             If TxtInput.Text.Replace("_", "").Length < (If(MinMaxLength = 0, MaxLength, MinMaxLength)) Then
-                CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.Delay), CarModule.DelayTimes.InvalidInput)
+                MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Invalid)
                 RaiseEvent ApproveDown("0")
             ElseIf MaxLength = 10 AndAlso Title.Text = "مبلغ قبض" AndAlso MainModule.CheckMoney(TxtInput.Text.Replace("_", "")) = 0 Then
-                CarModule.MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CarModule.DelayHandler(AddressOf CarModule.Delay), CarModule.DelayTimes.InvalidInput)
+                MainDispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Invalid)
                 RaiseEvent ApproveDown("0")
             ElseIf Not LastClick Then
                 LastClick = True
-                ' Every "0989" in the value is replaced by "_", so "09891234567" is raised as
+                ' In a phone number every "0989" is replaced by "_", so "09891234567" is raised as
                 ' "_1234567".
-                RaiseEvent ApproveDown(Num.Replace("0989", "_"))
+                RaiseEvent ApproveDown(If(theInputType = InputType.Phone, Num.Replace("0989", "_"), Num))
             End If
 
         Catch ex As Exception
@@ -382,7 +384,7 @@ Partial Public Class InputPage : Inherits UserControl
         For i As Integer = 0 To Ima.Length - 1
             ' Each key image is assigned into the array element, which replaces the Image created
             ' in the field declaration.
-            Ima(i) = ImageMaker(MarginX(i), MarginY(i), 0, 0, LabelText(i), "Ima_KeyBack", True)
+            Ima(i) = NewImage(MarginX(i), MarginY(i), 0, 0, LabelText(i), "Ima_KeyBack", True)
             Dim Index = NumGrid.Children.Add(Ima(i))
             If isTouch Then
                 AddHandler Ima(i).TouchDown, AddressOf Ima_MelliCode_Down
@@ -392,7 +394,7 @@ Partial Public Class InputPage : Inherits UserControl
                 AddHandler Ima(i).MouseUp, AddressOf Ima_MelliCode_Up
             End If
             'sending invisible lablel to the top
-            Dim InVisibleImg As Image = CreateInvisibleImage(CInt(MarginX(i) * ScreenSetting.Scale), CInt(MarginY(i) * ScreenSetting.TextHeightRate), CInt(Ima(i).Width), CInt(Ima(i).Height), LabelText(i).Replace("Ima_MelliCode_", ""), "Ima_key" & LabelText(i).Replace("Ima_MelliCode_", ""), " /font/#B Nazanin", CInt(64 * ScreenSetting.Scale), TextAlignment.Center, Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, VerticalTextAlignment.Center, False)
+            Dim InVisibleImg As TextBox = NewTextBox(CInt(MarginX(i) * ScreenRatio.ResolutionX), CInt(MarginY(i) * ScreenRatio.ResolutionY), CInt(Ima(i).Width), CInt(Ima(i).Height), LabelText(i).Replace("Ima_MelliCode_", ""), "Ima_key" & LabelText(i).Replace("Ima_MelliCode_", ""), " /font/#B Nazanin", CInt(64 * ScreenRatio.ResolutionX), TextAlignment.Center, Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
             NumGrid.Children.Add(InVisibleImg)
         Next
     End Sub

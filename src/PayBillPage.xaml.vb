@@ -79,7 +79,7 @@ Partial Public Class PayBillPage
 
         Catch ex As Exception
             ex.Source = ML.Lang(3331)
-            Errorer(ex, False)
+            ErrorLogger.Log(ex, False)
 
         End Try
     End Sub
@@ -88,9 +88,9 @@ Partial Public Class PayBillPage
         Dim ucount As Integer = 0
         Try
             msg = CStr(LogPrefix) & CStr(DeviceInfo)
-            Me.Width = DeviceWidth
+            Me.Width = ScreenWidth
             Me.Height = ScreenHeight
-            Dim viewbox As New Media.ImageBrush(New System.Windows.Media.Imaging.BitmapImage(New Uri(System.AppDomain.CurrentDomain.BaseDirectory & ML.Lang(24))))
+            Dim viewbox As New Media.ImageBrush(LoadBitmap(ML.Lang(24)))
             Me.Background = viewbox
             ucount += 1
             MainGrid.VerticalAlignment = VerticalAlignment.Top
@@ -99,21 +99,21 @@ Partial Public Class PayBillPage
             ' margin is 128; a screen shorter than 1024 gives a negative margin.
             MainGrid.Margin = New Thickness(0, (ScreenHeight - 1024) / 2, 0, 0)
             ucount += 1
-            img = AddImage(0, 189, 0, 0, ML.Lang(56257), ML.Lang(56266), True)
+            img = NewImage(0, 189, 0, 0, ML.Lang(56257), ML.Lang(56266), True)
             MainGrid.Children.Add(img)
             ucount += 1
-            img2 = AddImage(0, 550, 260, 304, ML.Lang(56297), ML.Lang(56316), True)
+            img2 = NewImage(0, 550, 260, 304, ML.Lang(56297), ML.Lang(56316), True)
             MainGrid.Children.Add(img2)
             ucount += 1
             MessageTxt = New System.Windows.Controls.TextBox
             MessageTxt.Name = ML.Lang(56341)
             MessageTxt.Text = ML.Lang(56362)
-            MessageTxt.Width = (500 + 200) * ScreenScale.Multip
-            MessageTxt.Height = (40 + 30) * ScreenScale.MultipH
+            MessageTxt.Width = (500 + 200) * ScreenRatio.ResolutionX
+            MessageTxt.Height = (40 + 30) * ScreenRatio.ResolutionY
             MessageTxt.FontWeight = System.Windows.FontWeights.Normal
-            MessageTxt.Margin = New Thickness(0, (500) * ScreenScale.MultipH, 0, 0)
+            MessageTxt.Margin = New Thickness(0, (500) * ScreenRatio.ResolutionY, 0, 0)
             MessageTxt.FlowDirection = System.Windows.FlowDirection.RightToLeft
-            MessageTxt.FontSize = 28 * ScreenScale.Multip
+            MessageTxt.FontSize = 28 * ScreenRatio.ResolutionX
             MessageTxt.FontFamily = New System.Windows.Media.FontFamily(ML.Lang(582))
             MessageTxt.Foreground = System.Windows.Media.Brushes.Red
             MessageTxt.Background = System.Windows.Media.Brushes.Transparent
@@ -129,18 +129,18 @@ Partial Public Class PayBillPage
 
             txt.Name = ML.Lang(56377)
             txt.Text = FullName
-            txt.Width = (500 + 200) * ScreenScale.Multip
+            txt.Width = (500 + 200) * ScreenRatio.ResolutionX
             ' Before scaling, the height is 160 units when FullName contains this text and 90
             ' otherwise.
             If FullName.Contains(ML.Lang(56392)) Then
-                txt.Height = (40 + 80 + 40) * ScreenScale.MultipH
+                txt.Height = (40 + 80 + 40) * ScreenRatio.ResolutionY
             Else
-                txt.Height = (40 + 30 + 20) * ScreenScale.MultipH
+                txt.Height = (40 + 30 + 20) * ScreenRatio.ResolutionY
             End If
             txt.FontWeight = System.Windows.FontWeights.Normal
-            txt.Margin = New Thickness(0, (50) * ScreenScale.MultipH, 0, 0)
+            txt.Margin = New Thickness(0, (50) * ScreenRatio.ResolutionY, 0, 0)
             txt.FlowDirection = System.Windows.FlowDirection.RightToLeft
-            txt.FontSize = 42 * ScreenScale.Multip
+            txt.FontSize = 42 * ScreenRatio.ResolutionX
             txt.FontFamily = New System.Windows.Media.FontFamily(ML.Lang(582))
             txt.Foreground = System.Windows.Media.Brushes.LimeGreen
             txt.Background = System.Windows.Media.Brushes.White
@@ -148,25 +148,25 @@ Partial Public Class PayBillPage
             txt.HorizontalAlignment = HorizontalAlignment.Center
             txt.IsHitTestVisible = False
             txt.TextAlignment = TextAlignment.Center
-            MessageTxt.BorderBrush = System.Windows.Media.Brushes.LimeGreen
+            txt.BorderBrush = System.Windows.Media.Brushes.LimeGreen
             txt.Visibility = Visibility.Visible
             txt.BorderThickness = New Thickness(3)
             Dim i As Integer = MainGrid.Children.Add(txt)
             ucount += 1
 
             Dim image As New System.Windows.Media.Imaging.BitmapImage ' creating an instance of image source
-            image = GetBmp(ML.Lang(56395), True)
+            image = LoadBitmap(ML.Lang(56395), True)
             img3.Source = image   ' setting the source of the image to the image source variable
             ' img3 is placed relative to img.Width, so img must be created first.
-            img3.Margin = New Thickness(img.Width - (250D * ScreenScale.Multip), 580 * ScreenScale.MultipH, 0, 0)
-            img3.Width = 406 * ScreenScale.Multip
-            img3.Height = 266 * ScreenScale.MultipH
+            img3.Margin = New Thickness(img.Width - (250D * ScreenRatio.ResolutionX), 580 * ScreenRatio.ResolutionY, 0, 0)
+            img3.Width = 406 * ScreenRatio.ResolutionX
+            img3.Height = 266 * ScreenRatio.ResolutionY
             img3.Visibility = Visibility.Visible
             Try
                 MainGrid.Children.Add(img3)
                 ' In test mode a tap on img3 simulates an approved payment without a terminal.
                 If Device.TestMode Then
-                    If TouchScreen Then
+                    If isTouch Then
                         AddHandler img3.TouchDown, AddressOf Pay_Test
                     Else
                         AddHandler img3.MouseDown, AddressOf Pay_Test
@@ -179,7 +179,7 @@ Partial Public Class PayBillPage
 
             End Try
             ucount += 1
-            If TouchScreen Then
+            If isTouch Then
                 AddHandler img2.TouchDown, AddressOf Pay_Down
             Else
                 AddHandler img2.MouseDown, AddressOf Pay_Down
@@ -226,7 +226,7 @@ Partial Public Class PayBillPage
                         sw.Close()
                         fs.Close()
                     Catch ex As Exception
-                        Errorer(ex, False)
+                        ErrorLogger.Log(ex, False)
                     End Try
 
                     thePos.PortClose(ML.Lang(6192))
@@ -253,7 +253,7 @@ Partial Public Class PayBillPage
                             Me.Background = videoBrush
                         Catch ex As Exception
                             ex.Source = ML.Lang(3310)
-                            Errorer(ex, False)
+                            ErrorLogger.Log(ex, False)
 
                         End Try
                         img3.Visibility = Visibility.Hidden
@@ -267,7 +267,7 @@ Partial Public Class PayBillPage
                     uiDispatcher.Invoke(DispatcherPriority.Background, New UpdateUIDelegate(AddressOf RefreshUI), UiState.Busy)
                     Dim image As New System.Windows.Media.Imaging.BitmapImage ' creating an instance of image source
                     image = New System.Windows.Media.Imaging.BitmapImage
-                    image = GetBmp(ML.Lang(56636), True) ' here you could retrieve the bmp from disk media or even use a web service to deliverer the bmp
+                    image = LoadBitmap(ML.Lang(56636), True) ' here you could retrieve the bmp from disk media or even use a web service to deliverer the bmp
                     img.Source = image   ' setting the source of the image to the image source variable
                     MessageTxt.Visibility = Visibility.Hidden
                     img2.Visibility = Visibility.Hidden
@@ -424,12 +424,12 @@ Partial Public Class PayBillPage
             ' Reassigning the WithEvents timeline rewires Completed to the new instance. No clock
             ' is created until the next payment starts.
             timeline = New System.Windows.Media.MediaTimeline(New Uri(System.AppDomain.CurrentDomain.BaseDirectory & SelectedFilm))
-            Dim viewbox3 As New Media.ImageBrush(New System.Windows.Media.Imaging.BitmapImage(New Uri(System.AppDomain.CurrentDomain.BaseDirectory & ML.Lang(24))))
+            Dim viewbox3 As New Media.ImageBrush(LoadBitmap(ML.Lang(24)))
             Me.Background = viewbox3
 
             Dim image As New System.Windows.Media.Imaging.BitmapImage ' creating an instance of image source
 
-            image = GetBmp(ML.Lang(56989), True) ' here you could retrieve the bmp from disk media or even use a web service to deliverer the bmp
+            image = LoadBitmap(ML.Lang(56989), True) ' here you could retrieve the bmp from disk media or even use a web service to deliverer the bmp
             img2.Source = image   ' setting the source of the image to the image source variable
             ' The size follows the image's pixels, then the height is overridden to 132 scaled
             ' units below.
@@ -437,10 +437,10 @@ Partial Public Class PayBillPage
             img2.Height = image.PixelHeight
             Dim image2 As New System.Windows.Media.Imaging.BitmapImage ' creating an instance of image source
             image2 = New System.Windows.Media.Imaging.BitmapImage
-            image2 = GetBmp(ML.Lang(57042), True) ' here you could retrieve the bmp from disk media or even use a web service to deliverer the bmp
+            image2 = LoadBitmap(ML.Lang(57042), True) ' here you could retrieve the bmp from disk media or even use a web service to deliverer the bmp
             img.Source = image2
-            img2.Margin = New Thickness(img2.Margin.Left, 620 * ScreenScale.MultipH, 0, 0)
-            img2.Height = 132 * ScreenScale.MultipH
+            img2.Margin = New Thickness(img2.Margin.Left, 620 * ScreenRatio.ResolutionY, 0, 0)
+            img2.Height = 132 * ScreenRatio.ResolutionY
             uiDispatcher.Invoke(DispatcherPriority.Background, New UpdateUIDelegate(AddressOf RefreshUI), UiState.Ready)
 
             img3.Visibility = Visibility.Hidden

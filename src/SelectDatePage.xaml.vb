@@ -10,8 +10,8 @@ Partial Public Class SelectDatePage
     Dim theDate As DateInfo
     Dim mNowYear, mNowMonth, mNowDay, mNowDayOfWeek, mNowvalue As Integer
     Private Sub SelectTerminal_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded
-        Me.Width = GlobalModule.Width
-        Me.Height = GlobalModule.Height
+        Me.Width = ScreenWidth
+        Me.Height = ScreenHeight
 
         Dim sourceb As New System.Windows.Media.ImageBrush(New System.Windows.Media.Imaging.BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory & "Images\BackgroundImageWithPattern.png")))
         Me.Background = sourceb
@@ -20,8 +20,8 @@ Partial Public Class SelectDatePage
         MainGrid.HorizontalAlignment = Windows.HorizontalAlignment.Center
         MainGrid.Margin = New Thickness(0, 0, 0, 0)
 
-        Title.Margin = New Thickness(0, 287 * AppScale.ScaleY, 0, 0)
-        Rendatable(NowValue)
+        Title.Margin = New Thickness(0, 287 * ScreenRatio.ResolutionY, 0, 0)
+        Rendatable(NowDate)
     End Sub
     Private Sub Rendatable(dateint As Integer)
         Try
@@ -34,12 +34,13 @@ Partial Public Class SelectDatePage
             ' and Mod 100 the day.
             If dateint = 0 Then dateint = theDate.FarsiDate.Replace("/", "")
             mNowMonth = (dateint Mod 10000) \ 100
-            ' mNowDay holds the month and mNowDayOfWeek the day of month of the rendered date.
-            ' mNowvalue holds its year.
-            mNowDay = mNowMonth
-            mNowDayOfWeek = dateint Mod 100
+            ' mNowDay, mNowDayOfWeek and mNowvalue hold the month, day and year of the first render: today.
             mNowYear = dateint \ 10000
-            mNowvalue = dateint \ 10000
+            If mNowvalue = 0 Then
+                mNowDay = mNowMonth
+                mNowDayOfWeek = dateint Mod 100
+                mNowvalue = dateint \ 10000
+            End If
             Dim Days As Integer
             ' VB Mod keeps the sign of the dividend, so the +7 and second Mod 7 keep Days in 0..6.
             ' It is the number of cells before day 1 in the first row.
@@ -47,11 +48,11 @@ Partial Public Class SelectDatePage
             Dim btn As New Image
             Dim txt As New TextBox
 
-            MainGrid.Children.Add(ExtractTextforVb(0, DayMargan, 200, 50, theDate.MonthName, "Impact", "White", 32, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False))
-            MainGrid.Children.Add(ExtractTextforVb(0, DayMargan + 40, 200, 60, theDate.Year, "Tahoma", "White", 40, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False))
+            MainGrid.Children.Add(NewTextBox(0, DayMargan, 200, 50, theDate.MonthName, "Impact", "White", 32, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+            MainGrid.Children.Add(NewTextBox(0, DayMargan + 40, 200, 60, theDate.Year, "Tahoma", "White", 40, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
             Dim bmp As New System.Windows.Media.Imaging.BitmapImage
 
-            btn = ExtractIcoforVb(500, DayMargan + 40, 0, 0, "Next", "Images\up.png", True)
+            btn = NewImage(500, DayMargan + 40, 0, 0, "Next", "Images\up.png", True)
             ' Next starts hidden on each render. It is shown only by the visibility loops in
             ' Terminal_Down.
             btn.Visibility = Visibility.Hidden
@@ -59,7 +60,7 @@ Partial Public Class SelectDatePage
 
             ' WPF promotes unhandled touch input to mouse events, so only one event is wired to
             ' keep a tap from being handled twice.
-            If IsTouchDevice Then
+            If isTouch Then
                 AddHandler btn.TouchDown, AddressOf Terminal_Down
             Else
                 AddHandler btn.MouseDown, AddressOf Terminal_Down
@@ -67,20 +68,20 @@ Partial Public Class SelectDatePage
 
             ' (Month - 2 + 12) Mod 12 is the zero-based index of the previous month, so month 1
             ' gives 11.
-            txt = ExtractTextforVb(CInt(btn.Margin.Left - (110 * AppScale.ScaleX)), CInt(btn.Margin.Top + 2), btn.Width, btn.Height, DateModule.ArraySadeySmall(CInt((theDate.Month - 2 + 12) Mod 12)), "yearDate", "White", 32 * AppScale.ScaleX, TextAlignment.Right, Windows.Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False)
+            txt = NewTextBox(CInt(btn.Margin.Left - (110 * ScreenRatio.ResolutionX)), CInt(btn.Margin.Top + 2), btn.Width, btn.Height, DateModule.ArraySadeySmall(CInt((theDate.Month - 2 + 12) Mod 12)), "yearDate", "White", 32 * ScreenRatio.ResolutionX, TextAlignment.Right, Windows.Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
             txt.Visibility = Visibility.Hidden
             MainGrid.Children.Add(txt)
 
-            btn = ExtractIcoforVb(-500, DayMargan + 40, 0, 0, "Down", "Images\Down.png", True)
+            btn = NewImage(-500, DayMargan + 40, 0, 0, "Down", "Images\Down.png", True)
             MainGrid.Children.Add(btn)
-            If IsTouchDevice Then
+            If isTouch Then
                 AddHandler btn.TouchDown, AddressOf Terminal_Down
             Else
                 AddHandler btn.MouseDown, AddressOf Terminal_Down
             End If
 
             ' Month Mod 12 is the zero-based index of the next month, so month 12 gives 0.
-            MainGrid.Children.Add(ExtractTextforVb(CInt(btn.Margin.Left + (110 * AppScale.ScaleX)), CInt(btn.Margin.Top + 2), btn.Width, btn.Height, DateModule.ArraySadeySmall(CInt((theDate.Month) Mod 12)), "Tahoma", "White", 32 * AppScale.ScaleX, TextAlignment.Left, Windows.Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False))
+            MainGrid.Children.Add(NewTextBox(CInt(btn.Margin.Left + (110 * ScreenRatio.ResolutionX)), CInt(btn.Margin.Top + 2), btn.Width, btn.Height, DateModule.ArraySadeySmall(CInt((theDate.Month) Mod 12)), "Tahoma", "White", 32 * ScreenRatio.ResolutionX, TextAlignment.Left, Windows.Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
 
             For Month As Integer = 1 To theDate.DayofMonth
 
@@ -99,29 +100,28 @@ Partial Public Class SelectDatePage
                     Backpath = "Images\NumberTime2.png"
                 End If
 
-                bmp = GIC(Backpath, True)
+                bmp = LoadBitmap(Backpath, True)
                 ' The cell index is Month + Days - 1: column = index Mod 7, row = index \ 7. The
                 ' column term (col - 3) * width * 2 is negated, so column 0 sits furthest right
                 ' and column 3 in the centre. For example, column 6 gets -6 widths.
-                btn = ExtractIcoforVb(CInt(7 * AppScale.ScaleX - ((Month + Days - 1) Mod 7 - 3) * bmp.PixelWidth * 2), CInt((Month + Days - 1) \ 7 * bmp.PixelHeight + (DayMargan + 190) * AppScale.ScaleY), bmp.PixelWidth, bmp.PixelHeight, "Number" & Month, Backpath, False)
+                btn = NewImage(CInt(7 * ScreenRatio.ResolutionX - ((Month + Days - 1) Mod 7 - 3) * bmp.PixelWidth * 2), CInt((Month + Days - 1) \ 7 * bmp.PixelHeight + (DayMargan + 190) * ScreenRatio.ResolutionY), bmp.PixelWidth, bmp.PixelHeight, "Number" & Month, Backpath, False)
                 MainGrid.Children.Add(btn)
                 If (dateint Mod 100) <= Month Then
-                    If IsTouchDevice Then
+                    If isTouch Then
                         AddHandler btn.TouchDown, AddressOf Terminal_Down
                     Else
                         AddHandler btn.MouseDown, AddressOf Terminal_Down
                     End If
                 End If
 
-                ' Named HijriMounth so ClearMounth removes it before the next render.
-                MainGrid.Children.Add(ExtractTextforVb(CInt(btn.Margin.Left), CInt(btn.Margin.Top), btn.Width, btn.Height, Month, "HijriMounth" & Month, "White", 40 * AppScale.ScaleX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False))
-                MainGrid.Children.Add(ExtractTextforVb(CInt(btn.Margin.Left), CInt(btn.Margin.Top + 60 * AppScale.ScaleY), btn.Width, btn.Height, DateModule.ArraySadeySmall((dateint \ 100 Mod 100) - 1), "HijriMounth" & Month, "White", 24 * AppScale.ScaleX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False))
+                MainGrid.Children.Add(NewTextBox(CInt(btn.Margin.Left), CInt(btn.Margin.Top), btn.Width, btn.Height, Month, "HijriMounth" & Month, "White", 40 * ScreenRatio.ResolutionX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+                MainGrid.Children.Add(NewTextBox(CInt(btn.Margin.Left), CInt(btn.Margin.Top + 60 * ScreenRatio.ResolutionY), btn.Width, btn.Height, DateModule.ArraySadeySmall((dateint \ 100 Mod 100) - 1), "HijriMounth" & Month, "White", 24 * ScreenRatio.ResolutionX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
             Next
 
             For Day As Integer = 1 To 7
                 ' Uses the same x formula as the day cells so each weekday label sits over its
                 ' column. btn here is the last day button.
-                MainGrid.Children.Add(ExtractTextforVb(CInt(7 * AppScale.ScaleX - ((Day - 1) Mod 7 - 3) * btn.Width * 2), (DayMargan + 140) * AppScale.ScaleY, btn.Width, btn.Height, DateModule.ArraySadeyAbrivation7(Day - 1), "HijriMounth" & Day, "White", 26 * AppScale.ScaleX, TextAlignment.Center, Windows.Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, FontType.Normal, False))
+                MainGrid.Children.Add(NewTextBox(CInt(7 * ScreenRatio.ResolutionX - ((Day - 1) Mod 7 - 3) * btn.Width * 2), (DayMargan + 140) * ScreenRatio.ResolutionY, btn.Width, btn.Height, DateModule.ArraySadeyAbrivation7(Day - 1), "HijriMounth" & Day, "White", 26 * ScreenRatio.ResolutionX, TextAlignment.Center, Windows.Media.Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
             Next
         Catch ex As Exception
             MainWindow.MsgShow(ex.Message, True, MsgBoxStyle.Exclamation, "", 0)
@@ -212,9 +212,7 @@ Partial Public Class SelectDatePage
     Private Sub ClearMounth()
         Dim c As New List(Of Image)
         For Each item In MainGrid.Children.OfType(Of Image)
-            If item.Name.Contains("NumberTime") Then
-                c.Add(item)
-            End If
+            c.Add(item)
         Next
         For a As Integer = 0 To c.Count - 1
             MainGrid.Children.Remove(c(a))
@@ -222,7 +220,7 @@ Partial Public Class SelectDatePage
 
         Dim h As New List(Of TextBox)
         For Each item In MainGrid.Children.OfType(Of TextBox)
-            If item.Name.Contains("HijriMounth") Then
+            If item IsNot Title AndAlso item IsNot NameText AndAlso item IsNot PriceText Then
                 h.Add(item)
             End If
         Next

@@ -24,26 +24,26 @@ Partial Public Class SelectPassengerNumberPageIxmemex
     Public LastClick As Boolean
     Public Travel As TravelModule.Travel
     Private Sub SelectAirport_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Me.Width = MainWindow.ResWidth
-        Me.Height = MainWindow.ResHeight
-        Dim bgbrush = New ImageBrush(New BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory & MainWindow.GetLanguage(24))))
+        Me.Width = ScreenWidth
+        Me.Height = ScreenHeight
+        Dim bgbrush = New ImageBrush(LoadBitmap(MainWindow.GetLanguage(24)))
         Me.Background = bgbrush
         MainGrid.VerticalAlignment = VerticalAlignment.Top
         MainGrid.HorizontalAlignment = HorizontalAlignment.Center
         MainGrid.Margin = New Thickness(0, 0, 0, 0)
-        Title.Margin = New Thickness(0, 250 * MainWindow.HeightScale, 0, 0)
-        MainGrid.Children.Add(MainWindow.AddImage(0, 436, 0, 0, MainWindow.GetLanguage(59010), MainWindow.GetLanguage(59035)))
-        MainGrid.Children.Add(MainWindow.AddLabel(700, 450, 200, 50, MainWindow.GetLanguage(1718), MainWindow.GetLanguage(59068), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
-        MainGrid.Children.Add(MainWindow.AddLabel(700, 500, 200, 50, MainWindow.GetLanguage(59087), MainWindow.GetLanguage(59068), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
+        Title.Margin = New Thickness(0, 250 * ScreenRatio.ResolutionY, 0, 0)
+        MainGrid.Children.Add(NewImage(0, 436, 0, 0, MainWindow.GetLanguage(59010), MainWindow.GetLanguage(59035)))
+        MainGrid.Children.Add(NewTextBox(700, 450, 200, 50, MainWindow.GetLanguage(1718), MainWindow.GetLanguage(59068), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+        MainGrid.Children.Add(NewTextBox(700, 500, 200, 50, MainWindow.GetLanguage(59087), MainWindow.GetLanguage(59068), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
         ' The child row is shown only when CIP is 2 or 3, and the infant row only when CIP is 1 or
         ' 3. Hidden rows keep their incoming counts.
         If MainWindow.CIP = 2 Or MainWindow.CIP = 3 Then
-            MainGrid.Children.Add(MainWindow.AddLabel(700, 580, 200, 50, MainWindow.GetLanguage(1733), MainWindow.GetLanguage(59122), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
-            MainGrid.Children.Add(MainWindow.AddLabel(700, 630, 200, 50, MainWindow.GetLanguage(59141), MainWindow.GetLanguage(59122), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(700, 580, 200, 50, MainWindow.GetLanguage(1733), MainWindow.GetLanguage(59122), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(700, 630, 200, 50, MainWindow.GetLanguage(59141), MainWindow.GetLanguage(59122), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
         End If
         If MainWindow.CIP = 1 Or MainWindow.CIP = 3 Then
-            MainGrid.Children.Add(MainWindow.AddLabel(700, 710, 200, 50, MainWindow.GetLanguage(59172), MainWindow.GetLanguage(59183), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
-            MainGrid.Children.Add(MainWindow.AddLabel(700, 760, 200, 50, MainWindow.GetLanguage(59202), MainWindow.GetLanguage(59183), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(700, 710, 200, 50, MainWindow.GetLanguage(59172), MainWindow.GetLanguage(59183), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(700, 760, 200, 50, MainWindow.GetLanguage(59202), MainWindow.GetLanguage(59183), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
         End If
 
         ' These are snapshots taken before the preselect calls below change the counts. Confirm
@@ -57,9 +57,9 @@ Partial Public Class SelectPassengerNumberPageIxmemex
             ' 9 at X -720.
             X = 540 - (140 * index)
             Y = 450
-            Dim ChangeImage = MainWindow.AddImage(X, Y, 0, 0, MainWindow.GetLanguage(59233) & index, MainWindow.GetLanguage(59250))
+            Dim ChangeImage = NewImage(X, Y, 0, 0, MainWindow.GetLanguage(59233) & index, MainWindow.GetLanguage(59250))
             MainGrid.Children.Add(ChangeImage)
-            If MainWindow.touchmod Then
+            If isTouch Then
                 AddHandler ChangeImage.TouchUp, AddressOf Me.AirPort_Down
             Else
                 AddHandler ChangeImage.MouseUp, AddressOf Me.AirPort_Down
@@ -69,14 +69,14 @@ Partial Public Class SelectPassengerNumberPageIxmemex
             If index = If(AdultNumber <> Nothing, AdultNumber, 1) Then
                 AirPort_Down(ChangeImage, Nothing)
             End If
-            MainGrid.Children.Add(MainWindow.AddLabel(X + 70, Y, 100, 50, index, MainWindow.GetLanguage(1285) & index, MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
-            MainGrid.Children.Add(MainWindow.AddLabel(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & index, MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, index, MainWindow.GetLanguage(1285) & index, MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & index, MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
             If MainWindow.CIP = 2 Or MainWindow.CIP = 3 Then
                 Y = 580
                 ' Child images are named with index - 1, so this row offers 0 to 8 children.
-                ChangeImage = MainWindow.AddImage(X, Y, 0, 0, MainWindow.GetLanguage(59298) & (index - 1), MainWindow.GetLanguage(59250))
+                ChangeImage = NewImage(X, Y, 0, 0, MainWindow.GetLanguage(59298) & (index - 1), MainWindow.GetLanguage(59250))
                 MainGrid.Children.Add(ChangeImage)
-                If MainWindow.touchmod Then
+                If isTouch Then
                     AddHandler ChangeImage.TouchUp, AddressOf Me.AirPort_Down
                 Else
                     AddHandler ChangeImage.MouseUp, AddressOf Me.AirPort_Down
@@ -86,17 +86,17 @@ Partial Public Class SelectPassengerNumberPageIxmemex
                 If index = ChildNumber + 1 Then
                     AirPort_Down(ChangeImage, Nothing)
                 End If
-                MainGrid.Children.Add(MainWindow.AddLabel(X + 70, Y, 100, 50, (index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
-                MainGrid.Children.Add(MainWindow.AddLabel(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & (index - 1), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
+                MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, (index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+                MainGrid.Children.Add(NewTextBox(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & (index - 1), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
             End If
             ' Infants are offered from 0 to 4 only. If InfantNumber is above 4, no infant image is
             ' preselected.
             If index <= 5 Then
                 If MainWindow.CIP = 1 Or MainWindow.CIP = 3 Then
                     Y = 710
-                    ChangeImage = MainWindow.AddImage(X, Y, 0, 0, MainWindow.GetLanguage(59315) & (index - 1), MainWindow.GetLanguage(59250))
+                    ChangeImage = NewImage(X, Y, 0, 0, MainWindow.GetLanguage(59315) & (index - 1), MainWindow.GetLanguage(59250))
                     MainGrid.Children.Add(ChangeImage)
-                    If MainWindow.touchmod Then
+                    If isTouch Then
                         AddHandler ChangeImage.TouchUp, AddressOf Me.AirPort_Down
                     Else
                         AddHandler ChangeImage.MouseUp, AddressOf Me.AirPort_Down
@@ -104,13 +104,13 @@ Partial Public Class SelectPassengerNumberPageIxmemex
                     If index = InfantNumber + 1 Then
                         AirPort_Down(ChangeImage, Nothing)
                     End If
-                    MainGrid.Children.Add(MainWindow.AddLabel(X + 70, Y, 100, 50, (index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
-                    MainGrid.Children.Add(MainWindow.AddLabel(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & (index - 1), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
+                    MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, (index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+                    MainGrid.Children.Add(NewTextBox(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & (index - 1), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
                 End If
             End If
         Next
-        Dim Confirm = MainWindow.AddImage(0, 850, 0, 0, MainWindow.GetLanguage(819), MainWindow.GetLanguage(493))
-        If MainWindow.touchmod Then
+        Dim Confirm = NewImage(0, 850, 0, 0, MainWindow.GetLanguage(819), MainWindow.GetLanguage(493))
+        If isTouch Then
             AddHandler Confirm.TouchUp, AddressOf AirPort_Down
         Else
             AddHandler Confirm.MouseUp, AddressOf AirPort_Down
@@ -127,10 +127,10 @@ Partial Public Class SelectPassengerNumberPageIxmemex
         If sender.Name.Contains(MainWindow.GetLanguage(59233)) Then
             ' Only one image per row stays highlighted, so the previous pick is reverted first.
             If LastAdult IsNot Nothing Then
-                bis = MainWindow.GetImage(MainWindow.GetLanguage(59334), True)
+                bis = LoadBitmap(MainWindow.GetLanguage(59334), True)
                 LastAdult.Source = bis
             End If
-            bis = MainWindow.GetImage(MainWindow.GetLanguage(59381), True)
+            bis = LoadBitmap(MainWindow.GetLanguage(59381), True)
             sender.Source = bis
             LastAdult = sender
             ' The count is the numeric suffix left after removing the row prefix from the image
@@ -138,28 +138,28 @@ Partial Public Class SelectPassengerNumberPageIxmemex
             AdultNumber = sender.Name.Replace(MainWindow.GetLanguage(59233), "")
         ElseIf sender.Name.Contains(MainWindow.GetLanguage(59298)) Then
             If LastChild IsNot Nothing Then
-                bis = MainWindow.GetImage(MainWindow.GetLanguage(59334), True)
+                bis = LoadBitmap(MainWindow.GetLanguage(59334), True)
                 LastChild.Source = bis
             End If
-            bis = MainWindow.GetImage(MainWindow.GetLanguage(59381), True)
+            bis = LoadBitmap(MainWindow.GetLanguage(59381), True)
             sender.Source = bis
             LastChild = sender
             ChildNumber = sender.Name.Replace(MainWindow.GetLanguage(59298), "")
         ElseIf sender.Name.Contains(MainWindow.GetLanguage(59315)) Then
             If LastInfant IsNot Nothing Then
-                bis = MainWindow.GetImage(MainWindow.GetLanguage(59334), True)
+                bis = LoadBitmap(MainWindow.GetLanguage(59334), True)
                 LastInfant.Source = bis
             End If
-            bis = MainWindow.GetImage(MainWindow.GetLanguage(59381), True)
+            bis = LoadBitmap(MainWindow.GetLanguage(59381), True)
             sender.Source = bis
             LastInfant = sender
             InfantNumber = sender.Name.Replace(MainWindow.GetLanguage(59315), "")
         ElseIf sender.Name = MainWindow.GetLanguage(819) Then
             ' The maximum possible sum is 9 + 8 + 4 = 21, so the UShort addition cannot overflow.
             If AdultNumber + ChildNumber + InfantNumber > 9 Then
-                MainWindow.MsgShow(MainWindow.GetLanguage(59434), True, MainWindow.GetLanguage(1508))
+                MainWindow.MsgShow(MainWindow.GetLanguage(59434), True, MsgBoxStyle.Exclamation, MainWindow.GetLanguage(1508))
             ElseIf InfantNumber > AdultNumber Then
-                MainWindow.MsgShow(MainWindow.GetLanguage(59539), True, MainWindow.GetLanguage(1508))
+                MainWindow.MsgShow(MainWindow.GetLanguage(59539), True, MsgBoxStyle.Exclamation, MainWindow.GetLanguage(1508))
             Else
                 Dim Seats As New List(Of TravelModule.Seat)
                 ' Seats are rebuilt only if some count differs from its value at load. Otherwise

@@ -60,41 +60,41 @@ Public Class SelectTerminalPage
         ' Ori_Des must be set before Loaded runs. For origin, _TravelCondition must also be set,
         ' because its Origin is passed to the thread.
         If Ori_Des Then
-            Title.Margin = New Thickness(0, 210 * ScreenSetting.Ratio, 0, 0)
+            Title.Margin = New Thickness(0, 210 * ScreenRatio.ResolutionY, 0, 0)
             Title.Foreground = Brushes.Blue
             Title.Text = Resources("MsgOrigin")
             tThread.Start(_TravelCondition.Origin)
         Else
             MainWindow.InfoGrid.Visibility = Windows.Visibility.Hidden
-            Title.Margin = New Thickness(0, 150 * ScreenSetting.Ratio, 0, 0)
+            Title.Margin = New Thickness(0, 150 * ScreenRatio.ResolutionY, 0, 0)
             Title.Foreground = Brushes.Green
             Title.Text = Resources("MsgDestination")
             tThread.Start()
         End If
         'want Add Image
 
-        Dim ImaSize As BitmapImage = GetPictureBitmap(Resources("BluePath") & "\Previous.png", True)
+        Dim ImaSize As BitmapImage = LoadBitmap(Resources("BluePath") & "\Previous.png", True)
 
-        ImaNex = MakeImage(-50 - ImaSize.PixelWidth, CInt(ScreenHeight - 1.7 * ImaSize.PixelHeight), 0, 0, "ImaNex", Resources("BluePath") & "\Next.png", False)
+        ImaNex = NewImage(-50 - ImaSize.PixelWidth, CInt(ScreenHeight - 1.7 * ImaSize.PixelHeight), 0, 0, "ImaNex", Resources("BluePath") & "\Next.png", False)
         ImaNex.Visibility = Windows.Visibility.Hidden
         MainGrid.Children.Add(ImaNex)
-        If TouchDevice Then
+        If isTouch Then
             AddHandler ImaNex.TouchUp, AddressOf TravelNexPre_Down
         Else
             AddHandler ImaNex.MouseUp, AddressOf TravelNexPre_Down
         End If
 
-        ImaPre = MakeImage(+50 + ImaSize.PixelWidth, CInt(ScreenHeight - 1.7 * ImaSize.PixelHeight), 0, 0, "ImaPre", Resources("BluePath") & "\Previous.png", False)
+        ImaPre = NewImage(+50 + ImaSize.PixelWidth, CInt(ScreenHeight - 1.7 * ImaSize.PixelHeight), 0, 0, "ImaPre", Resources("BluePath") & "\Previous.png", False)
 
         ImaPre.Visibility = Windows.Visibility.Hidden
         MainGrid.Children.Add(ImaPre)
-        If TouchDevice Then
+        If isTouch Then
             AddHandler ImaPre.TouchUp, AddressOf TravelNexPre_Down
         Else
             AddHandler ImaPre.MouseUp, AddressOf TravelNexPre_Down
         End If
 
-        PageTxt = MakeLabel(0, CInt((ScreenHeight - 1.7 * ImaSize.PixelHeight) / ScreenSetting.Ratio), 100, 50, 1, Resources("OnPage"), Resources("Yekan"), 40, TextAlignment.Center, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, eLabelType.Normal, False)
+        PageTxt = NewTextBox(0, CInt((ScreenHeight - 1.7 * ImaSize.PixelHeight) / ScreenRatio.ResolutionY), 100, 50, 1, Resources("OnPage"), Resources("Yekan"), 40, TextAlignment.Center, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
 
         MainGrid.Children.Add(PageTxt)
 
@@ -109,7 +109,7 @@ Public Class SelectTerminalPage
     Public ImaNex, ImaPre As Image
     Public PageTxt As TextBox
 
-    Public _TravelCondition As TravelCondition
+    Public _TravelCondition As TravelModule.TravelCondition
 
     Public LastClick As Boolean
 
@@ -127,7 +127,7 @@ Public Class SelectTerminalPage
         SetTerminals(_Terminal)
     End Sub
 
-    Private _Terminal() As Terminal
+    Private _Terminal() As TravelModule.Terminal
 
     Public Load As Boolean
 
@@ -136,17 +136,17 @@ Public Class SelectTerminalPage
 
     Dim tThread As System.Threading.Thread
 
-    Private Sub SetTravelCondition(ByVal Terminal() As Terminal)
+    Private Sub SetTravelCondition(ByVal Terminal() As TravelModule.Terminal)
         _Terminal = Terminal
         ' Invoke marshals the update to the UI thread and blocks the calling thread until
         ' SetTerminals has returned.
-        UIDispatcher.Invoke(Windows.Threading.DispatcherPriority.Background, New SetTerminals_(AddressOf SetTerminals), Terminal)
+        MainDispatcher.Invoke(Windows.Threading.DispatcherPriority.Background, New SetTerminals_(AddressOf SetTerminals), Terminal)
     End Sub
 
 
-    Private Delegate Sub SetTerminals_(ByVal _Terminal() As Terminal)
+    Private Delegate Sub SetTerminals_(ByVal _Terminal() As TravelModule.Terminal)
 
-    Private Sub SetTerminals(ByVal _Terminal() As Terminal)
+    Private Sub SetTerminals(ByVal _Terminal() As TravelModule.Terminal)
         Try
             ' Load is set even when an error is shown, so the page counts as loaded either way.
             Load = True
@@ -212,13 +212,13 @@ Public Class SelectTerminalPage
                         _EndNot = _Terminal.Count - 1
                     End If
                     For i As Integer = _Start To _EndNot
-                        Dim bi3 As BitmapImage = GetPictureBitmap(Resources("TerminalSmall"), True)
+                        Dim bi3 As BitmapImage = LoadBitmap(Resources("TerminalSmall"), True)
                         ' Columns follow j(i Mod 3): center, then left, then right, each (width +
                         ' 3) * 2 apart; rows are (i - page start) \ 3. For Nira the tile is named
                         ' by Abb, otherwise by CityCode, and Terminal_Down reports that part.
-                        Ima = MakeImage(j(i Mod 3) * (bi3.PixelWidth + 3) * 2, CInt(((i - (CurrentPage * MaxEachPage)) \ 3) * (bi3.PixelHeight - 3) + If(Ori_Des, 300, 250) * ScreenSetting.Ratio), bi3.PixelWidth, bi3.PixelHeight - 10, Resources("Terminal") & If(Setting.Business = eBusiness.Nira, _Terminal(i).Abb, _Terminal(i).CityCode), If(Ori_Des, Resources("TerminalOrigin"), Resources("TerminalSmall")), False)
+                        Ima = NewImage(j(i Mod 3) * (bi3.PixelWidth + 3) * 2, CInt(((i - (CurrentPage * MaxEachPage)) \ 3) * (bi3.PixelHeight - 3) + If(Ori_Des, 300, 250) * ScreenRatio.ResolutionY), bi3.PixelWidth, bi3.PixelHeight - 10, Resources("Terminal") & If(Setting.Business = eBusiness.Nira, _Terminal(i).Abb, _Terminal(i).CityCode), If(Ori_Des, Resources("TerminalOrigin"), Resources("TerminalSmall")), False)
                         MainGrid.Children.Add(Ima)
-                        If TouchDevice Then
+                        If isTouch Then
                             AddHandler Ima.TouchDown, AddressOf Terminal_Down
                         Else
                             AddHandler Ima.MouseDown, AddressOf Terminal_Down
@@ -236,7 +236,7 @@ Public Class SelectTerminalPage
                         ' down to 38 is 4 steps, so _Cost is 2.8 and the offset is (13 + 2.8) *
                         ' Ratio.
                         While 1 = 1
-                            drawFont = New System.Drawing.Font(Resources("Yekan"), fSize, System.Drawing.FontStyle.Bold)
+                            drawFont = New System.Drawing.Font(CStr(Resources("Yekan")), fSize, System.Drawing.FontStyle.Bold)
                             Dim sizeF As New System.Drawing.SizeF()
                             Dim drawFormat As New System.Drawing.StringFormat()
                             drawFormat.FormatFlags = System.Drawing.StringFormatFlags.LineLimit
@@ -251,7 +251,7 @@ Public Class SelectTerminalPage
                             End If
                         End While
 
-                        Dim TxtTerminal As TextBox = MakeLabel(CInt(Ima.Margin.Left), CInt(Ima.Margin.Top + (CDec(13 + _Cost) * ScreenSetting.Ratio)), Ima.Width, Ima.Height, _Terminal(i).CityName_Fa, Resources("TerminalName") & _Terminal(i).CityCode, Resources("Yekan"), CInt(fSize * ScreenSetting.EmToDWU), TextAlignment.Center, Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, eLabelType.Normal, False)
+                        Dim TxtTerminal As TextBox = NewTextBox(CInt(Ima.Margin.Left), CInt(Ima.Margin.Top + (CDec(13 + _Cost) * ScreenRatio.ResolutionY)), Ima.Width, Ima.Height, _Terminal(i).CityName_Fa, Resources("TerminalName") & _Terminal(i).CityCode, Resources("Yekan"), CInt(fSize * ScreenRatio.ResolutionX), TextAlignment.Center, Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
                         TxtTerminal.FlowDirection = Windows.FlowDirection.RightToLeft
                         TxtTerminal.FontWeight = FontWeights.Bold
                         MainGrid.Children.Add(TxtTerminal)
@@ -270,6 +270,8 @@ Public Class SelectTerminalPage
                 RemoveHandler ValnelorModule.DataRecieve, AddressOf SetTravelCondition
             ElseIf Setting.Business = eBusiness.Nira Then
                 RemoveHandler NiraModule.DataRecieve, AddressOf SetTravelCondition
+            ElseIf Setting.Business = eBusiness.Brirezo724 Then
+                RemoveHandler Brirezo724Module.DataRecieve, AddressOf SetTravelCondition
             ElseIf Setting.Business = eBusiness.MagicalTech Or Setting.Business = eBusiness.Fadak Then
                 RemoveHandler IxmemexModule.DataRecieve, AddressOf SetTravelCondition
             End If

@@ -40,16 +40,16 @@ Public Class SelectTravelPage
 
         ' Only the selected provider's events are wired. Ixmemex/ChapAli have no fare event, so
         ' Travel_Down hands their trip straight to SetTravel.
-        If (Factors.Company = Company.Valnelor) Then
+        If (Setting.Business = eBusiness.Valnelor) Then
             AddHandler ValnelorModule.DataRecieve_Availibility, AddressOf SetTravels
             AddHandler ValnelorModule.DataRecieve_Fare, AddressOf SetTravel
-        ElseIf (Factors.Company = Company.Nira) Then
+        ElseIf (Setting.Business = eBusiness.Nira) Then
             AddHandler NiraModule.DataRecieve_Availibility, AddressOf SetTravels
             AddHandler NiraModule.DataRecieve_Fare, AddressOf SetTravel
-        ElseIf (Factors.Company = Company.Brirezo724) Then
+        ElseIf (Setting.Business = eBusiness.Brirezo724) Then
             AddHandler Brirezo724Module.DataRecieve_Availibility, AddressOf SetTravels
             AddHandler Brirezo724Module.DataRecieve_Fare, AddressOf SetTravel
-        ElseIf (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
+        ElseIf (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
             AddHandler IxmemexModule.DataRecieve_Availibility, AddressOf SetTravels
         End If
 
@@ -60,27 +60,27 @@ Public Class SelectTravelPage
         ' to wait until this Loaded handler returns, so ImaNex, ImaPre and PageTxt below exist
         ' before _SetTravels uses them.
         Refresh_Down(Nothing, Nothing)
-        BmpScale = Detail_Display.ScaleImage("Left4.png", True)
-        ImaNex = Detail_Display.AddImage(-70 - BmpScale.PixelWidth, ScreenHeight - 3.2 * BmpScale.PixelHeight, 0, 0, "Left4.png", "NexTrav.png", False)
+        BmpScale = LoadBitmap("Left4.png", True)
+        ImaNex = NewImage(-70 - BmpScale.PixelWidth, ScreenHeight - 3.2 * BmpScale.PixelHeight, 0, 0, "Left4.png", "NexTrav.png", False)
         ImaNex.Visibility = Visibility.Hidden
         MainGrid.Children.Add(ImaNex)
-        If Detail_Display.Touch Then
+        If isTouch Then
             AddHandler ImaNex.TouchUp, AddressOf TravelNexPre_Down
         Else
             AddHandler ImaNex.MouseUp, AddressOf TravelNexPre_Down
         End If
 
 
-        ImaPre = Detail_Display.AddImage(70 + BmpScale.PixelWidth, ScreenHeight - 3.2 * BmpScale.PixelHeight, 0, 0, "NexTrav.png", "Left4.png", False)
+        ImaPre = NewImage(70 + BmpScale.PixelWidth, ScreenHeight - 3.2 * BmpScale.PixelHeight, 0, 0, "NexTrav.png", "Left4.png", False)
         ImaPre.Visibility = Visibility.Hidden
         MainGrid.Children.Add(ImaPre)
-        If Detail_Display.Touch Then
+        If isTouch Then
             AddHandler ImaPre.TouchUp, AddressOf TravelNexPre_Down
         Else
             AddHandler ImaPre.MouseUp, AddressOf TravelNexPre_Down
         End If
 
-        PageTxt = Detail_Display.AddLabel(0, (ScreenHeight - 3.2 * BmpScale.PixelHeight) / Sizes.DefWidth, 100, 50, 1, "صفحه", "ًWord Article", 32, TextAlignment.Center, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False)
+        PageTxt = NewTextBox(0, (ScreenHeight - 3.2 * BmpScale.PixelHeight) / ScreenRatio.ResolutionY, 100, 50, 1, "صفحه", "Word Article", 32, TextAlignment.Center, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
         MainGrid.Children.Add(PageTxt)
         PageTxt.Visibility = Visibility.Hidden
 
@@ -94,7 +94,7 @@ Public Class SelectTravelPage
         IndexPage = 0
         Load = False
         ' Ixmemex/ChapAli take TravelCondition without the calendar conversion.
-        If (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
+        If (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
 
         Else
             ' TravelCondition holds a Persian-calendar date. This fills the Gregorian fields the
@@ -111,13 +111,13 @@ Public Class SelectTravelPage
         MainWindow.ThreadActive = True
         MainWindow.da_Finished = False
         MainWindow.da1_Completed(Nothing, Nothing)
-        If (Factors.Company = Company.Valnelor) Then
+        If (Setting.Business = eBusiness.Valnelor) Then
             Thread = New Thread(AddressOf ValnelorModule.GetAvailability_old)
-        ElseIf (Factors.Company = Company.Nira) Then
+        ElseIf (Setting.Business = eBusiness.Nira) Then
             Thread = New Thread(AddressOf NiraModule.GetAvailability)
-        ElseIf (Factors.Company = Company.Brirezo724) Then
+        ElseIf (Setting.Business = eBusiness.Brirezo724) Then
             Thread = New Thread(AddressOf Brirezo724Module.GetAvailability)
-        ElseIf (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
+        ElseIf (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
             Thread = New Thread(AddressOf IxmemexModule.GetAvailability)
         End If
         Thread.Start(TravelCondition)
@@ -135,29 +135,27 @@ Public Class SelectTravelPage
             ' undoes that to find the trip again, so a MoveCode that already contains "box" or
             ' "Location" will not match.
             Dim Ind As Integer = Travels.ToList().FindIndex(Function(t) t.MoveCode = sender.Name.Replace("Location", "").Replace("box", "img"))
-            If (Factors.Company = Company.Valnelor) Then
+            If (Setting.Business = eBusiness.Valnelor) Then
                 Thread = New Thread(AddressOf ValnelorModule.GetFare)
                 Thread.Start(Travels(Ind))
-            ElseIf (Factors.Company = Company.Nira) Then
+            ElseIf (Setting.Business = eBusiness.Nira) Then
                 Thread = New Thread(AddressOf NiraModule.GetFare)
                 Thread.Start(Travels(Ind))
-            ElseIf (Factors.Company = Company.Brirezo724) Then
+            ElseIf (Setting.Business = eBusiness.Brirezo724) Then
                 Thread = New Thread(AddressOf Brirezo724Module.GetFare)
                 Thread.Start(Travels(Ind))
-            ElseIf (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
+            ElseIf (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
                 SetTravel(Travels(Ind))
             End If
         End If
     End Sub
     Private Sub TravelNexPre_Down(ByVal sender As Image, ByVal e As EventArgs)
         If Load Then
-            ' "Left4.png" is the name given to ImaNex and "NexTrav.png" is the name given to
-            ' ImaPre. The names are the reverse of the pictures, and paging depends only on the
-            ' names.
-            If sender.Name = "Left4.png" Then
+            ' ImaNex shows "NexTrav.png" and ImaPre "Left4.png".
+            If sender Is ImaNex Then
                 IndexPage += 1
                 ImaPre.Visibility = Visibility.Visible
-            ElseIf sender.Name = "NexTrav.png" Then
+            ElseIf sender Is ImaPre Then
                 IndexPage -= 1
             End If
             _SetTravels()
@@ -169,7 +167,7 @@ Public Class SelectTravelPage
         For i As Integer = 0 To _Travels.Length - 1
             tempListTravels.Add(_Travels(i))
         Next
-        If Not (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
+        If Not (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
             ' The list ends up ordered by MoveTime. List.Sort is not stable, so trips with equal
             ' times may come out in any date order.
             tempListTravels.Sort(Function(c1, c2) (c1.MoveDate.CompareTo(c2.MoveDate)))
@@ -178,7 +176,7 @@ Public Class SelectTravelPage
         Travels = tempListTravels.ToArray()
         ' This may run off the UI thread, so the controls are only touched inside the dispatcher
         ' callback.
-        Globals.UiDispatcher.Invoke(DispatcherPriority.Background, New SetTravelsCallback(AddressOf _SetTravels))
+        MainDispatcher.Invoke(DispatcherPriority.Background, New SetTravelsCallback(AddressOf _SetTravels))
     End Sub
 
     Sub _SetTravels()
@@ -246,18 +244,18 @@ Public Class SelectTravelPage
                     Box.VerticalAlignment = Windows.VerticalAlignment.Top
                     Box.HorizontalAlignment = Windows.HorizontalAlignment.Center
                     Box.Width = ScreenWidth
-                    Box.Height = 115 * Sizes.DefWidth
+                    Box.Height = 115 * ScreenRatio.ResolutionY
                     ' Row r sits at (r*115 + 350) design units from the top, so the ninth row
                     ' starts at 1270.
-                    Box.Margin = New Thickness(0, ((i - (IndexPage * NumberOfinPage)) * 115 + 350) * Sizes.DefWidth, 0, 0)
+                    Box.Margin = New Thickness(0, ((i - (IndexPage * NumberOfinPage)) * 115 + 350) * ScreenRatio.ResolutionY, 0, 0)
                     Dim backbrush As New ImageBrush(New BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory + "res\box4.png")))
                     Box.Background = backbrush
                     MainGrid.Children.Add(Box)
-                    BmpScale = Detail_Display.ScaleImage("boxborder.png", True)
-                    BoxBorder = Detail_Display.AddImage(ScreenWidth - BmpScale.PixelWidth - 50 * Sizes.DefWidthRate, (Box.Height - BmpScale.PixelHeight) / 2, 0, 0, "Location" + Travels(i).MoveCode.Replace("img", "box"), "boxborder.png", False)
+                    BmpScale = LoadBitmap("boxborder.png", True)
+                    BoxBorder = NewImage(ScreenWidth - BmpScale.PixelWidth - 50 * ScreenRatio.ResolutionX, (Box.Height - BmpScale.PixelHeight) / 2, 0, 0, "Location" + Travels(i).MoveCode.Replace("img", "box"), "boxborder.png", False)
                     Box.Children.Add(BoxBorder)
 
-                    If Detail_Display.Touch Then
+                    If isTouch Then
                         AddHandler BoxBorder.TouchUp, AddressOf Travel_Down
                     Else
                         AddHandler BoxBorder.MouseUp, AddressOf Travel_Down
@@ -265,31 +263,31 @@ Public Class SelectTravelPage
 
                     ' This converts the border's top margin back to design units and uses it as
                     ' the vertical base for every label in the row.
-                    Dim Amount As Integer = CInt(BoxBorder.Margin.Top / Sizes.DefWidth)
+                    Dim Amount As Integer = CInt(BoxBorder.Margin.Top / ScreenRatio.ResolutionY)
                     If (Travels(i).DisAmount > 0) Then
                         ' When there is a discount, the struck price is Price + DisAmount in ACoin
                         ' units. For example, Price 90000 and DisAmount 10000 with ACoin 10 shows
                         ' 10000.
-                        Box.Children.Add(Detail_Display.AddLabel(600, Amount + 10, 150, 50, CStr((Travels(i).DisAmount + Travels(i).Price) / ACoin), "", "ًWord Article", 34, TextAlignment.Center, Brushes.Red, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Number, False))
-                        Box.Children.Add(Detail_Display.AddLabel(300, Amount + 10, 200, 50, CoinName, "", "ًWord Article", 20, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
+                        Box.Children.Add(NewTextBox(600, Amount + 10, 150, 50, CStr((Travels(i).DisAmount + Travels(i).Price) / MainWindow.ScreenXScale), "", "Word Article", 34, TextAlignment.Center, Brushes.Red, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Number, False))
+                        Box.Children.Add(NewTextBox(300, Amount + 10, 200, 50, MainWindow.PriceType, "", "Word Article", 20, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
 
                     End If
 
-                    If Not (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
-                        Box.Children.Add(Detail_Display.AddLabel(600, Amount + 35, 150, 50, CStr(Travels(i).Price / ACoin), "", "ًWord Article", 34, TextAlignment.Center, Brushes.Blue, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Number, False))
-                        Box.Children.Add(Detail_Display.AddLabel(300, Amount + 45, 200, 50, CoinName, "", "ًWord Article", 20, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
-                        Box.Children.Add(Detail_Display.AddLabel(150, Amount, 200, 50, CStr(Travels(i).MoveTime.Hour) + ":" + CStr(Travels(i).MoveTime.Minute), "", "ًWord Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
-                        Box.Children.Add(Detail_Display.AddLabel(150, Amount + 50, 200, 50, "حرکت", "", "ًWord Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
+                    If Not (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
+                        Box.Children.Add(NewTextBox(600, Amount + 35, 150, 50, CStr(Travels(i).Price / MainWindow.ScreenXScale), "", "Word Article", 34, TextAlignment.Center, Brushes.Blue, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Number, False))
+                        Box.Children.Add(NewTextBox(300, Amount + 45, 200, 50, MainWindow.PriceType, "", "Word Article", 20, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+                        Box.Children.Add(NewTextBox(150, Amount, 200, 50, Travels(i).MoveTime.Hour.ToString("00") + ":" + Travels(i).MoveTime.Minute.ToString("00"), "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+                        Box.Children.Add(NewTextBox(150, Amount + 50, 200, 50, "حرکت", "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                         ' A date starting with "12" or "13" is read as year/month/day, so
                         ' "1403/06/25" shows "06/25". Otherwise the first part is taken as the
                         ' day, so "25-06-2024" shows "06/25". At least three parts are required.
                         If Travels(i).MoveDate.Substring(0, 2) = "13" Or Travels(i).MoveDate.Substring(0, 2) = "12" Then
-                            Box.Children.Add(Detail_Display.AddLabel(30, Amount + 50, 200, 50, Travels(i).MoveDate.Split("/"c, "-"c)(1) + "/" + Travels(i).MoveDate.Split("/"c, "-"c)(2), "", "ًWord Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
+                            Box.Children.Add(NewTextBox(30, Amount + 50, 200, 50, Travels(i).MoveDate.Split("/"c, "-"c)(1) + "/" + Travels(i).MoveDate.Split("/"c, "-"c)(2), "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                         Else
-                            Box.Children.Add(Detail_Display.AddLabel(30, Amount + 50, 200, 50, Travels(i).MoveDate.Split("/"c, "-"c)(1) + "/" + Travels(i).MoveDate.Split("/"c, "-"c)(0), "", "ًWord Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
+                            Box.Children.Add(NewTextBox(30, Amount + 50, 200, 50, Travels(i).MoveDate.Split("/"c, "-"c)(1) + "/" + Travels(i).MoveDate.Split("/"c, "-"c)(0), "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                         End If
                     End If
-                    Dim CompanyLabel As TextBox = Detail_Display.AddLabel(-450, Amount + 15, 250, 80, "شرکت " + Travels(i).FinalName, "", "ًWord Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False)
+                    Dim CompanyLabel As TextBox = NewTextBox(-450, Amount + 15, 250, 80, "شرکت " + Travels(i).FinalName, "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
                     CompanyLabel.FlowDirection = FlowDirection.RightToLeft
                     CompanyLabel.TextWrapping = TextWrapping.Wrap
                     CompanyLabel.TextAlignment = TextAlignment.Left
@@ -297,23 +295,23 @@ Public Class SelectTravelPage
 
                     If Travels(i).Capacity > 0 Then
 
-                        Box.Children.Add(Detail_Display.AddLabel(-120, Amount + 10, 200, 50, "تعداد صندلی ", "", "ًWord Article", 26, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
-                        Box.Children.Add(Detail_Display.AddLabel(-310, Amount + 15, 200, 50, CStr(Travels(i).Capacity), "", "ًWord Article", 26, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Number, False))
+                        Box.Children.Add(NewTextBox(-120, Amount + 10, 200, 50, "تعداد صندلی ", "", "Word Article", 26, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+                        Box.Children.Add(NewTextBox(-310, Amount + 15, 200, 50, CStr(Travels(i).Capacity), "", "Word Article", 26, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Number, False))
                     End If
                     If Not Travels(i).Description Is Nothing Then
-                        Box.Children.Add(Detail_Display.AddLabel(-450, Amount + 55, 530, 50, Travels(i).Description, "", "ًWord Article", 18, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, LabelKind.Normal, False))
+                        Box.Children.Add(NewTextBox(-450, Amount + 55, 530, 50, Travels(i).Description, "", "Word Article", 18, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                     End If
-                    Box.Children.Add(Detail_Display.AddImage(380, 20, 0, 0, "Logo.png", "ClearBack.png", True))
-                    Box.Children.Add(Detail_Display.AddImage(100, 20, 0, 0, "Logo.png", "ClearBack.png", True))
+                    Box.Children.Add(NewImage(380, 20, 0, 0, "Logo.png", "ClearBack.png", True))
+                    Box.Children.Add(NewImage(100, 20, 0, 0, "Logo.png", "ClearBack.png", True))
                     Dim Logo As String
-                    If (Factors.Company = Company.Valnelor) Then
+                    If (Setting.Business = eBusiness.Valnelor) Then
 
                         ' For Valnelor, LineCoCode is used as a file name under res\Company. Tabs
                         ' are stripped only for the empty check.
                         If Not Travels(i).LineCoCode Is Nothing AndAlso Not Travels(i).LineCoCode.Replace(vbTab, "") = "" Then
                             Logo = "res\Company\" + Travels(i).LineCoCode
                         End If
-                    ElseIf (Factors.Company = Company.Nira) Then
+                    ElseIf (Setting.Business = eBusiness.Nira) Then
                         If Travels(i).LineCoCode = "ARYA" Then
                             Logo = "res\Company\Arya.png"
                         ElseIf Travels(i).LineCoCode = "POUYA BAR" Then
@@ -322,8 +320,8 @@ Public Class SelectTravelPage
                     End If
 
                     If Not Logo Is Nothing AndAlso Not Logo.Replace(vbTab, "") = "" Then
-                        BmpScale = Detail_Display.ScaleImage(Logo, True)
-                        BoxBorder = Detail_Display.AddImage(-Box.Width + BmpScale.PixelWidth, (Box.Height - BmpScale.PixelHeight) / 2, 0, 0, Logo, Logo, False)
+                        BmpScale = LoadBitmap(Logo, True)
+                        BoxBorder = NewImage(-Box.Width + BmpScale.PixelWidth, (Box.Height - BmpScale.PixelHeight) / 2, 0, 0, Logo, Logo, False)
                         Box.Children.Add(BoxBorder)
 
                     End If
@@ -333,11 +331,11 @@ Public Class SelectTravelPage
                 ' For Ixmemex/ChapAli the only trip is picked automatically. BoxBorder still holds
                 ' that row's border because logos are only added for Valnelor and Nira.
                 ' Travel_Down proceeds because Load was set True above.
-                If Travels.Count() = 1 AndAlso (Factors.Company = Company.Ixmemex Or Factors.Company = Company.ChapAli) Then
-                    Detail_Display.LastClick = True
+                If Travels.Count() = 1 AndAlso (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
+                    LastClick = True
                     Travel_Down(BoxBorder, Nothing)
                 Else
-                    Detail_Display.LastClick = False
+                    LastClick = False
                 End If
             End If
         Catch ex As Exception
@@ -348,7 +346,7 @@ Public Class SelectTravelPage
 
     Sub SetTravel(ByVal _Travel As TravelModule.Travel)
         ' The fare result is marshalled to the UI thread for the same reason.
-        Globals.UiDispatcher.Invoke(DispatcherPriority.Background, New SetTravelCallback(AddressOf _SetTravel), _Travel)
+        MainDispatcher.Invoke(DispatcherPriority.Background, New SetTravelCallback(AddressOf _SetTravel), _Travel)
     End Sub
 
     Sub _SetTravel(ByVal _Travel As TravelModule.Travel)

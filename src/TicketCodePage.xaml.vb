@@ -14,7 +14,7 @@ Public Class TicketCodePage
     Public SelectedKey As New Image
 
     Public TxtInput As New TextBox
-    Public Event ApproveDown(ByVal _Travel As Travel)
+    Public Event ApproveDown(ByVal _Travel As TravelModule.Travel)
     Public Complete As Boolean
     Public Shared FullData As String
     Private Ima_TicketCode_Nine As New Image
@@ -56,8 +56,8 @@ Public Class TicketCodePage
     Private Ima_TicketCode_H As New Image
     Private Sub TicketCodePage_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         PrintData = False
-        Me.Width = GeneralClass.ScreenWidth
-        Me.Height = GeneralClass.ScreenHeight
+        Me.Width = ScreenWidth
+        Me.Height = ScreenHeight
 
         Dim BackImg As New System.Windows.Media.ImageBrush(New System.Windows.Media.Imaging.BitmapImage(New System.Uri(AppDomain.CurrentDomain.BaseDirectory + StringInput(24))))
         Me.Background = BackImg
@@ -65,13 +65,14 @@ Public Class TicketCodePage
         MainGrid.HorizontalAlignment = Windows.HorizontalAlignment.Center
         MainGrid.Margin = New Thickness(0, 0, 0, 0)
         GenerateKeyboard(920)
-        BackIma = GeneralClass.GenIma(0, 310, 668, 598, StringInput(67765), StringInput(67776), True)
+        BackIma = NewImage(0, 310, 668, 598, StringInput(67765), StringInput(67776), True)
         BackIma.Visibility = Visibility.Hidden
         MainGrid.Children.Add(BackIma)
-        Approve = GeneralClass.GenIma(0, 520, 0, 0, StringInput(67819), StringInput(493), True)
-        Cancel = GeneralClass.GenIma(2 * Approve.Width, 520, 0, 0, StringInput(67834), StringInput(67847), True)
+        Approve = NewImage(0, 520, 0, 0, StringInput(67819), StringInput(493), True)
+        Cancel = NewImage(2 * Approve.Width, 520, 0, 0, StringInput(67834), StringInput(67847), True)
         MainGrid.Children.Add(Approve)
-        TxtInput = GeneralClass.GenTxt(0, 440, 295, 64, "", StringInput(67874), StringInput(699), 56, TextAlignment.Center, Media.Brushes.Black, True, FlowDirection.LeftToRight, 3, TextWrapping.NoWrap, TxtStyle.Normal, False)
+        MainGrid.Children.Add(Cancel)
+        TxtInput = NewTextBox(0, 440, 295, 64, "", StringInput(67874), StringInput(699), 56, TextAlignment.Center, Media.Brushes.Black, True, FlowDirection.LeftToRight, 3, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
         TxtInput.BorderThickness = New Thickness(1)
         MainGrid.Children.Add(TxtInput)
         ' A new TextBox starts empty, so the placeholder text is shown and the code is marked
@@ -82,20 +83,20 @@ Public Class TicketCodePage
         End If
         ' Margin.Top is divided by MGrid to get back an unscaled value before it goes to GenIma,
         ' placing the delete key 10 units above the input box.
-        Ima_TicketCode_Del = GeneralClass.GenIma(411, TxtInput.Margin.Top / Convert.ToDouble(GeneralClass.Normal.MGrid) - 10, 80, 80, StringInput(1304), StringInput(1317), True)
+        Ima_TicketCode_Del = NewImage(411, TxtInput.Margin.Top / Convert.ToDouble(ScreenRatio.ResolutionY) - 10, 80, 80, StringInput(1304), StringInput(1317), True)
         MainGrid.Children.Add(Ima_TicketCode_Del)
         BackIma.Visibility = Visibility.Hidden
         PriceText.Visibility = Visibility.Hidden
-        NameText.Width = 600 * GeneralClass.Normal.Y
-        PriceText.Width = 600 * GeneralClass.Normal.Y
-        NameText.Height = 200 * GeneralClass.Normal.MGrid
-        NameText.Margin = New Thickness(0, 330 * GeneralClass.Normal.MGrid, 0, 0)
-        PriceText.Margin = New Thickness(0, 570 * GeneralClass.Normal.MGrid, 0, 0)
-        NameText.FontSize = 40 * GeneralClass.Normal.Y
-        PriceText.FontSize = 32 * GeneralClass.Normal.Y
+        NameText.Width = 600 * ScreenRatio.ResolutionX
+        PriceText.Width = 600 * ScreenRatio.ResolutionX
+        NameText.Height = 200 * ScreenRatio.ResolutionY
+        NameText.Margin = New Thickness(0, 330 * ScreenRatio.ResolutionY, 0, 0)
+        PriceText.Margin = New Thickness(0, 570 * ScreenRatio.ResolutionY, 0, 0)
+        NameText.FontSize = 40 * ScreenRatio.ResolutionX
+        PriceText.FontSize = 32 * ScreenRatio.ResolutionX
         ' ns chooses touch or mouse events. The Down and Up handlers take the sender as an Image
         ' and the args as EventArgs, so they serve both.
-        If ns Then
+        If isTouch Then
             AddHandler Ima_TicketCode_Del.TouchDown, AddressOf Ima_TicketCode_Del_Down
             AddHandler Ima_TicketCode_Del.TouchUp, AddressOf Ima_TicketCode_Del_Up
         Else
@@ -105,7 +106,7 @@ Public Class TicketCodePage
         Panel.SetZIndex(Title, 2)
         Panel.SetZIndex(NameText, 2)
         Panel.SetZIndex(PriceText, 2)
-        If ns Then
+        If isTouch Then
             AddHandler Cancel.TouchUp, AddressOf TicketCodePage_AppDown
             AddHandler Approve.TouchUp, AddressOf TicketCodePage_AppDown
         Else
@@ -136,14 +137,14 @@ Public Class TicketCodePage
             ' normal image, told apart by its name StringInput(1304).
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name = StringInput(1304) Then
-                    Source = GeneralClass.LoadIma(StringInput(67902), True)
+                    Source = LoadBitmap(StringInput(67902), True)
                 Else
-                    Source = GeneralClass.LoadIma(StringInput(2491), True)
+                    Source = LoadBitmap(StringInput(2491), True)
                 End If
                 SelectedKey.Source = Source
             End If
             Source = New Windows.Media.Imaging.BitmapImage
-            Source = GeneralClass.LoadIma(StringInput(67963), True)
+            Source = LoadBitmap(StringInput(67963), True)
             Ima_TicketCode_Del.Source = Source
             SelectedKey = sender
             If InputVal.Length > 0 Then InputVal = InputVal.Substring(0, InputVal.Length - 1)
@@ -161,67 +162,67 @@ Public Class TicketCodePage
             FullData = ""
             BackIma.Visibility = Visibility.Hidden
             PriceText.Visibility = Visibility.Hidden
-            NameText.Margin = New Thickness(0, 330 * GeneralClass.Normal.MGrid, 0, 0)
+            NameText.Margin = New Thickness(0, 330 * ScreenRatio.ResolutionY, 0, 0)
             ' Images whose name contains StringInput(2083) are the keyboard keys, hidden during a
             ' lookup; they are shown again here.
-            For Each Ima In MainGrid.Children.OfType(Of Image)()
+            For Each Ima In KeyGrid.Children.OfType(Of Image)()
                 If Ima.Name.Contains(StringInput(2083)) Then
                     Ima.Visibility = Visibility.Visible
                 End If
             Next
-            For Each Txt In MainGrid.Children.OfType(Of TextBox)()
+            For Each Txt In KeyGrid.Children.OfType(Of TextBox)()
                 If Txt.Name.Contains(StringInput(2224)) Then
                     Txt.Visibility = Visibility.Visible
                 End If
             Next
-            Approve.Margin = New Thickness(0, 520 * GeneralClass.Normal.MGrid, 0, 0)
-            Cancel.Margin = New Thickness(2 * Approve.Width, 520 * GeneralClass.Normal.MGrid, 0, 0)
+            Approve.Margin = New Thickness(0, 520 * ScreenRatio.ResolutionY, 0, 0)
+            Cancel.Margin = New Thickness(2 * Approve.Width, 520 * ScreenRatio.ResolutionY, 0, 0)
             Title.Text = StringInput(68030)
             Title.Foreground = New SolidColorBrush(Color.FromArgb(255, 3, 3, 3))
         End If
     End Sub
     Private Sub Ima_TicketCode_Del_Down(ByVal sender As Image, ByVal e As System.EventArgs)
         ClickDown = True
-        ClickDownEv.Stop()
-        ClickUpEv.Stop()
-        CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New ClickEventHandler(AddressOf ClickUp), ClickSound.Delete)
+        ClickPlayer.Stop()
+        VoicePlayer.Stop()
+        CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.DeleteKey)
         Dim Source As New Windows.Media.Imaging.BitmapImage
         If SelectedKey IsNot Nothing Then
             If SelectedKey.Name = StringInput(1304) Then
-                Source = GeneralClass.LoadIma(StringInput(67902), True)
+                Source = LoadBitmap(StringInput(67902), True)
             Else
-                Source = GeneralClass.LoadIma(StringInput(2491), True)
+                Source = LoadBitmap(StringInput(2491), True)
             End If
             SelectedKey.Source = Source
         End If
         Source = New Windows.Media.Imaging.BitmapImage
-        Source = GeneralClass.LoadIma(StringInput(67963), True)
+        Source = LoadBitmap(StringInput(67963), True)
         Ima_TicketCode_Del.Source = Source
     End Sub
     Private Sub Ima_TicketCode_Down(ByVal sender As Image, ByVal e As System.EventArgs)
         ClickDown = True
-        ClickDownEv.Stop()
-        ClickUpEv.Stop()
+        ClickPlayer.Stop()
+        VoicePlayer.Stop()
         ' While ticket details are shown (PriceText visible), key presses neither change the
         ' highlight nor play a sound. The Up handler exits on the same condition.
         If PriceText.Visibility = Visibility.Visible Then
         Else
             BackIma.Visibility = Visibility.Hidden
             PriceText.Visibility = Visibility.Hidden
-            NameText.Margin = New Thickness(0, 330 * GeneralClass.Normal.MGrid, 0, 0)
+            NameText.Margin = New Thickness(0, 330 * ScreenRatio.ResolutionY, 0, 0)
             NameText.Text = ""
             Dim Source As New Windows.Media.Imaging.BitmapImage
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name = StringInput(1304) Then
-                    Source = GeneralClass.LoadIma(StringInput(67902), True)
+                    Source = LoadBitmap(StringInput(67902), True)
                 Else
-                    Source = GeneralClass.LoadIma(StringInput(2491), True)
+                    Source = LoadBitmap(StringInput(2491), True)
                 End If
                 SelectedKey.Source = Source
             End If
-            CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New ClickEventHandler(AddressOf ClickUp), ClickSound.Key)
+            CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.KeyPress)
             Source = New Windows.Media.Imaging.BitmapImage
-            Source = GeneralClass.LoadIma(StringInput(68099), True)
+            Source = LoadBitmap(StringInput(68099), True)
             sender.Source = Source
         End If
     End Sub
@@ -235,14 +236,14 @@ Public Class TicketCodePage
             Dim Source As New Windows.Media.Imaging.BitmapImage
             If SelectedKey IsNot Nothing Then
                 If SelectedKey.Name = StringInput(1304) Then
-                    Source = GeneralClass.LoadIma(StringInput(67902), True)
+                    Source = LoadBitmap(StringInput(67902), True)
                 Else
-                    Source = GeneralClass.LoadIma(StringInput(2491), True)
+                    Source = LoadBitmap(StringInput(2491), True)
                 End If
                 SelectedKey.Source = Source
             End If
             Source = New Windows.Media.Imaging.BitmapImage
-            Source = GeneralClass.LoadIma(StringInput(68099), True)
+            Source = LoadBitmap(StringInput(68099), True)
             sender.Source = Source
             SelectedKey = sender
 
@@ -261,7 +262,7 @@ Public Class TicketCodePage
                 Next
             End If
             If Not TxtInput.Text.Contains(StringInput(1600)) Then
-                CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New ClickEventHandler(AddressOf ClickEnd), ClickResult.Complete)
+                CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Complete)
                 Complete = True
             Else
                 Complete = False
@@ -280,9 +281,9 @@ Public Class TicketCodePage
     Private Delegate Sub TicketCodeEventHandler(ByVal _TicketCode As String)
     Private Sub TicketCodePage_AppDown(ByVal Sender As Image, ByVal e As System.EventArgs)
         Try
-            ClickDownEv.Stop()
-            ClickUpEv.Stop()
-            CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New ClickEventHandler(AddressOf ClickUp), ClickSound.Approve)
+            ClickPlayer.Stop()
+            VoicePlayer.Stop()
+            CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Approve)
             ' InputVal is rebuilt from the box with placeholders removed, so it always matches
             ' what is displayed.
             InputVal = TxtInput.Text.Replace(StringInput(1600), "")
@@ -290,7 +291,7 @@ Public Class TicketCodePage
             ' ApproveDown(Nothing). Empty NameText means no lookup has succeeded yet, so one is
             ' started. Otherwise the ticket is on screen and Approve prints while Cancel cancels.
             If TxtInput.Text.Length < 5 Or TxtInput.Text.Contains(StringInput(1600)) Then
-                CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New ClickEventHandler(AddressOf ClickEnd), ClickResult.Invalid)
+                CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New CalltheClick(AddressOf SetSound), Sounds.Invalid)
                 PrintData = False
                 RaiseEvent ApproveDown(Nothing)
                 Exit Sub
@@ -301,23 +302,23 @@ Public Class TicketCodePage
                 FullData = ""
                 BackIma.Visibility = Visibility.Hidden
                 PriceText.Visibility = Visibility.Hidden
-                NameText.Margin = New Thickness(0, 330 * GeneralClass.Normal.MGrid, 0, 0)
-                For Each Ima In MainGrid.Children.OfType(Of Image)()
+                NameText.Margin = New Thickness(0, 330 * ScreenRatio.ResolutionY, 0, 0)
+                For Each Ima In KeyGrid.Children.OfType(Of Image)()
                     If Ima.Name.Contains(StringInput(2083)) Then
                         Ima.Visibility = Visibility.Hidden
                     End If
                 Next
-                For Each Txt In MainGrid.Children.OfType(Of TextBox)()
+                For Each Txt In KeyGrid.Children.OfType(Of TextBox)()
                     If Txt.Name.Contains(StringInput(2224)) Then
                         Txt.Visibility = Visibility.Hidden
                     End If
                 Next
                 ' Approve and Cancel move from 520 down to 800 while the keys are hidden; every
                 ' reset path moves them back to 520.
-                Approve.Margin = New Thickness(0, 800 * GeneralClass.Normal.MGrid, 0, 0)
-                Cancel.Margin = New Thickness(2 * Approve.Width, 800 * GeneralClass.Normal.MGrid, 0, 0)
+                Approve.Margin = New Thickness(0, 800 * ScreenRatio.ResolutionY, 0, 0)
+                Cancel.Margin = New Thickness(2 * Approve.Width, 800 * ScreenRatio.ResolutionY, 0, 0)
                 FullData = ""
-                Dim _Travel As New Travel
+                Dim _Travel As New TravelModule.Travel
                 ' This branch is reached only when no placeholder is left and the text has at
                 ' least five characters.
                 _Travel.PNR = TxtInput.Text
@@ -364,18 +365,18 @@ Public Class TicketCodePage
             MainWindow.MsgShow(Ex.ToString, True, MsgBoxStyle.Exclamation, StringInput(1508), 0)
         End Try
     End Sub
-    Private Delegate Sub TravelEventHandler(ByVal _Travel As Travel)
-    Private Delegate Sub PrintTicketEventHandler(ByVal _Travel As Travel)
-    Private Delegate Sub TicketInfoEventHandler(ByVal _Travels As Travel)
+    Private Delegate Sub TravelEventHandler(ByVal _Travel As TravelModule.Travel)
+    Private Delegate Sub PrintTicketEventHandler(ByVal _Travel As TravelModule.Travel)
+    Private Delegate Sub TicketInfoEventHandler(ByVal _Travels As TravelModule.Travel)
 
-    Public Sub ShowTicketInfo(ByVal Travel As Travel)
+    Public Sub ShowTicketInfo(ByVal Travel As TravelModule.Travel)
         ' The result arrives through a NiraModule event, and the lookup runs on its own Thread.
         ' The call goes through MainDispatcher at Background priority rather than touching this
         ' page's controls directly.
         CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New TicketInfoEventHandler(AddressOf _ShowTicketInfo), Travel)
     End Sub
-    Dim _Travel As Travel
-    Public Sub _ShowTicketInfo(ByVal Travel As Travel)
+    Dim _Travel As TravelModule.Travel
+    Public Sub _ShowTicketInfo(ByVal Travel As TravelModule.Travel)
         Try
             Load = True
             MainWindow.HintGrid.Visibility = Visibility.Hidden
@@ -393,7 +394,7 @@ Public Class TicketCodePage
                     PriceText.Text = StringInput(68150) & Travel.OriginName & StringInput(68159) & Travel.DestinName & StringInput(68172) & Travel.MoveDate & StringInput(68201) & Travel.MoveTime.ToString(StringInput(9607)) & StringInput(18859)
                     BackIma.Visibility = Visibility.Visible
                     PriceText.Visibility = Visibility.Visible
-                    NameText.Margin = New Thickness(0, 520 * GeneralClass.Normal.MGrid, 0, 0)
+                    NameText.Margin = New Thickness(0, 520 * ScreenRatio.ResolutionY, 0, 0)
                     ' Clears any opacity animation from an earlier lookup before starting a new
                     ' one. Each fade runs 0 to 1 over 2 seconds and repeats 10 times, about 20
                     ' seconds in all.
@@ -415,22 +416,22 @@ Public Class TicketCodePage
                     PrintData = False
                     BackIma.Visibility = Visibility.Hidden
                     PriceText.Visibility = Visibility.Hidden
-                    NameText.Margin = New Thickness(0, 330 * GeneralClass.Normal.MGrid, 0, 0)
+                    NameText.Margin = New Thickness(0, 330 * ScreenRatio.ResolutionY, 0, 0)
                     InputVal = ""
                     TxtInput.Text = StringInput(67891)
                     Complete = False
-                    For Each Ima In MainGrid.Children.OfType(Of Image)()
+                    For Each Ima In KeyGrid.Children.OfType(Of Image)()
                         If Ima.Name.Contains(StringInput(2083)) Then
                             Ima.Visibility = Visibility.Visible
                         End If
                     Next
-                    For Each Txt In MainGrid.Children.OfType(Of TextBox)()
+                    For Each Txt In KeyGrid.Children.OfType(Of TextBox)()
                         If Txt.Name.Contains(StringInput(2224)) Then
                             Txt.Visibility = Visibility.Visible
                         End If
                     Next
-                    Approve.Margin = New Thickness(0, 520 * GeneralClass.Normal.MGrid, 0, 0)
-                    Cancel.Margin = New Thickness(2 * Approve.Width, 520 * GeneralClass.Normal.MGrid, 0, 0)
+                    Approve.Margin = New Thickness(0, 520 * ScreenRatio.ResolutionY, 0, 0)
+                    Cancel.Margin = New Thickness(2 * Approve.Width, 520 * ScreenRatio.ResolutionY, 0, 0)
                     ' One Error value gets its own fixed title text; any other error text is shown
                     ' as it is.
                     If Travel.Error = StringInput(68291) Then
@@ -447,10 +448,10 @@ Public Class TicketCodePage
             MainWindow.MsgShow(Str, True, MsgBoxStyle.Exclamation, "", 0)
         End Try
     End Sub
-    Public Sub PrintTicket(ByVal _Travel As Travel)
+    Public Sub PrintTicket(ByVal _Travel As TravelModule.Travel)
         CallByName(MainDispatcher, StringInput(1), CallType.Method, DispatcherPriority.Background, New PrintTicketEventHandler(AddressOf _PrintTicket), _Travel)
     End Sub
-    Public Sub _PrintTicket(ByVal _Travel As Travel)
+    Public Sub _PrintTicket(ByVal _Travel As TravelModule.Travel)
         Load = True
         MainWindow.HintGrid.Visibility = Visibility.Hidden
         MainWindow.ThreadActive = False
@@ -472,25 +473,25 @@ Public Class TicketCodePage
     End Sub
     Private Sub GenerateKeyboard(ByVal Underly As Integer)
         Dim Source As New Windows.Media.Imaging.BitmapImage
-        Dim ID As Image = GeneralClass.GenIma(0, Underly - 10, 0, 0, StringInput(2090), StringInput(2105), True)
+        Dim ID As Image = NewImage(0, Underly - 10, 0, 0, StringInput(2090), StringInput(2105), True)
         KeyGrid.Children.Add(ID)
         Dim TickLeft(19) As Integer
         Dim IconName As String()
         ' Column offsets for the first two rows: -800 + 178*i, so -800 to 802 before scaling by
         ' Normal.Y. The values are stored as Integer, so scaled values are rounded.
         For i As Integer = 0 To 9
-            TickLeft(i) = (-800 + 178 * i) * GeneralClass.Normal.Y
+            TickLeft(i) = (-800 + 178 * i) * ScreenRatio.ResolutionX
         Next
         ' Offsets for the shorter rows, shifted half a step: -720 + 178*i, so -720 to 704.
         For i As Integer = 0 To 8
-            TickLeft(i + 10) = (-720 + 178 * i) * GeneralClass.Normal.Y
+            TickLeft(i + 10) = (-720 + 178 * i) * ScreenRatio.ResolutionX
         Next
 
         Dim IconLeft(4) As Integer
         ' Row tops are (Underly + 138*j) * MGrid. With Underly 920 that gives 920, 1058, 1196 and
         ' 1334 before scaling.
         For j As Integer = 0 To 4
-            IconLeft(j) = (Underly + (230 - 92) * j) * GeneralClass.Normal.MGrid
+            IconLeft(j) = (Underly + (230 - 92) * j) * ScreenRatio.ResolutionY
         Next
         ' IconObj, IconName, TickLeftAr and TickYAr are read by the same index and all hold 36
         ' entries. Adding or reordering a key means changing all four together.
@@ -504,14 +505,14 @@ Public Class TicketCodePage
             IconObj(i).Name = IconName(i)
             IconObj(i).VerticalAlignment = Windows.VerticalAlignment.Top
             IconObj(i).HorizontalAlignment = Windows.HorizontalAlignment.Center
-            IconObj(i).Width = 75 * GeneralClass.Normal.Y
-            IconObj(i).Height = 150 * GeneralClass.Normal.MGrid
+            IconObj(i).Width = 75 * ScreenRatio.ResolutionX
+            IconObj(i).Height = 150 * ScreenRatio.ResolutionY
             Source = New Windows.Media.Imaging.BitmapImage
-            Source = GeneralClass.LoadIma(StringInput(2491), True)
+            Source = LoadBitmap(StringInput(2491), True)
             IconObj(i).Source = Source
             IconObj(i).Margin = New Thickness(TickLeftAr(i), TickYAr(i), 0, 0)
             KeyGrid.Children.Add(IconObj(i))
-            If ns Then
+            If isTouch Then
                 AddHandler IconObj(i).TouchDown, AddressOf Ima_TicketCode_Down
                 AddHandler IconObj(i).TouchUp, AddressOf Ima_TicketCode_Up
             Else
@@ -520,8 +521,8 @@ Public Class TicketCodePage
             End If
             Dim TxtIcon As New TextBox
             TxtIcon.Background = Media.Brushes.Transparent
-            TxtIcon.Width = 75 * GeneralClass.Normal.Y
-            TxtIcon.Height = 150 * GeneralClass.Normal.MGrid
+            TxtIcon.Width = 75 * ScreenRatio.ResolutionX
+            TxtIcon.Height = 150 * ScreenRatio.ResolutionY
             TxtIcon.TextAlignment = TextAlignment.Center
             ' Four keys get a substitute label instead of their name with the prefix removed.
             If IconName(i).Replace(StringInput(2083), "") = StringInput(68479) Then
@@ -534,17 +535,18 @@ Public Class TicketCodePage
                 TxtIcon.Text = StringInput(2073)
             Else
                 TxtIcon.Text = IconName(i).Replace(StringInput(2083), "")
+                TxtIcon.Name = StringInput(2224) & TxtIcon.Text
             End If
             TxtIcon.VerticalAlignment = Windows.VerticalAlignment.Top
             TxtIcon.HorizontalAlignment = Windows.HorizontalAlignment.Center
-            TxtIcon.Margin = New Thickness(TickLeftAr(i), TickYAr(i) + 40 * GeneralClass.Normal.MGrid, 0, 0)
+            TxtIcon.Margin = New Thickness(TickLeftAr(i), TickYAr(i) + 40 * ScreenRatio.ResolutionY, 0, 0)
             ' The label sits over the key image. With hit testing off, touches and clicks reach
             ' the Image underneath, which owns the handlers.
             TxtIcon.IsHitTestVisible = False
             TxtIcon.Focusable = False
             TxtIcon.IsReadOnly = True
             TxtIcon.FontFamily = New FontFamily(StringInput(699))
-            TxtIcon.FontSize = 42 * GeneralClass.Normal.Y
+            TxtIcon.FontSize = 42 * ScreenRatio.ResolutionX
             TxtIcon.BorderThickness = New Thickness(0)
             KeyGrid.Children.Add(TxtIcon)
         Next

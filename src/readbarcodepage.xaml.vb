@@ -36,14 +36,14 @@ Public Class ReadBarcodePage
             End If
         Catch ex As Exception
             ex.Source = "ReadBarcodePage.xaml.vb,timeline_Completed:328,101"
-            ICrash(ex, False)
+            ErrorLogger.Log(ex, False)
         End Try
 
     End Sub
 
     Private Sub ReadBarcodePage_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Me.Width = W
-        Me.Height = H
+        Me.Width = ScreenWidth
+        Me.Height = ScreenHeight
         ' When the file is missing, the same name with ".mp4" swapped for ".WMV" is tried instead.
         If File.Exists(AppDomain.CurrentDomain.BaseDirectory + SelectedFilm) Then
         Else
@@ -53,7 +53,7 @@ Public Class ReadBarcodePage
         End If
         ' Video plays only inside the A1Tarix to A2Tarix range and when the file exists. Otherwise
         ' BackGround.jpg is shown.
-        If (DateP >= szr.CurentF.A1Tarix And DateP <= szr.CurentF.A2Tarix) And File.Exists(AppDomain.CurrentDomain.BaseDirectory + SelectedFilm) Then
+        If (NowDate >= szr.CurentF.A1Tarix And NowDate <= szr.CurentF.A2Tarix) And File.Exists(AppDomain.CurrentDomain.BaseDirectory + SelectedFilm) Then
             timeline = New MediaTimeline(New Uri(AppDomain.CurrentDomain.BaseDirectory + SelectedFilm))
             clock = timeline.CreateClock
             Try
@@ -70,7 +70,7 @@ Public Class ReadBarcodePage
                 Me.Background = brush
             Catch ex As Exception
                 ex.Source = "ReadBarcodePage.xaml.vb,ReadBarcodePage_Loaded:370,101"
-                ICrash(ex, False)
+                ErrorLogger.Log(ex, False)
             End Try
         Else
             Dim brush1 As New ImageBrush(New BitmapImage(New Uri(AppDomain.CurrentDomain.BaseDirectory + "BackGround.jpg")))
@@ -85,7 +85,7 @@ Public Class ReadBarcodePage
         AddHandler Me.PreviewKeyDown, AddressOf ReadBarcodePage_KeyDown
         TxtInput.Focus()
         Dim imgx As New BitmapImage
-        imgx = setImaChange("Ok.PNG", True)
+        imgx = LoadBitmap("Ok.PNG", True)
         OkIma.Source = imgx
     End Sub
     Private Sub ReadBarcodePage_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
@@ -148,6 +148,8 @@ Public Class ReadBarcodePage
     Private Sub TxMessage_ReadKey()
         Dim plink As String = ""
         Try
+            plink = TxtInput.Text
+            ReadBarcodePage_KeyDown(OkIma, New KeyEventArgs(Keyboard.PrimaryDevice, PresentationSource.FromVisual(Me), 0, Key.Enter))
         Catch ex As Exception
             ex.Source = "ReadBarcodePage.xaml.vb,TxMessage_ReadKey:365,101" & plink
             Dim mss = MsgBox(ex.ToString)

@@ -18,8 +18,9 @@ Public Module TextBoxFactory
     ''' <param name="text">the text, or the id of a hidden text</param>
     ''' <param name="style">a TextBoxStyle, or the font family that overrides <paramref name="font"/></param>
     Public Function NewTextBox(left As Double, top As Double, width As Double, height As Double, text As Object, name As Object, font As String, size As Double,
-                               align As TextAlignment, brush As Brush, scaled As Boolean, flow As FlowDirection, padding As Integer, wrap As TextWrapping,
-                               style As Object, bold As Boolean) As TextBox
+                               align As TextAlignment, brush As Brush, Optional scaled As Boolean = True, Optional flow As FlowDirection = FlowDirection.LeftToRight,
+                               Optional padding As Integer = 0, Optional wrap As TextWrapping = TextWrapping.NoWrap, Optional style As Object = TextBoxStyle.Normal,
+                               Optional bold As Boolean = False) As TextBox
         Dim kx As Double = If(scaled, ScreenRatio.ResolutionX, 1)
         Dim ky As Double = If(scaled, ScreenRatio.ResolutionY, 1)
         Dim box As New TextBox With {.Text = If(TypeOf text Is Integer, HiddenText.Token(text), CStr(text)), .Name = ElementName(name),

@@ -4,7 +4,7 @@ Namespace Brirezo
 ''' <summary>
 ''' The dispatcher of the kiosk's UI thread, for work that worker threads and timers hand to the screens.
 ''' </summary>
-Public Module UiDispatcher
+Public Module UiThread
     Public ReadOnly Property MainDispatcher As Dispatcher
         Get
             Return System.Windows.Application.Current.Dispatcher
