@@ -2,7 +2,7 @@ Namespace Brirezo
 ''' <summary>
 ''' Settings owner: the vehicle whose seat map the seat screen draws.
 ''' </summary>
-Public Class Settings
+Partial Public Class Settings
     Public Shared Bus As CarMode = SettingReader.Read("Settings.Bus", CarMode.Bus)
 End Class
 
