@@ -223,9 +223,9 @@ Partial Public Class MainWindow
                     Dim BN = LoadBitmap(ButtonImage, True)
                     Dim CalculatedSize As Decimal = 1.5D
                     ' Columns hold m = 10 tiles and fill leftward from the centre. With n = 15, n
-                    ' \ m = 1, so i = 0 gives offset 0 (x = PageWidth / 2) and i = 10 gives offset
+                    ' \ m = 1, so i = 0 gives offset 0 (x = ScreenWidth / 2) and i = 10 gives offset
                     ' -1 (one tile width plus 5 to the left). Rows step by bitmap height + 15.
-                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
+                    Dim ImaN = NewImage((ScreenWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
                     ImaN.Tag = ParaclinicList(i).ID
 
                     Dim C = MainCanvas.Children.Add(ImaN)
@@ -290,7 +290,7 @@ Partial Public Class MainWindow
                         End If
                         Dim BN = LoadBitmap(ButtonImage, True)
                         Dim CalculatedSize As Decimal = 1.5D
-                        Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
+                        Dim ImaN = NewImage((ScreenWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
                         ImaN.Tag = ParaclinicList(i).ID
 
                         MainCanvas.Children.Add(ImaN)
@@ -326,7 +326,7 @@ Partial Public Class MainWindow
                         End If
                         Dim BN = LoadBitmap(ButtonImage, True)
                         Dim CalculatedSize As Decimal = 1.5D
-                        Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight / CalculatedSize), "WayIma" & i, ButtonImage, False)
+                        Dim ImaN = NewImage((ScreenWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), BNL + ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight / CalculatedSize), "WayIma" & i, ButtonImage, False)
                         ImaN.Tag = ParaclinicList(i).ID
 
                         Dim C = MainCanvas.Children.Add(ImaN)
@@ -389,7 +389,7 @@ Partial Public Class MainWindow
                             ' This formula is mirrored from the other lists, so columns fill
                             ' rightward. With n = 15, i = 0 gives offset -1 (one tile left of
                             ' centre) and i = 10 gives offset 0.
-                            Dim ImaN = NewImage((PageWidth / 2) + (((i \ m) - (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
+                            Dim ImaN = NewImage((ScreenWidth / 2) + (((i \ m) - (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "WayIma" & i, ButtonImage, False)
                             ImaN.Tag = TerminalsList(i).Token
 
                             Dim C = MainCanvas.Children.Add(ImaN)
@@ -425,7 +425,7 @@ Partial Public Class MainWindow
                 For i As Integer = 0 To n - 1
                     Dim BN = LoadBitmap(ButtonImage, True)
                     Dim CalculatedSize As Decimal = 1.5D
-                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "ParaclinicIma" & i, ButtonImage, False)
+                    Dim ImaN = NewImage((ScreenWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight + 15), (BN.PixelWidth / CalculatedSize), BN.PixelHeight, "ParaclinicIma" & i, ButtonImage, False)
                     ImaN.Tag = WayList(i).ID
 
                     Dim C = MainCanvas.Children.Add(ImaN)
@@ -468,7 +468,7 @@ Partial Public Class MainWindow
                         BN = LoadBitmap(ButtonImage, True)
                     End If
                     Dim CalculatedSize As Decimal = 1.5D
-                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight), "ParaclinicIma" & i, BBV, False)
+                    Dim ImaN = NewImage((ScreenWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight), "ParaclinicIma" & i, BBV, False)
                     ImaN.Tag = ParaclinicList(i).ID
 
                     Dim C = MainCanvas.Children.Add(ImaN)
@@ -747,7 +747,7 @@ Partial Public Class MainWindow
                     Dim HeightSize As Decimal = 1.5D
                     ' Doctor tiles are 1.5 times the bitmap height and step by that height + 25,
                     ' so a column of 12 is taller than the other lists.
-                    Dim ImaN = NewImage((PageWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), PageHeight / 10 + (i Mod m) * (BN.PixelHeight * HeightSize + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight * HeightSize), "DoctorIma" & i, BBV, False)
+                    Dim ImaN = NewImage((ScreenWidth / 2) + ((-(i \ m) + (n \ m) / 2) - 0.5) * (Convert.ToDouble((BN.PixelWidth / CalculatedSize) + 5)), ScreenHeight / 10 + (i Mod m) * (BN.PixelHeight * HeightSize + 25), (BN.PixelWidth / CalculatedSize), (BN.PixelHeight * HeightSize), "DoctorIma" & i, BBV, False)
                     ImaN.Tag = DoctorList(i).Code
 
                     Dim C = MainCanvas.Children.Add(ImaN)
