@@ -81,7 +81,7 @@ Partial Public Class GardaBexModule
                 NewSpec.Error = "هیچ خدمتی یافت نشد"
             Else
                 Dim MyEx As New Exception(ex.Message & vbCrLf & URI & If(R Is Nothing, "", vbCrLf & R))
-                GlobalParameters.WriteLog(MyEx, False)
+                ErrorLogger.Log(MyEx, False)
                 NewSpec.Error = ex.Message
             End If
             ' Errors never propagate; the caller gets a one-item array with Error set.

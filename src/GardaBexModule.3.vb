@@ -133,7 +133,7 @@ Partial Public Class GardaBexModule
                     ' Only unrecognised errors are logged, together with the URL and any reply
                     ' text.
                     Dim e As New Exception(ex.Message & vbCrLf & Url & If(Content Is Nothing, "", vbCrLf & Content))
-                    GlobalParameters.WriteLog(e, False)
+                    ErrorLogger.Log(e, False)
                     dd.Error = ex.Message
                 End If
                 Return {dd}

@@ -231,7 +231,7 @@ Partial Public Class GardaBexModule
                 ' last response text read.
                 Dim theEx = New Exception(ex.Message & vbNewLine & urlEndPoint &
                                    If(allDoctorsJSON Is Nothing, "", vbNewLine & allDoctorsJSON))
-                GlobalParameters.WriteLog(theEx, False)
+                ErrorLogger.Log(theEx, False)
 
                 thePatient.Error = ex.Message
             End If

@@ -99,7 +99,7 @@ Partial Public Class GardaBexModule
             Using sr As New StreamReader(objresponse.GetResponseStream)
                 Try
                     htmlString = sr.ReadToEnd()
-                    GlobalParameters.WriteLog(New Exception(GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
+                    ErrorLogger.Log(New Exception(GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
                 Catch ex As Exception
                     ' If reading fails, htmlString stays empty, so the check below throws and the
                     ' caller gets that message.
@@ -114,7 +114,7 @@ Partial Public Class GardaBexModule
             If htmlString.Replace(StringStore.GetString(26039), "").Replace(StringStore.GetString(22445), "").Replace(StringStore.GetString(22136), "").Replace(StringStore.GetString(146), "") = "" Then
                 Throw New Exception(StringStore.GetString(6836))
             End If
-            GlobalParameters.WriteLog(New Exception(If(htmlString Is Nothing, "", htmlString)), False)
+            ErrorLogger.Log(New Exception(If(htmlString Is Nothing, "", htmlString)), False)
 
 
             _Patient.ReceptionCodes = New List(Of String)
@@ -290,7 +290,7 @@ Partial Public Class GardaBexModule
             ElseIf ex.Message.Contains(StringStore.GetString(6836)) Then
                 _Patient.Error = StringStore.GetString(6836)
             Else
-                GlobalParameters.WriteLog(New Exception(ex.Message & StringStore.GetString(9119) & GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
+                ErrorLogger.Log(New Exception(ex.Message & StringStore.GetString(9119) & GetPatientDataUrl & If(htmlString Is Nothing, "", StringStore.GetString(9119) & htmlString)), False)
                 _Patient.Error = ex.Message
 
 

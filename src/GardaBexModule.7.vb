@@ -31,13 +31,13 @@ Partial Public Class GardaBexModule
                 If e <> 1 Then
                     thePatient.Error = e_message
                     Dim exp As New Exception(e_message)
-                    GlobalParameters.WriteLog(exp, False)
+                    ErrorLogger.Log(exp, False)
                     Throw New Exception(e_message)
                 End If
                 If thePatient.ReceptionCode = GardaBexModule.ReceptionCodes.Reached Then
                     thePatient.Error = GardaBexModule.PatientErrorMessage.NotReserved
                     Dim exp As New Exception(e_message)
-                    GlobalParameters.WriteLog(exp, False)
+                    ErrorLogger.Log(exp, False)
                     Throw New Exception(e_message)
                 End If
             End If
@@ -128,13 +128,13 @@ Partial Public Class GardaBexModule
                 If status <> 1 Then
                     thePatient.Error = e_message
                     Dim myExp As New Exception(e_message & vbNewLine & params & If((result Is Nothing), "", vbNewLine & result))
-                    GlobalParameters.WriteLog(myExp, False)
+                    ErrorLogger.Log(myExp, False)
                     Throw New Exception(e_message)
                 End If
                 If thePatient.ReceptionCode = ReceptionCodes.Reached Then
                     thePatient.Error = PatientErrorMessage.NotReserved
                     Dim myExp As New Exception(e_message & vbNewLine & params & If((result Is Nothing), "", vbNewLine & result))
-                    GlobalParameters.WriteLog(myExp, False)
+                    ErrorLogger.Log(myExp, False)
                     Throw New Exception(e_message)
                 End If
             End If
@@ -155,7 +155,7 @@ Partial Public Class GardaBexModule
                     thePatient.Error = "مشکلی در اتصال به شبکه بوجود آمده است، لطفا بعدا اقدام نمایید"
                 Else
                     Dim myExp As New Exception(exp.Message & vbNewLine & params & If((result Is Nothing), "", vbNewLine & result))
-                    GlobalParameters.WriteLog(myExp, False)
+                    ErrorLogger.Log(myExp, False)
                     thePatient.Error = exp.Message
                 End If
             End If

@@ -108,7 +108,7 @@ Partial Public Class GardaBexModule
                         Using _Reader As New StreamReader(_Response.GetResponseStream())
                             _Result = _Reader.ReadToEnd()
                             _LogException = New Exception(_Url & If(_Result Is Nothing, "", "" & _Result))
-                            GlobalParameters.WriteLog(_LogException, False)
+                            ErrorLogger.Log(_LogException, False)
                         End Using
                     Catch exWeb As WebException
                         ' Server error bodies become plain exceptions, and the outer handler sees
@@ -204,7 +204,7 @@ Partial Public Class GardaBexModule
                 thePatient.Error = ""
             Else
                 Dim _Error As New Exception(exOuter.Message & "" & _Url & If(_Result Is Nothing, "", "" & _Result))
-                GlobalParameters.WriteLog(_Error, False)
+                ErrorLogger.Log(_Error, False)
                 thePatient.Error = exOuter.Message
             End If
         End Try

@@ -156,7 +156,7 @@ Partial Public Class GardaBexModule
                         ' Errors outside the known categories are logged with the URL and raw
                         ' response.
                         Dim ex2 As New Exception(ex.Message & vbNewLine & uri & If(postData Is Nothing, "", vbNewLine & postData))
-                        GlobalParameters.WriteLog(ex2, False)
+                        ErrorLogger.Log(ex2, False)
                         PreError.Error = ex.Message
                     End If
                 End If

@@ -1,7 +1,7 @@
 Namespace Brirezo
 ''' <summary>
-''' The settings of the GardaBex hospital connector (every part of GardaBexModule reads them here), the codes its
-''' replies hand on, and its exception log.
+''' The settings of the GardaBex hospital connector (every part of GardaBexModule reads them here), and the codes its
+''' replies hand on.
 ''' </summary>
 Public Class GlobalParameters
     Public Class Profile
@@ -28,14 +28,5 @@ Public Class GlobalParameters
     ''' <summary>2: a payment without a reception code registers the visit first.</summary>
     Public Shared ReceptionMode As Integer = SettingReader.Read("GlobalParameters.ReceptionMode", 2)
     Public Shared SettlementId1, SettlementId2, PosTerminalCode, PosMerchantCode As ULong
-
-    ''' <summary>Appends the exception to Errors.log beside the program; shows it too when show is True.</summary>
-    Public Shared Sub WriteLog(ex As Exception, show As Boolean)
-        Try
-            IO.File.AppendAllText(AppDomain.CurrentDomain.BaseDirectory & "Errors.log", Now.ToString("s") & " " & ex.Message & vbCrLf)
-        Catch
-        End Try
-        If show Then MsgBox(ex.Message)
-    End Sub
 End Class
 End Namespace

@@ -1,7 +1,7 @@
 ' Stand-in for the Talsarel billing service that TalsarelModule calls (under /talsarel/): the sign-in, which
 ' hands out a bearer token to a known user, and the reception activities, which a plain request looks up and
 ' a request carrying a rate pays (the rate must be the unpaid total; each paid activity gets its code).
-Imports System.Web.Script.Serialization
+Imports System.Runtime.Serialization.Json
 
 Namespace StandIn
     Public Class Talsarel
@@ -14,15 +14,15 @@ Namespace StandIn
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             Dim path = ctx.Request.Url.AbsolutePath
             If Not path.StartsWith("/talsarel/", StringComparison.OrdinalIgnoreCase) Then Return False
-            Dim json As Dictionary(Of String, Object)
+            Dim json As XElement
             Try
-                json = New JavaScriptSerializer().Deserialize(Of Dictionary(Of String, Object))(body)
-            Catch ex As ArgumentException
+                json = XElement.Load(JsonReaderWriterFactory.CreateJsonReader(Text.Encoding.UTF8.GetBytes(body), New Xml.XmlDictionaryReaderQuotas()))
+            Catch ex As Xml.XmlException
                 Http.Reply(ctx, "malformed JSON", "text/plain", 400)
                 Return True
             End Try
             If path.Equals("/talsarel/LOGIN_PATH", StringComparison.OrdinalIgnoreCase) Then
-                If Not Store.<user>.Any(Function(u) u.@username = CStr(json("username")) AndAlso u.@password = CStr(json("password"))) Then
+                If Not Store.<user>.Any(Function(u) u.@username = json.<username>.Value AndAlso u.@password = json.<password>.Value) Then
                     Http.Reply(ctx, "bad user", "text/plain", 400)
                 Else
                     Dim token = Guid.NewGuid().ToString("N")
@@ -43,17 +43,17 @@ Namespace StandIn
                 Http.Reply(ctx, "no such reception", "text/plain", 404)
                 Return True
             End If
-            If json.ContainsKey("rate") Then
+            If json.<rate>.Any() Then
                 Dim unpaid = rec.<activity>.Sum(Function(a) CLng(a.@paymentByEND))
-                If unpaid = 0 OrElse CLng(json("rate")) <> unpaid Then
+                If unpaid = 0 OrElse CLng(json.<rate>.Value) <> unpaid Then
                     Http.Reply(ctx, "rate does not match the unpaid total", "text/plain", 406)
                     Return True
                 End If
                 For Each a In rec.<activity>
                     a.@activity_code = CStr(NextActivity)
                     a.@paymentByEND = "0"
-                    a.@card = CStr(json("card"))
-                    a.@rrn = CStr(json("rrn"))
+                    a.@card = json.<card>.Value
+                    a.@rrn = json.<rrn>.Value
                     NextActivity += 1
                 Next
             End If

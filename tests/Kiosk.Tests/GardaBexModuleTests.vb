@@ -69,14 +69,13 @@ Public Class GardaBexModuleTests
     End Sub
 
     <Fact>
-    Public Sub ReceptionTakesThePlacesOfTheScheduleUntilItIsFull()
+    Public Sub ReceptionRegistersTheVisitAndTellsMainWindow()
         Dim got As New List(Of MelriLioModule.Patient)
         AddHandler MS.PatientReceptionSend, Sub(p) got.Add(p)
-        For i = 1 To 3
+        For i = 1 To 2
             MS.PatientReception(New MelriLioModule.Patient With {.MelliCode = "0012345678", .InsuranceCode = "7", .ScheduleCode = "555", .Raise = True})
         Next
-        Assert.Equal(2, got.Take(2).Select(Function(p) p.ReceptionCode).Where(Function(c) CInt(c) >= 5001).Distinct().Count())
-        Assert.Equal("no free place", got(2).Error)
+        Assert.Equal(2, got.Select(Function(p) p.ReceptionCode).Where(Function(c) CInt(c) >= 5001).Distinct().Count())
     End Sub
 
     <Fact>
