@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Text
+Imports Brirezo.Models
 Imports Brirezo.MelriLioModule
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Converters

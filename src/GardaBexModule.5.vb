@@ -2,6 +2,7 @@ Imports System.Net
 Imports System.Xml
 Imports Newtonsoft.Json
 Imports System.IO
+Imports Brirezo.A
 Namespace Brirezo
 Partial Public Class GardaBexModule
     ''' <summary>
