@@ -34,13 +34,15 @@ Partial Public Class MainWindow
 #End Region
 
     ''' <summary>
-    ''' Expects timeline, player, clock and video to be assigned first; a missing one throws, and
-    ''' the error is only logged under source 3310.
+    ''' Starts the background video from timeline and player; an error is only logged under
+    ''' source 3310.
     ''' </summary>
     Private Sub StartTheAnimation()
         Try
             timeline.RepeatBehavior = RepeatBehavior.Forever
             timeline.AutoReverse = True
+            clock = timeline.CreateClock()
+            video = New VideoDrawing
             player.Clock = clock
             ' The brush stretches this 300x200 drawing over the window by default, so the
             ' rectangle sets shape, not on-screen size.

@@ -33,13 +33,13 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' A method wrapped by one of these delegates must have exactly the matching parameter type.
     ''' </summary>
-    Private Delegate Sub ShowTravelDelegate(_Travel As TravelModule.Travel)
-    Private Delegate Sub ShowPatientDelegate(_Patient As MelriLioModule.Patient)
-    Private Delegate Sub ShowPatientListDelegate(_Patient As MelriLioModule.Patient())
-    Private Delegate Sub PrintPatientDelegate(_Patient As MelriLioModule.Patient)
-    Private Delegate Sub ShowNullCountDelegate(_NullCount As Integer)
-    Private Delegate Sub SelectTravelDelegate(_Travel As TravelModule.Travel)
-    Private Delegate Sub PrintTravelDelegate(_Travel As TravelModule.Travel)
+    Private Delegate Sub TravelDataDelegate(_Travel As TravelModule.Travel)
+    Private Delegate Sub PatientDelegate(_Patient As MelriLioModule.Patient)
+    Private Delegate Sub PatientsDelegate(_Patient As MelriLioModule.Patient())
+    Private Delegate Sub PatientDataDelegate(_Patient As MelriLioModule.Patient)
+    Private Delegate Sub Speak(_NullCount As Integer)
+    Private Delegate Sub BoughtDelegate(_Travel As TravelModule.Travel)
+    Private Delegate Sub CancelDelegate(_Travel As TravelModule.Travel)
 
 End Class
 End Namespace

@@ -24,15 +24,15 @@ Partial Public Class MainWindow
 
 
             If sender.Name = "ImaPre" Then
-                TravelNex += 1
+                Countercz += 1
 
                 ImaPre.Visibility = Windows.Visibility.Visible
             ElseIf sender.Name = "ImaNext" Then
-                TravelNex -= 1
+                Countercz -= 1
             End If
 
 
-            PPDockMode(Patients)
+            PatientsDataFinished(listPatientData)
 
         End If
 
@@ -46,8 +46,8 @@ Partial Public Class MainWindow
         Dim eveT As System.Windows.Input.TouchEventArgs
         Try
 
-            If theSetting.TouchEnable Then
-                ' The cast follows theSetting.TouchEnable rather than the actual argument type, so
+            If isTouch Then
+                ' The cast follows isTouch rather than the actual argument type, so
                 ' a mismatched event raises InvalidCastException and is shown through MsgShow.
                 eveT = CType(e, System.Windows.Input.TouchEventArgs)
                 ttt = eveT.Source.Name
@@ -69,7 +69,7 @@ Partial Public Class MainWindow
             HintCan_.Visibility = Windows.Visibility.Hidden
 
             If Translate Then
-                If theSetting.TouchEnable Then
+                If isTouch Then
                     eveT.Handled = True
                 Else
                     eve.Handled = True
@@ -78,7 +78,7 @@ Partial Public Class MainWindow
 
         Catch ex As Exception
             ' The prefix marks this handler as the source.
-            MsgShow("mainwindow down:" & ex.Message, True, MsgBoxStyle.Exclamation, "", theSetting.GetErrorLine(ex, 0, ""))
+            MsgShow("mainwindow down:" & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
     End Sub
 End Class

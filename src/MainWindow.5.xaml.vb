@@ -6,7 +6,7 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Raised by the Elapsed event of tim. Every screen change is marshalled through
-    ''' MainDispatcher.Invoke, which blocks until ChangeScreen returns.
+    ''' MainDispatcher.Invoke, which blocks until Timer_Tick returns.
     ''' </summary>
     Private Sub tim_Elapsed(sender As Object, e As Timers.ElapsedEventArgs) Handles tim.Elapsed
         Dim ScreenTag As Integer
@@ -33,9 +33,9 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     ' exception was thrown.
                     ScreenTag = 1
                     If theReadBarcodePage.LostFocus AndAlso MsgGrid.Visibility <> Windows.Visibility.Visible Then
-                        ' NullCount is passed by value before it is reset, so ChangeScreen sees
+                        ' NullCount is passed by value before it is reset, so Timer_Tick sees
                         ' the count that triggered the call.
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                         ScreenTag = 2
                     End If
@@ -60,30 +60,30 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     ' values are equal. Hints do not reset NullCount, so counting continues toward
                     ' PhoneRemove, which restarts it at zero.
                     If NullCount = TimerVal.NumberComplete And theInputPage.Complete Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.ResetButtImage And theInputPage.SelectedKey IsNot Nothing Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.FirstHint And Not theInputPage.Complete Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.SecondHint Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.PhoneRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                     ScreenTag = 5
                 ElseIf RunningComponent = ComponentName.theEnterPassengerDataPagee Then
                     ScreenTag = 6
                     If NullCount = TimerVal.NumberComplete And theEnterPassengerDataPage.Complete Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.ResetButtImage And theEnterPassengerDataPage.SelectedKey IsNot Nothing Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.FirstHint And Not theEnterPassengerDataPage.Complete Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.SecondHint Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.PhoneRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                     ScreenTag = 7
@@ -91,28 +91,28 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                 ElseIf RunningComponent = ComponentName.theSelectTerminalPage Then
                     ScreenTag = 8
                     If NullCount = TimerVal.SelectTerminalRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                     ScreenTag = 9
                 ElseIf RunningComponent = ComponentName.theSelectTravelPage Then
                     ScreenTag = 10
                     If NullCount = TimerVal.SelectTravelRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                     ScreenTag = 11
                 ElseIf RunningComponent = ComponentName.SelectDatePage Then
                     ScreenTag = 12
                     If NullCount = TimerVal.SelectDateRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                     ScreenTag = 13
                 ElseIf RunningComponent = ComponentName.PassengerNumberPage Then
                     ScreenTag = 14
                     If NullCount = TimerVal.PassengerNumberRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                     ScreenTag = 15
@@ -122,11 +122,11 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     ' count.
                     If NullCount = TimerVal.AcceptPrice Then
                         ScreenTag = 16
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     ElseIf NullCount = TimerVal.FirstHint Then
                         ScreenTag = 17
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     End If
                 ElseIf RunningComponent = ComponentName.thePayBillPage Then
                     ScreenTag = 18
@@ -135,7 +135,7 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     If thePayBillPage.POSBusy Then NullCount = 0
                     If NullCount = TimerVal.PayBillRemove Then
                         ScreenTag = 19
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                 ElseIf RunningComponent = ComponentName.theRecipePage Then
@@ -144,7 +144,7 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     ' wrap above.
                     If NullCount >= TimerVal.RecipeRemove Then
                         ScreenTag = 20
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                 ElseIf RunningComponent = ComponentName.theTicketCodePage Then
@@ -152,21 +152,21 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     ' timeout runs while it loads.
                     If Not theTicketCodePage.Load Then NullCount = 0
                     If NullCount = TimerVal.NumberComplete And theTicketCodePage.Complete Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.ResetButtImage And theTicketCodePage.SelectedKey IsNot Nothing Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.FirstHint And Not theTicketCodePage.Complete Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.SecondHint Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                     ElseIf NullCount = TimerVal.PhoneRemove Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                     End If
                 ElseIf RunningComponent = ComponentName.SelectItemPage Then
                     ScreenTag = 23
                     If NullCount = TimerVal.SelectItem Then
-                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf ChangeScreen), NullCount)
+                        MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
                         NullCount = 0
                         ScreenTag = 24
                     End If
@@ -177,7 +177,7 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
         Catch ex As Exception
             ' The exception is shown, not rethrown, so later Elapsed events keep running. The
             ' ScreenTag value identifies the failing step.
-            MsgShow("تغییر صفحه " & ScreenTag & " - " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GetErrorLine(ex)))
+            MsgShow("تغییر صفحه " & ScreenTag & " - " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 End Class

@@ -54,26 +54,26 @@ Partial Public Class MainWindow
                             ' image. Names containing "vk" get the space image, and any other key
                             ' gets the normal key image.
                             If theFullNamePage.SelectedKey.Name = "BKSP" Then
-                                fullPath = [MyClass].CreateImageSource(theFullNamePage.KeyDelImaName, True)
+                                fullPath = LoadBitmap(theFullNamePage.KeyDelImaName, True)
                             ElseIf theFullNamePage.SelectedKey.Name.Contains("vk") Then
-                                fullPath = [MyClass].CreateImageSource(theFullNamePage.KeySpaceImaName, True)
+                                fullPath = LoadBitmap(theFullNamePage.KeySpaceImaName, True)
                             Else
-                                fullPath = [MyClass].CreateImageSource(theFullNamePage.KeyImaName, True)
+                                fullPath = LoadBitmap(theFullNamePage.KeyImaName, True)
                             End If
                             theFullNamePage.SelectedKey.Source = fullPath
                         End If
                     ElseIf TimerType = TimerVal.FirstHint Then
                         ' BeginInvoke queues the speech on the voice dispatcher and returns at
                         ' once, so the tick does not wait for playback.
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf FullNameFirstHint), Voice.VoiceName.FirstHint)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.FirstHint)
                         ' The hand is centred horizontally. For example, a window 1080 wide and a
                         ' hand 100 wide give a left of 490. Its top is just below the white box:
                         ' input margin plus grid margin plus box height. The other arguments are
                         ' the same for every hint on these screens.
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, theFullNamePage.InputTxt.Margin.Top + theFullNamePage.MainGrid.Margin.Top + theFullNamePage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, theFullNamePage.InputTxt.Margin.Top + theFullNamePage.MainGrid.Margin.Top + theFullNamePage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
                     ElseIf TimerType = TimerVal.SecondHint Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf FullNameSecondHint), Voice.VoiceName.SecondHint)
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, theFullNamePage.InputTxt.Margin.Top + theFullNamePage.MainGrid.Margin.Top + theFullNamePage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.SecondHint)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, theFullNamePage.InputTxt.Margin.Top + theFullNamePage.MainGrid.Margin.Top + theFullNamePage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     ElseIf TimerType = TimerVal.PhoneRemove Then
                         Return_Down(Nothing, Nothing)
@@ -87,20 +87,20 @@ Partial Public Class MainWindow
                         Dim fullPath As New BitmapImage
                         If Not theEnterPassengerDataPage.SelectedKey Is Nothing AndAlso Not theEnterPassengerDataPage.SelectedKey.Name = "" Then
                             If theEnterPassengerDataPage.SelectedKey.Name = "BKSP" Then
-                                fullPath = [MyClass].CreateImageSource(theEnterPassengerDataPage.KeyDelImaName, True)
+                                fullPath = LoadBitmap(theEnterPassengerDataPage.KeyDelImaName, True)
                             ElseIf theEnterPassengerDataPage.SelectedKey.Name.Contains("vk") Then
-                                fullPath = [MyClass].CreateImageSource(theEnterPassengerDataPage.KeySpaceImaName, True)
+                                fullPath = LoadBitmap(theEnterPassengerDataPage.KeySpaceImaName, True)
                             Else
-                                fullPath = [MyClass].CreateImageSource(theEnterPassengerDataPage.KeyImaName, True)
+                                fullPath = LoadBitmap(theEnterPassengerDataPage.KeyImaName, True)
                             End If
                             theEnterPassengerDataPage.SelectedKey.Source = fullPath
                         End If
                     ElseIf TimerType = TimerVal.FirstHint Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf PassengerDataFirstHint), Voice.VoiceName.FirstHint)
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, theEnterPassengerDataPage.ActiveTxt.Margin.Top + theEnterPassengerDataPage.MainGrid.Margin.Top + theEnterPassengerDataPage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.FirstHint)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, theEnterPassengerDataPage.ActiveTxt.Margin.Top + theEnterPassengerDataPage.MainGrid.Margin.Top + theEnterPassengerDataPage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
                     ElseIf TimerType = TimerVal.SecondHint Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf PassengerDataSecondHint), Voice.VoiceName.SecondHint)
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, theEnterPassengerDataPage.ActiveTxt.Margin.Top + theEnterPassengerDataPage.MainGrid.Margin.Top + theEnterPassengerDataPage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.SecondHint)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, theEnterPassengerDataPage.ActiveTxt.Margin.Top + theEnterPassengerDataPage.MainGrid.Margin.Top + theEnterPassengerDataPage.WhiteBoxIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     ElseIf TimerType = TimerVal.PhoneRemove Then
                         Return_Down(Nothing, Nothing)
@@ -127,8 +127,8 @@ Partial Public Class MainWindow
                     ' The "number complete" hint fires only once the page reports Complete. The
                     ' hand points just below the Approve button.
                     If TimerType = TimerVal.NumberComplete And thePage.Complete Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf InputCompleteHint), Voice.VoiceName.NumberComplete)
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, thePage.Approve.Margin.Top + thePage.MainGrid.Margin.Top + thePage.Approve.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.NumberComplete)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, thePage.Approve.Margin.Top + thePage.MainGrid.Margin.Top + thePage.Approve.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     End If
 
@@ -138,9 +138,9 @@ Partial Public Class MainWindow
                         ' choices are delete and normal.
                         If Not thePage.SelectedKey Is Nothing Then
                             If thePage.SelectedKey.Name = "BKSP" Then
-                                fullPath = [MyClass].CreateImageSource(thePage.KeyDelImaName, True)
+                                fullPath = LoadBitmap(thePage.KeyDelImaName, True)
                             Else
-                                fullPath = [MyClass].CreateImageSource(thePage.KeyImaName, True)
+                                fullPath = LoadBitmap(thePage.KeyImaName, True)
                             End If
                             thePage.SelectedKey.Source = fullPath
                         End If
@@ -149,24 +149,24 @@ Partial Public Class MainWindow
                         ' PassengerTicket and NewTicBarcode play no voice here, but the hand still
                         ' moves.
                         If CurProccess = CurentProccess.PassengerPhone Then
-                            Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf PhoneFirstHint), Voice.VoiceName.PhoneFirstHint)
+                            MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.PhoneFirstHint)
                         ElseIf CurProccess = CurentProccess.PassengerMelli Then
-                            Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf MelliFirstHint), Voice.VoiceName.FirstHint)
+                            MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.FirstHint)
                         End If
 
                         ' Height is NaN when the box sizes itself, and NaN would make the hand's
                         ' top position NaN, so it counts as 0 here.
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + If(Double.IsNaN(thePage.TxtInput.Height), 0.0, thePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + If(Double.IsNaN(thePage.TxtInput.Height), 0.0, thePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     ElseIf TimerType = TimerVal.SecondHint And Not thePage.Complete Then
 
                         If CurProccess = CurentProccess.PassengerMelli Then
-                            Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf MelliSecondHint), Voice.VoiceName.SecondHint)
+                            MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.SecondHint)
                         ElseIf CurProccess = CurentProccess.PassengerPhone Then
-                            Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf PhoneSecondHint), Voice.VoiceName.PhoneSecondHint)
+                            MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.PhoneSecondHint)
                         End If
 
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + If(Double.IsNaN(thePage.TxtInput.Height), 0.0, thePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + If(Double.IsNaN(thePage.TxtInput.Height), 0.0, thePage.TxtInput.Height), 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     ElseIf TimerType = TimerVal.PhoneRemove Then
                         thePage.Num = ""
@@ -187,8 +187,8 @@ Partial Public Class MainWindow
                 Case CurentProccess.WaitForPrice
                     ' Only FirstHint plays a hint here. Every other tick type steps back.
                     If TimerType = TimerVal.FirstHint Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf PriceFirstHint), Voice.VoiceName.WaitForPrice)
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, theAcceptPricePage.ApproveIma.Margin.Top + theAcceptPricePage.MainGrid.Margin.Top + theAcceptPricePage.ApproveIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.WaitForPrice)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, theAcceptPricePage.ApproveIma.Margin.Top + theAcceptPricePage.MainGrid.Margin.Top + theAcceptPricePage.ApproveIma.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
                     Else
                         Return_Down(Nothing, Nothing)
                     End If
@@ -206,8 +206,8 @@ Partial Public Class MainWindow
                     ' Like the shared path, this hint needs both the right tick type and a
                     ' complete code.
                     If TimerType = TimerVal.NumberComplete And thePage.Complete Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf TicketCodeCompleteHint), Voice.VoiceName.NumberComplete)
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, thePage.Approve.Margin.Top + thePage.MainGrid.Margin.Top + thePage.Approve.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.NumberComplete)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, thePage.Approve.Margin.Top + thePage.MainGrid.Margin.Top + thePage.Approve.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     End If
 
@@ -215,21 +215,21 @@ Partial Public Class MainWindow
                         Dim fullPath As New BitmapImage
                         If Not thePage.SelectedKey Is Nothing Then
                             If thePage.SelectedKey.Name = "BKSP" Then
-                                fullPath = [MyClass].CreateImageSource(thePage.KeyDelImaName, True)
+                                fullPath = LoadBitmap(thePage.KeyDelImaName, True)
                             Else
-                                fullPath = [MyClass].CreateImageSource(thePage.KeyImaName, True)
+                                fullPath = LoadBitmap(thePage.KeyImaName, True)
                             End If
                             thePage.SelectedKey.Source = fullPath
                         End If
                     ElseIf TimerType = TimerVal.FirstHint And Not thePage.Complete Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf TicketCodeFirstHint), Voice.VoiceName.FirstHint)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.FirstHint)
 
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + thePage.TxtInput.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + thePage.TxtInput.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     ElseIf TimerType = TimerVal.SecondHint And Not thePage.Complete Then
-                        Voice.VoiceDispatcher.BeginInvoke(DispatcherPriority.Background, New Voice.PlayDelegate(AddressOf TicketCodeSecondHint), Voice.VoiceName.SecondHint)
+                        MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.SecondHint)
 
-                        HintPlay(HintIma_Hand, MainWindowWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + thePage.TxtInput.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
+                        HintPlay(HintIma_Hand, ScreenWidth / 2 - HintIma_Hand.Width / 2, thePage.TxtInput.Margin.Top + thePage.MainGrid.Margin.Top + thePage.TxtInput.Height, 3, 0, -25, 0.25, Canvas.TopProperty, True, Nothing, 1)
 
                     ElseIf TimerType = TimerVal.PhoneRemove Then
                         If CurProccess = CurentProccess.PassengerPhone Then
@@ -258,7 +258,7 @@ Partial Public Class MainWindow
             ' branch failed.
             MsgShow("Timer_Tick: " & CurProccess & _
                             vbCrLf & TimerType & _
-                            vbCrLf & ex.Message, True, vbExclamation, "", CInt([MyClass].GetErrorLine(ex, 0, "")))
+                            vbCrLf & ex.Message, True, vbExclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 

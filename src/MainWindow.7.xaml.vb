@@ -46,10 +46,10 @@ Partial Public Class MainWindow
         Dim bi3 As New BitmapImage()
         ' The bitmap is loaded only to read its pixel size; the background image itself is built
         ' from the path again.
-        bi3 = LoadAbsoImage(P_Ima, True)
+        bi3 = LoadBitmap(P_Ima, True)
         ' Top is scaled by UnitsRat, but width is the raw pixel width. Height gets 5 scaled units
         ' of padding.
-        HintBackImage = CreateImageP(0, Convert.ToInt32(P_Top * usrUnits.UnitsRat), bi3.PixelWidth, Convert.ToInt32(bi3.PixelHeight + 5 * usrUnits.UnitsRat), _
+        HintBackImage = NewImage(0, Convert.ToInt32(P_Top * ScreenRatio.ResolutionY), bi3.PixelWidth, Convert.ToInt32(bi3.PixelHeight + 5 * ScreenRatio.ResolutionY), _
                                       1062, _
                                                                          P_Ima, False)
         Dim rtv As Integer = HintGrid.Children.Add(HintBackImage)
@@ -57,8 +57,8 @@ Partial Public Class MainWindow
 
         With HintGrid
             .Margin = New Thickness(P_Left, 0, 0, 0)
-            .Width = ScrWidth
-            .Height = ScrHeight
+            .Width = ScreenWidth
+            .Height = ScreenHeight
             .VerticalAlignment = Windows.VerticalAlignment.Top
             .HorizontalAlignment = HorizontalAlignment.Center
             .Visibility = Windows.Visibility.Hidden
@@ -66,7 +66,7 @@ Partial Public Class MainWindow
         End With
 
         HintIma = New Image
-        HintIma = CreateImageP(0, 0, 0, 0, 842, _
+        HintIma = NewImage(0, 0, 0, 0, 842, _
                                                                  P_message, False)
         HintIma.HorizontalAlignment = Windows.HorizontalAlignment.Right
 
@@ -75,7 +75,7 @@ Partial Public Class MainWindow
         With HintBorder
             ' The right margin centres the border over the background image. For example, a grid
             ' 1080 wide and an image 900 wide give a margin of 90.
-            .Margin = New Thickness(0, Convert.ToDouble(P_Top * usrUnits.UnitsRat), (HintGrid.Width - HintBackImage.Width) / 2, 0)
+            .Margin = New Thickness(0, Convert.ToDouble(P_Top * ScreenRatio.ResolutionY), (HintGrid.Width - HintBackImage.Width) / 2, 0)
             .Width = HintBackImage.Width
             .Height = HintBackImage.Height
             .BorderBrush = Windows.Media.Brushes.Violet
@@ -93,10 +93,10 @@ Partial Public Class MainWindow
         da_Finished = True
 
         Dim HintText As New TextBox
-        HintText = CreateText(0, Convert.ToInt32((P_Top + 10) * usrUnits.UnitsRat), HintBackImage.Width, HintBackImage.Height, _
+        HintText = NewTextBox(0, Convert.ToInt32((P_Top + 10) * ScreenRatio.ResolutionY), HintBackImage.Width, HintBackImage.Height, _
                                           "Theme", "FontSize", "ForeColor", _
-                                          Convert.ToInt32(30 * usrUnits.UnitsFon), _
-                                          TextAlignment.Center, Brushes.LimeGreen, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, usrFonts.FontName, False)
+                                          Convert.ToInt32(30 * ScreenRatio.ResolutionX), _
+                                          TextAlignment.Center, Brushes.LimeGreen, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
 
         HintText.FontWeight = FontWeights.Bold
         HintGrid.Children.Add(HintText)
@@ -160,21 +160,21 @@ Partial Public Class MainWindow
     Private Function ShowMsgGrid1(ByVal P_Top As Integer, _
                             ByVal P_Ima As String) As Grid
 
-        Dim bi3 As BitmapImage = LoadAbsoImage(P_Ima, True)
+        Dim bi3 As BitmapImage = LoadBitmap(P_Ima, True)
 
         For i As Integer = 0 To InfoIma.Length - 1
             ' Rows stack by the image's pixel height. For example, P_Top 100 and height 60 put row
             ' 2 at 220. P_Top is used here without UnitsRat scaling.
-            InfoIma(i) = CreateImageP(0, Convert.ToInt32(P_Top + bi3.PixelHeight * i), 0, 0, 1086, _
+            InfoIma(i) = NewImage(0, Convert.ToInt32(P_Top + bi3.PixelHeight * i), 0, 0, 1086, _
                              P_Ima, False)
             InfoIma(i).Visibility = Windows.Visibility.Hidden
             InfoGrid.Children.Add(InfoIma(i))
             ' The text box takes the row image's top, width and height so the text lies over its
             ' row.
-            InfoTxt(i) = CreateText(0, Convert.ToInt32(InfoIma(i).Margin.Top), InfoIma(i).Width, InfoIma(i).Height, _
+            InfoTxt(i) = NewTextBox(0, Convert.ToInt32(InfoIma(i).Margin.Top), InfoIma(i).Width, InfoIma(i).Height, _
                                  "Theme", "FontSize", "4154", _
-                                 Convert.ToInt32(30 * usrUnits.UnitsFon), _
-                                 TextAlignment.Center, Brushes.Black, False, System.Windows.FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, usrFonts.FontName, False)
+                                 Convert.ToInt32(30 * ScreenRatio.ResolutionX), _
+                                 TextAlignment.Center, Brushes.Black, False, System.Windows.FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, FontSetting.MainFont, False)
             InfoTxt(i).Visibility = Windows.Visibility.Hidden
             Dim rty As Integer = InfoGrid.Children.Add(InfoTxt(i))
             InfoGrid.Visibility = Windows.Visibility.Hidden
@@ -198,15 +198,15 @@ Partial Public Class MainWindow
                            ByVal YesMes As String, ByVal NoMes As String, _
                             ByVal P_Ima As String) As Grid
         Dim bi3 As New BitmapImage()
-        bi3 = LoadAbsoImage(P_Ima, True)
-        QuesBackImage = CreateImageP(0, Convert.ToInt32(P_Top * usrUnits.UnitsRat), bi3.PixelWidth, Convert.ToInt32(bi3.PixelHeight + 5 * usrUnits.UnitsRat), _
+        bi3 = LoadBitmap(P_Ima, True)
+        QuesBackImage = NewImage(0, Convert.ToInt32(P_Top * ScreenRatio.ResolutionY), bi3.PixelWidth, Convert.ToInt32(bi3.PixelHeight + 5 * ScreenRatio.ResolutionY), _
                                      1090, _
                                                                         P_Ima, False)
         Dim rtq As Integer = QuesGrid.Children.Add(QuesBackImage)
         With QuesGrid
             .Margin = New Thickness(P_Left, 0, 0, 0)
-            .Width = ScrWidth
-            .Height = ScrHeight
+            .Width = ScreenWidth
+            .Height = ScreenHeight
             .VerticalAlignment = Windows.VerticalAlignment.Top
             .HorizontalAlignment = HorizontalAlignment.Center
             .Visibility = Windows.Visibility.Hidden
@@ -218,55 +218,55 @@ Partial Public Class MainWindow
         NoIma.HorizontalAlignment = HorizontalAlignment.Center
 
         ' bi3 is reused only to measure the button image's height.
-        bi3 = LoadAbsoImage(YesMes, True)
+        bi3 = LoadBitmap(YesMes, True)
         ' The top of the Yes image is the bottom of the background less 1.5 button heights,
         ' leaving half a button height below it. For example, top 300, height 500 and button 80
         ' give 680. Its left offset of 200 mirrors No's -200.
-        YesIma = CreateImageP(200, Convert.ToInt32(QuesBackImage.Margin.Top + QuesBackImage.Height - bi3.PixelHeight * 1.5), 0, 0, _
+        YesIma = NewImage(200, Convert.ToInt32(QuesBackImage.Margin.Top + QuesBackImage.Height - bi3.PixelHeight * 1.5), 0, 0, _
                          1097, _
                                                                     YesMes, False)
         Dim rtt As Integer = QuesGrid.Children.Add(YesIma)
 
         ' Only one handler is attached per terminal, so on a touch terminal a mouse click on the
         ' button does nothing, and the reverse.
-        If UseTouch Then
-            AddHandler YesIma.TouchDown, AddressOf SetYesClickTouch
+        If isTouch Then
+            AddHandler YesIma.TouchDown, AddressOf Question_Down
         Else
-            AddHandler YesIma.MouseDown, AddressOf SetYesClick
+            AddHandler YesIma.MouseDown, AddressOf Question_Down
         End If
 
         NoIma = New Image
         NoIma.HorizontalAlignment = Windows.HorizontalAlignment.Center
         NoIma.HorizontalAlignment = HorizontalAlignment.Center
 
-        bi3 = LoadAbsoImage(NoMes, True)
-        NoIma = CreateImageP(-200, Convert.ToInt32(QuesBackImage.Margin.Top + QuesBackImage.Height - bi3.PixelHeight * 1.5), 0, 0, _
+        bi3 = LoadBitmap(NoMes, True)
+        NoIma = NewImage(-200, Convert.ToInt32(QuesBackImage.Margin.Top + QuesBackImage.Height - bi3.PixelHeight * 1.5), 0, 0, _
                          1110, _
                                                                     NoMes, False)
         Dim ru As Integer = QuesGrid.Children.Add(NoIma)
-        If UseTouch Then
-            AddHandler NoIma.TouchDown, AddressOf SetNoClickTouch
+        If isTouch Then
+            AddHandler NoIma.TouchDown, AddressOf Question_Down
         Else
-            AddHandler NoIma.MouseDown, AddressOf SetNoClick
+            AddHandler NoIma.MouseDown, AddressOf Question_Down
         End If
 
         ' The question text starts 100 scaled units below P_Top and is 100 units shorter, so the
         ' title, which starts 10 units below P_Top, sits above it.
-        QuesTxt = CreateText(0, Convert.ToInt32((P_Top + 100) * usrUnits.UnitsRat), QuesBackImage.Width, QuesBackImage.Height - Convert.ToDouble(100 * usrUnits.UnitsRat), _
+        QuesTxt = NewTextBox(0, Convert.ToInt32((P_Top + 100) * ScreenRatio.ResolutionY), QuesBackImage.Width, QuesBackImage.Height - Convert.ToDouble(100 * ScreenRatio.ResolutionY), _
                                         1111, _
                                           "FontSize", "FFFFFF", _
-                                          Convert.ToInt32(30 * usrUnits.UnitsFon), _
-                                          TextAlignment.Center, Brushes.DarkGray, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, usrFonts.FontName, False)
+                                          Convert.ToInt32(30 * ScreenRatio.ResolutionX), _
+                                          TextAlignment.Center, Brushes.DarkGray, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
         ' This overrides the NoWrap passed to CreateText so long questions break into lines.
         QuesTxt.TextWrapping = TextWrapping.Wrap
         QuesTxt.FontWeight = FontWeights.Bold
         Dim rtu As Integer = QuesGrid.Children.Add(QuesTxt)
 
-        QuesTitle = CreateText(0, Convert.ToInt32((P_Top + 10) * usrUnits.UnitsRat), QuesBackImage.Width, QuesBackImage.Height, _
+        QuesTitle = NewTextBox(0, Convert.ToInt32((P_Top + 10) * ScreenRatio.ResolutionY), QuesBackImage.Width, QuesBackImage.Height, _
                                         1120, _
                                           "FontSize", "FF0000", _
-                                          Convert.ToInt32(40 * usrUnits.UnitsFon), _
-                                          TextAlignment.Center, Brushes.Red, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, usrFonts.FontName, False)
+                                          Convert.ToInt32(40 * ScreenRatio.ResolutionX), _
+                                          TextAlignment.Center, Brushes.Red, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
 
 
         QuesTitle.FontWeight = FontWeights.Bold
@@ -290,15 +290,15 @@ Partial Public Class MainWindow
                            ByVal P_message As String, _
                             ByVal P_Ima As String) As Grid
         Dim bi3 As New BitmapImage()
-        bi3 = LoadAbsoImage(P_Ima, True)
-        MsgBackImage = CreateImageP(0, Convert.ToInt32(P_Top * usrUnits.UnitsRat), bi3.PixelWidth, Convert.ToInt32(bi3.PixelHeight + 5 * usrUnits.UnitsRat), _
+        bi3 = LoadBitmap(P_Ima, True)
+        MsgBackImage = NewImage(0, Convert.ToInt32(P_Top * ScreenRatio.ResolutionY), bi3.PixelWidth, Convert.ToInt32(bi3.PixelHeight + 5 * ScreenRatio.ResolutionY), _
                                      1125, _
                                                                         P_Ima, False)
         Dim rtq As Integer = MsgGrid.Children.Add(MsgBackImage)
         With MsgGrid
             .Margin = New Thickness(P_Left, 0, 0, 0)
-            .Width = ScrWidth
-            .Height = ScrHeight
+            .Width = ScreenWidth
+            .Height = ScreenHeight
             .VerticalAlignment = Windows.VerticalAlignment.Top
             .HorizontalAlignment = HorizontalAlignment.Center
             .Visibility = Windows.Visibility.Hidden
@@ -309,35 +309,35 @@ Partial Public Class MainWindow
         MsgIma.HorizontalAlignment = Windows.HorizontalAlignment.Center
 
 
-        bi3 = LoadAbsoImage(P_message, True)
+        bi3 = LoadBitmap(P_message, True)
         ' Same placement as the question buttons: half a button height above the background's
         ' bottom edge.
-        MsgIma = CreateImageP(0, Convert.ToInt32(MsgBackImage.Margin.Top + MsgBackImage.Height - bi3.PixelHeight * 1.5), 0, 0, _
+        MsgIma = NewImage(0, Convert.ToInt32(MsgBackImage.Margin.Top + MsgBackImage.Height - bi3.PixelHeight * 1.5), 0, 0, _
                       1141, _
                                                                  P_message, False)
 
         MsgGrid.Children.Add(MsgIma)
 
-        If UseTouch Then
-            AddHandler MsgIma.TouchDown, AddressOf SetMsgClickTouch
+        If isTouch Then
+            AddHandler MsgIma.TouchDown, AddressOf MsgOk_Down
         Else
-            AddHandler MsgIma.MouseDown, AddressOf SetMsgClick
+            AddHandler MsgIma.MouseDown, AddressOf MsgOk_Down
         End If
 
-        MsgTxt = CreateText(0, Convert.ToInt32((P_Top + 100) * usrUnits.UnitsRat), MsgBackImage.Width, MsgBackImage.Height - Convert.ToDouble(100 * usrUnits.UnitsRat), _
+        MsgTxt = NewTextBox(0, Convert.ToInt32((P_Top + 100) * ScreenRatio.ResolutionY), MsgBackImage.Width, MsgBackImage.Height - Convert.ToDouble(100 * ScreenRatio.ResolutionY), _
                                         1156, _
                                           "FontSize", "FFFFFF", _
-                                          Convert.ToInt32(30 * usrUnits.UnitsFon), _
-                                          TextAlignment.Center, Brushes.DarkGray, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, usrFonts.FontName, False)
+                                          Convert.ToInt32(30 * ScreenRatio.ResolutionX), _
+                                          TextAlignment.Center, Brushes.DarkGray, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
         MsgTxt.TextWrapping = TextWrapping.Wrap
         MsgTxt.FontWeight = FontWeights.Bold
         Dim rtu As Integer = MsgGrid.Children.Add(MsgTxt)
 
-        MsgTitle = CreateText(0, Convert.ToInt32((P_Top + 10) * usrUnits.UnitsRat), MsgBackImage.Width, MsgBackImage.Height, _
+        MsgTitle = NewTextBox(0, Convert.ToInt32((P_Top + 10) * ScreenRatio.ResolutionY), MsgBackImage.Width, MsgBackImage.Height, _
                                         1166, _
                                           "FontSize", "FF0000", _
-                                          Convert.ToInt32(40 * usrUnits.UnitsFon), _
-                                          TextAlignment.Center, Brushes.Red, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, usrFonts.FontName, False)
+                                          Convert.ToInt32(40 * ScreenRatio.ResolutionX), _
+                                          TextAlignment.Center, Brushes.Red, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
 
 
         MsgTitle.FontWeight = FontWeights.Bold

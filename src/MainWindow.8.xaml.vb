@@ -10,7 +10,6 @@ Partial Public Class MainWindow
 
     Private KeyboardPage As KeyboardPageType
 
-    Private PageTransition As WpfPageTransitions.PageTransition
 
 #Region "افزودن سوال و پیام"
 
@@ -60,7 +59,7 @@ Partial Public Class MainWindow
                         thePhonePage = New InputPage(False) With {.theInputType = InputPage.InputType.Phone, .LastClick = False, .InitialValue = If(MyPatient.Mobile Is Nothing, "", MyPatient.Mobile), .MaxLength = 11, .MinLength = 2}
                         thePhonePage.InitialValue = A.Txt(7389)
                         thePhonePage.Title.Text = A.Txt(7394)
-                        PageTransition.ShowPage(thePhonePage)
+                        Transitioner.ShowPage(thePhonePage)
 
                     Else
                         KeyboardPage = KeyboardPageType.ACCEPT_PRICE_PAGE
@@ -71,7 +70,7 @@ Partial Public Class MainWindow
                         .LastClick = False
                    }
 
-                        PageTransition.ShowPage(theAcceptPricePage)
+                        Transitioner.ShowPage(theAcceptPricePage)
                     End If
 
 
@@ -109,7 +108,7 @@ Partial Public Class MainWindow
                             thePhonePage = New InputPage(False) With {.theInputType = InputPage.InputType.Phone, .LastClick = False, .InitialValue = If(MyPatient.Mobile Is Nothing, "", MyPatient.Mobile), .MaxLength = 11, .MinLength = 2}
                             thePhonePage.InitialValue = A.Txt(7389)
                             thePhonePage.Title.Text = A.Txt(7394)
-                            PageTransition.ShowPage(thePhonePage)
+                            Transitioner.ShowPage(thePhonePage)
 
                         Else
                             KeyboardPage = KeyboardPageType.ACCEPT_PRICE_PAGE
@@ -120,7 +119,7 @@ Partial Public Class MainWindow
                             .LastClick = False
                        }
 
-                            PageTransition.ShowPage(theAcceptPricePage)
+                            Transitioner.ShowPage(theAcceptPricePage)
                         End If
                     Catch ex As Exception
                         Dim Result As MsgBoxResult = MsgBox(ex.Message)
@@ -306,9 +305,9 @@ Partial Public Class MainWindow
 
 #Region "لیست سوال و پیغام"
 
-    Private Qs As List(Of String)
+    Private Qs As New List(Of String)
 
-    Private AcceptPriceQs As List(Of String)
+    Private AcceptPriceQs As New List(Of String)
 
 #End Region
 

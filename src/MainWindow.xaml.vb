@@ -19,7 +19,7 @@ Partial Public Class MainWindow
     ''' elements must go through the Dispatcher.
     ''' </summary>
     Dim WithEvents tim As New Timers.Timer
-    Private PageTransitionControl As New WpfPageTransitions.PageTransition
+    Private Transitioner As New WpfPageTransitions.PageTransition
 
     ''' <summary>
     ''' These Shared elements exist once per process. A WPF element can have only one parent, so
@@ -134,21 +134,6 @@ Partial Public Class MainWindow
 
     Private Shared WaitforAck_Raised As Boolean
 
-    ''' <summary>
-    ''' These have no initializer, so they stay Nothing until assigned.
-    ''' </summary>
-    Friend WithEvents theScrollViewer As ScrollViewer
-    Friend WithEvents MyGrid As Grid
-    Friend WithEvents StatusIma As Image
-    Friend WithEvents ReturnIma As Image
-    Friend WithEvents ResetIma As Image
-    Friend WithEvents DateTimeTxt As TextBox
-    Friend WithEvents StorNameTxt As TextBox
-    Friend WithEvents SoftwareTopicTxt As TextBox
-    Friend WithEvents Title As TextBox
-    Friend WithEvents HintCan_ As Canvas
-    Friend WithEvents MainCanvas As Canvas
-    Friend WithEvents SubCanvas As Canvas
 
     Private IsAmbanger777 As Boolean
 

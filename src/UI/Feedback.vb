@@ -28,8 +28,8 @@ Public Module Feedback
         Play(ClickPlayer, sound.ToString)
     End Sub
 
-    Public Sub PlayVoice(name As String)
-        Play(VoicePlayer, name)
+    Public Sub PlayHint(sound As Sounds)
+        Play(VoicePlayer, sound.ToString)
     End Sub
 
     Private Sub Play(player As SoundPlayer, name As String)
