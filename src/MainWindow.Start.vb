@@ -22,7 +22,7 @@ Partial Public Class MainWindow
             Panel.SetZIndex(overlay, 40)
             MyGrid.Children.Add(overlay)
         Next
-        HintIma_Hand.Source = LoadBitmap("Images\Hand.png")
+        HintIma_Hand = NewImage(0, 0, 120, 120, "HintIma_Hand", "Images\Hand.png")
         HintCan_.Children.Add(HintIma_Hand)
         AddQuestion()
         AddAcceptPriceQuestion()
