@@ -63,7 +63,7 @@ Partial Public Class MainWindow
                             theFullNamePage.SelectedKey.Source = fullPath
                         End If
                     ElseIf TimerType = TimerVal.FirstHint Then
-                        ' BeginInvoke queues the speech on the voice dispatcher and returns at
+                        ' BeginInvoke queues the spoken hint on the UI dispatcher and returns at
                         ' once, so the tick does not wait for playback.
                         MainDispatcher.BeginInvoke(DispatcherPriority.Background, New CalltheClick(AddressOf PlayHint), Sounds.FirstHint)
                         ' The hand is centred horizontally. For example, a window 1080 wide and a

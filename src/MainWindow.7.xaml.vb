@@ -257,7 +257,7 @@ Partial Public Class MainWindow
                                           "FontSize", "FFFFFF", _
                                           Convert.ToInt32(30 * ScreenRatio.ResolutionX), _
                                           TextAlignment.Center, Brushes.DarkGray, False, System.Windows.FlowDirection.RightToLeft, 10, TextWrapping.NoWrap, FontSetting.MainFont, False)
-        ' This overrides the NoWrap passed to CreateText so long questions break into lines.
+        ' This overrides the NoWrap passed to NewTextBox so long questions break into lines.
         QuesTxt.TextWrapping = TextWrapping.Wrap
         QuesTxt.FontWeight = FontWeights.Bold
         Dim rtu As Integer = QuesGrid.Children.Add(QuesTxt)
