@@ -20,7 +20,6 @@ Partial Public Class MainWindow
     Inherits Window
 
     Private PageIndex As PageIndexEnum
-    Private theTransitionPresenter As WpfPageTransitions.PageTransition
     Private theTravelCondition As TravelModule.TravelCondition
 
     ''' <summary>
@@ -50,6 +49,13 @@ Partial Public Class MainWindow
             End Select
         End Get
     End Property
+
+    ''' <summary>
+    ''' The id that the terminal page names a terminal's tile by: the abbreviation for Nira, else the city code.
+    ''' </summary>
+    Private Shared Function TerminalId(t As TravelModule.Terminal) As String
+        Return If(Setting.Business = eBusiness.Nira, t.Abb, CStr(t.CityCode))
+    End Function
 
     Private Enum PageIndexEnum
         SelectTerminalPage
@@ -84,7 +90,7 @@ Partial Public Class MainWindow
                 Else
                     Me.theTravelCondition.Origin = mainData
                     ' An unknown id gives -1, which leaves OriginName empty instead of throwing.
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     ' The fields are declared WithEvents, so assigning new instances moves the
@@ -98,7 +104,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             ElseIf KioskConfig.TravelType = TravelEnum.Train Then
@@ -106,7 +112,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     Me.theRecipePage = New RecipePage()
@@ -116,7 +122,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             ElseIf KioskConfig.TravelType = TravelEnum.Bus Then
@@ -124,7 +130,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     Me.theRecipePage = New RecipePage()
@@ -134,7 +140,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             ElseIf KioskConfig.TravelType = TravelEnum.SHIP Or KioskConfig.TravelType = TravelEnum.BOAT Then
@@ -142,7 +148,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
@@ -151,7 +157,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             End If
@@ -175,9 +181,9 @@ Partial Public Class MainWindow
                     ' If destinationTerminals is Nothing, ToList throws; the catch shows the
                     ' exception text, DestinName keeps its earlier value, and navigation below
                     ' still runs.
-                    i = destinationTerminals.ToList().FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Destin)
+                    i = destinationTerminals.ToList().FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Destin)
                 Else
-                    i = destinationTerminals.ToList().FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Destin)
+                    i = destinationTerminals.ToList().FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Destin)
                 End If
                 Me.theTravelCondition.DestinName = If(i > -1, destinationTerminals(i).CityName_Fa, "")
 
@@ -191,12 +197,12 @@ Partial Public Class MainWindow
                 PageIndex = PageIndexEnum.SelectTravelPage
                 Me.theSelectTravelPage = New SelectTravelPage()
                 Me.theSelectTravelPage.TravelCondition = Me.theTravelCondition
-                Me.theTransitionPresenter.ShowPage(Me.theSelectTravelPage)
+                Me.Transitioner.ShowPage(Me.theSelectTravelPage)
             Else
                 PageIndex = PageIndexEnum.SelectDatePage
                 Me.theSelectDatePage = New SelectDatePage()
                 Me.theSelectDatePage.theTravelCondithion = Me.theTravelCondition
-                Me.theTransitionPresenter.ShowPage(Me.theSelectDatePage)
+                Me.Transitioner.ShowPage(Me.theSelectDatePage)
 
             End If
 
@@ -222,7 +228,7 @@ Partial Public Class MainWindow
 
         PageIndex = PageIndexEnum.SelectTravelPage
         Me.theSelectTravelPage.TravelCondition = theTravelCondition
-        Me.theTransitionPresenter.ShowPage(Me.theSelectTravelPage)
+        Me.Transitioner.ShowPage(Me.theSelectTravelPage)
         InfoGrid.Visibility = Visibility.Visible
         ' DayofWeek and Month are 1-based while the name arrays are 0-based; for example Month 3
         ' reads MonthNames(2), and a value of 0 reads index -1.
@@ -247,11 +253,11 @@ Partial Public Class MainWindow
         If Travel_Vahed = VahedType.Ixmemex Or Travel_Vahed = VahedType.IxmemexSMS Then
             theSelectPassengerNumberPageIxmemex = New SelectPassengerNumberPageIxmemex
             theSelectPassengerNumberPageIxmemex.Travel = Travel
-            Me.theTransitionPresenter.ShowPage(theSelectPassengerNumberPageIxmemex)
+            Me.Transitioner.ShowPage(theSelectPassengerNumberPageIxmemex)
         Else
             theSelectPassengerNumberPage = New SelectPassengerNumberPage
             theSelectPassengerNumberPage.Travel = Travel
-            Me.theTransitionPresenter.ShowPage(theSelectPassengerNumberPage)
+            Me.Transitioner.ShowPage(theSelectPassengerNumberPage)
         End If
     End Sub
 

@@ -13,7 +13,6 @@ Partial Public Class MainWindow
 
     Dim theTravel As TravelModule.Travel
     Dim thePage As PageNames
-    Dim thePageTransition As PageTransition
     ''' <summary>
     ''' The weekday names from Saturday, the first day of the Persian week (TravelCondition.DayofWeek 1).
     ''' </summary>
@@ -87,7 +86,7 @@ Partial Public Class MainWindow
                 theEnterPassengerDataPage.ChildNum = Child
                 theEnterPassengerDataPage.InfantNum = Infant
                 theEnterPassengerDataPage.Travel = theTravel
-                thePageTransition.ShowPage(theEnterPassengerDataPage)
+                Transitioner.ShowPage(theEnterPassengerDataPage)
             End If
 
             ' Only the adult count is always shown; the child and infant parts appear only when
@@ -111,7 +110,7 @@ Partial Public Class MainWindow
                     theMelliCodePage.MinLength = 0
                     theMelliCodePage.InitialValue = ""
                     theMelliCodePage.Title.Text = My.MyResources.Resources.InputMelliCodeTitle
-                    thePageTransition.ShowPage(theMelliCodePage)
+                    Transitioner.ShowPage(theMelliCodePage)
                 Else
                     Call theMelliCodePage_ApproveDown(Nothing)
                 End If
@@ -134,7 +133,7 @@ Partial Public Class MainWindow
                 ' the flow.
                 thePage = PageNames.FullNamePage
                 theFullNamePage = New FullNamePage
-                thePageTransition.ShowPage(theFullNamePage)
+                Transitioner.ShowPage(theFullNamePage)
                 For n = 0 To theTravel.SelectedSeats.Length - 1
 
                     If n > 0 Then SeatNums &= My.MyResources.Resources.Comma
@@ -173,7 +172,7 @@ Partial Public Class MainWindow
                 theEnterPassengerDataPage.InfantNum = 0
                 theEnterPassengerDataPage.Travel = theTravel
                 theEnterPassengerDataPage.MelliCodeOnly = True
-                thePageTransition.ShowPage(theEnterPassengerDataPage)
+                Transitioner.ShowPage(theEnterPassengerDataPage)
             Else
                 thePage = PageNames.MelliCodePage
 
@@ -184,7 +183,7 @@ Partial Public Class MainWindow
                 theMelliCodePage.MinLength = 0
                 theMelliCodePage.InitialValue = ""
                 theMelliCodePage.Title.Text = My.MyResources.Resources.InputMelliCodeTitle
-                thePageTransition.ShowPage(theMelliCodePage)
+                Transitioner.ShowPage(theMelliCodePage)
             End If
         Else
             Call theMelliCodePage_ApproveDown(Nothing)

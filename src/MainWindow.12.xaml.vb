@@ -31,7 +31,7 @@ Partial Public Class MainWindow
             thePhonePage.MinLength = 2
             thePhonePage.InitialValue = "021"
             thePhonePage.Title.Text = "اکنون شماره تلفی همراه خود را وارد نمایید:"
-            theTransitionPresenter.ShowPage(thePhonePage)
+            Transitioner.ShowPage(thePhonePage)
             InfoGrid.Visibility = Visibility.Visible
             Dim SeatNos As String = ""
             ' Seat numbers are joined with "-": seats 3, 4 and 7 give "3-4-7".
@@ -73,7 +73,7 @@ Partial Public Class MainWindow
                 theAcceptPricePage.Patient = CurrentPatient
                 theAcceptPricePage.TravelCondition = theTravelCondition
                 theAcceptPricePage.LastClick = False
-                theTransitionPresenter.ShowPage(theAcceptPricePage)
+                Transitioner.ShowPage(theAcceptPricePage)
             Else
                 theTravel.Mobile = Phone
                 If theTravel.ReserveType = ReserveType.Internet Then
@@ -96,7 +96,7 @@ Partial Public Class MainWindow
                     theAcceptPricePage.Travel = theTravel
                     theAcceptPricePage.TravelCondition = theTravelCondition
                     theAcceptPricePage.LastClick = False
-                    theTransitionPresenter.ShowPage(theAcceptPricePage)
+                    Transitioner.ShowPage(theAcceptPricePage)
                     InfoGrid.Visibility = Visibility.Visible
                     Dim SeatNos As String = ""
                     For i As Integer = 0 To theTravel.SelectedSeats.Length - 1
@@ -135,7 +135,7 @@ Partial Public Class MainWindow
                 thePhonePage.MinLength = 2
                 thePhonePage.InitialValue = "021"
                 thePhonePage.Title.Text = "اکنون شماره تلفی همراه خود را وارد نمایید:"
-                theTransitionPresenter.ShowPage(thePhonePage)
+                Transitioner.ShowPage(thePhonePage)
                 InfoGrid.Visibility = Visibility.Visible
                 Dim SeatNos As String = ""
                 For i As Integer = 0 To theTravel.SelectedSeats.Length - 1

@@ -22,7 +22,6 @@ Partial Public Class MainWindow : Inherits Window
 
 #Region "Variables"
     Private theSelectedTab As MainWindow.TabNames
-    Private myPageTransition As WpfPageTransitions.PageTransition
 
     Enum TabNames
         Mobile
@@ -67,7 +66,7 @@ Partial Public Class MainWindow : Inherits Window
 
                     thePhonePage.InitialValue = ""
                     thePhonePage.Title.Text = "شماره همراه خود را مجددا وارد نمائید:"
-                    myPageTransition.ShowPage(thePhonePage)
+                    Transitioner.ShowPage(thePhonePage)
                 Else
                     ' With no phone step, the print request carries an empty mobile instead of any
                     ' earlier value.

@@ -26,7 +26,6 @@ Partial Public Class MainWindow
     Private Enum WaitState
         NotWaiting
     End Enum
-    Dim mainGoodPage As PageTransition
 
     Private Sub PrintTicket(TInfo As TravelModule.Travel)
         Try
@@ -88,7 +87,7 @@ Partial Public Class MainWindow
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = TInfo.PNR
             InfoGrid.Visibility = Windows.Visibility.Hidden
-            mainGoodPage.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
 
         Catch ex As Exception
             MsgShow("Error Is : " + ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
@@ -212,7 +211,7 @@ Partial Public Class MainWindow
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = TInfo.PNR
             Me.InfoGrid.Visibility = Windows.Visibility.Hidden
-            mainGoodPage.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
 
         Catch ex As Exception
             MsgShow("Error Is : " + ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
@@ -255,7 +254,7 @@ Partial Public Class MainWindow
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = "5687952322"
             Me.InfoGrid.Visibility = Windows.Visibility.Hidden
-            mainGoodPage.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
 
 
         Catch ex As Exception

@@ -18,7 +18,6 @@ Namespace Brirezo
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
-    Dim pageHolder As PageTransition
 
 
     Private Sub printTicket(TrackingCode As String)
@@ -57,7 +56,7 @@ Partial Public Class MainWindow
 
             InfoGrid.Visibility = Visibility.Hidden
 
-            pageHolder.ShowPage(theRecipePage)
+            Transitioner.ShowPage(theRecipePage)
         Catch ex As Exception
             MsgShow("Problem in printing ticket: " & ex.Message, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
         End Try
@@ -94,7 +93,7 @@ Partial Public Class MainWindow
                 theAcceptPricePage.TravelCondition = theTravelCondition
                 theAcceptPricePage.LastClick = False
 
-                pageHolder.ShowPage(theAcceptPricePage)
+                Transitioner.ShowPage(theAcceptPricePage)
 
                 InfoGrid.Visibility = Visibility.Visible
                 Dim SeatNoStr As String = ""
@@ -122,7 +121,7 @@ Partial Public Class MainWindow
             If theTravel.ReserveType = ReserveType.Internet Then
                 ' theTravel is not replaced on error, so the reserve type tested here is the one
                 ' from the last successful ticket data.
-                If Config.Settings.WithPhonePage = True Then
+                If gSettings.AskMobile = True Then
                     CurrentStep = EnumSteps.AddPhone
                 Else
                     CurrentStep = EnumSteps.ShowWaitPage

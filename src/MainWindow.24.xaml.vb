@@ -9,6 +9,10 @@ Partial Public Class MainWindow
 
     Private Type_Page As Pages
     Dim T_Travel As TravelModule.Travel
+    ''' <summary>
+    ''' The title of the purchase's messages.
+    ''' </summary>
+    Private Const Message As String = "پیام"
     Private secondender As New System.Timers.Timer
     Private FunResult As New System.Timers.Timer
 
@@ -198,7 +202,7 @@ Partial Public Class MainWindow
 
                 Type_Page = Pages.PayBillPage
                 ResetIma.Visibility = Visibility.Collapsed
-                pageTransitionControl.ShowPage(thePayBillPage)
+                Transitioner.ShowPage(thePayBillPage)
 
             Else
                 ' On error Type_Page goes back to the page the request came from.
@@ -321,6 +325,40 @@ Partial Public Class MainWindow
 
     Private Sub at1_Start(ByVal _Travel As Object)
         IxmemexModule.Buy(_Travel)
+    End Sub
+
+    ''' <summary>
+    ''' Production mode: the card payment (kept on the record c202edd1...) buys the paid travel at once, from
+    ''' Valnelor (FRP) or from Ixmemex (NIRA, and ATO, which may show the busy hint first); Bought and Canceled
+    ''' come back to TravelBought and TravelCancel, as in the threaded path of thePayBillPage_App.
+    ''' </summary>
+    Private Sub ca03d82e8add4af57d3321c764042fac0(ByVal _Travel As TravelModule.Travel)
+        AddHandler ValnelorModule.Bought, AddressOf TravelBought
+        AddHandler ValnelorModule.Canceled, AddressOf TravelCancel
+        StartBuying(AddressOf cb78d92f54333fdf769c4ef9d97cb2af3, _Travel)
+    End Sub
+
+    Private Sub c7f0b61d5311bf3ebe501322c4042e042(ByVal _Travel As TravelModule.Travel)
+        c0b3248f7b6993040977c5f7d078785a1(_Travel, False)
+    End Sub
+
+    Private Sub c0b3248f7b6993040977c5f7d078785a1(ByVal _Travel As TravelModule.Travel, ByVal ShowHint As Boolean)
+        If ShowHint Then
+            HintGrid.Visibility = Visibility.Visible
+            ThreadActive = True
+            da_Finished = False
+            da1_Completed(Nothing, Nothing)
+        End If
+        AddHandler IxmemexModule.Bought, AddressOf TravelBought
+        AddHandler IxmemexModule.Canceled, AddressOf TravelCancel
+        StartBuying(AddressOf at1_Start, _Travel)
+    End Sub
+
+    Private Sub StartBuying(ByVal start As System.Threading.ParameterizedThreadStart, ByVal _Travel As TravelModule.Travel)
+        _Travel.Status = TravelModule.TicketStatuse.Buy
+        _Travel.PaymentData = c202edd1fde82ba225f60806dbebde796.PaymentData
+        Dim TheTh As New System.Threading.Thread(start)
+        TheTh.Start(_Travel)
     End Sub
 
     ''' <summary>

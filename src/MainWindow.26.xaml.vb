@@ -26,23 +26,23 @@ Partial Public Class MainWindow
                 If theTerminalConfiguration.AutoLanguage Then
                     SelectTheFallBackLanguage()
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider1 Then
-                    RequestProvider1(p)
+                    c9a559abfd364a15aa91951aca72d3fda(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider2 Then
-                    RequestProvider2(p, True)
+                    ca89fd9f76d7c71de1ff8c1fcf4975e77(p, True)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider3 Then
                     If theTerminalConfiguration.ProviderSubType = 3 Then
                         RequestProvider3Special(p)
                     Else
-                        RequestProvider3(p)
+                        ca4d5e2fa0f880615b6df0c8c0092e3e1(p)
                     End If
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider4 Then
-                    RequestProvider4(p)
+                    c5f273ea7f9b2bf855a30cdd221bba105(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider5 Then
-                    RequestProvider5(p)
+                    c93eb5a12784ec9f43fd753ead70692dd(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider6 Then
-                    RequestProvider6(p)
+                    c01edf85d0661c6be1d7d8961b94272c0(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider7 Then
-                    RequestProvider7(p)
+                    ce9646a4a2315bc857626baad7cfce8e1(p)
                 End If
             End If
         Else
@@ -55,6 +55,22 @@ Partial Public Class MainWindow
             End If
             MsgShow(": " & ("خطای سیستمی") & " : " & p.Error, True, MsgBoxStyle.Exclamation, "", 0)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Provider 3's other form: GardaBex's second payment report (da2_Start), asking for the print data.
+    ''' </summary>
+    Private Sub RequestProvider3Special(ByVal p As MelriLioModule.Patient)
+        p.Raise = True
+        p.GetPrintData = True
+        StartPatientPayment(AddressOf MS.da2_Start, p)
+    End Sub
+
+    ''' <summary>
+    ''' The screens fall back on the language that the system is installed in.
+    ''' </summary>
+    Private Sub SelectTheFallBackLanguage()
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(GetOSLanguage())
     End Sub
 
     Private Sub OnPatientDataRecieved(ByVal p As MelriLioModule.Patient) Handles Ra.PatientDataRecieved, TH.PatientDataRecieved, MS.PatientDataRecieved, Rz.PatientDataRecieved, PD.PatientDataRecieved, MA.PatientDataRecieved
