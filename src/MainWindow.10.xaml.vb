@@ -246,9 +246,15 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Opens the seat step for a trip: the seat map, or for Ixmemex, whose trips have no seat map, the
-    ''' passenger counts. Both pages approve into theSelectPassengerNumberPage_ApproveDown.
+    ''' passenger counts. Both pages approve into theSelectPassengerNumberPage_ApproveDown. A travel that
+    ''' already holds its ticket number (the ticket-code page hands back an issued ticket) is printed as a
+    ''' bought one instead.
     ''' </summary>
     Private Sub ChairClicked(Travel As TravelModule.Travel)
+        If Travel.TicketNo IsNot Nothing Then
+            _TravelBought(Travel)
+            Return
+        End If
         theTravel = Travel
         If Travel_Vahed = VahedType.Ixmemex Or Travel_Vahed = VahedType.IxmemexSMS Then
             theSelectPassengerNumberPageIxmemex = New SelectPassengerNumberPageIxmemex

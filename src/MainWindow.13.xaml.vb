@@ -31,8 +31,9 @@ Partial Public Class MainWindow : Inherits Window
     Private Sub theTicketNoPage_ApproveDown(ByVal InputValue As String) Handles theTicketNoPage.ApproveDown
 
         Dim Intlength As Integer = InputValue.Length
-        ' The menu chose the kind of number (SMS reservation or internet ticket) it asked for.
-        theTravel.ReserveType = ReservationCondition.ReserveType
+        ' The travel looked up is what the menu chose: the company's token and the kind of number
+        ' (SMS reservation or internet ticket) it asked for.
+        theTravel = ReservationCondition
 
         ' An unset MinMaxLength (Nothing, which is zero for a number) falls back to MaxLength as
         ' the length the input must reach.
