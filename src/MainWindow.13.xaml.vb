@@ -22,7 +22,6 @@ Partial Public Class MainWindow : Inherits Window
 
 #Region "Variables"
     Private theSelectedTab As MainWindow.TabNames
-    Private myPageTransition As WpfPageTransitions.PageTransition
 
     Enum TabNames
         Mobile
@@ -32,8 +31,9 @@ Partial Public Class MainWindow : Inherits Window
     Private Sub theTicketNoPage_ApproveDown(ByVal InputValue As String) Handles theTicketNoPage.ApproveDown
 
         Dim Intlength As Integer = InputValue.Length
-        ' The menu chose the kind of number (SMS reservation or internet ticket) it asked for.
-        theTravel.ReserveType = ReservationCondition.ReserveType
+        ' The travel looked up is what the menu chose: the company's token and the kind of number
+        ' (SMS reservation or internet ticket) it asked for.
+        theTravel = ReservationCondition
 
         ' An unset MinMaxLength (Nothing, which is zero for a number) falls back to MaxLength as
         ' the length the input must reach.
@@ -67,7 +67,7 @@ Partial Public Class MainWindow : Inherits Window
 
                     thePhonePage.InitialValue = ""
                     thePhonePage.Title.Text = "شماره همراه خود را مجددا وارد نمائید:"
-                    myPageTransition.ShowPage(thePhonePage)
+                    Transitioner.ShowPage(thePhonePage)
                 Else
                     ' With no phone step, the print request carries an empty mobile instead of any
                     ' earlier value.
