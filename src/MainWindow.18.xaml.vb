@@ -6,7 +6,6 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
     Private currentScreen As MainWindow.ScreenMode
-    Private transitioner As WpfPageTransitions.PageTransition
 
 
 

@@ -222,6 +222,17 @@ Partial Public Class MainWindow
         StartPatientPayment(AddressOf Rz.rz1_Start, p)
     End Sub
 
+    ''' <summary>The bill is printed without a provider code (Valnelor.PrintWithoutCodeDKHL): the paid patient's receipt, at once.</summary>
+    Private Sub c9ccaca50fae755e6681f6e92c297e507()
+        ShowPatientPayment(c202edd1fde82ba225f60806dbebde796)
+    End Sub
+
+    ''' <summary>The terminal cancelled the purchase: the reason is shown and the kiosk goes home.</summary>
+    Private Sub ValnelorChoosen(reason As String)
+        MsgShow(reason, True, MsgBoxStyle.Exclamation, "", 0)
+        BackToHome()
+    End Sub
+
     ''' <summary>The receipt page was closed: back to the home screen.</summary>
     Private Sub cc5dda82c549304338228be8671b916ef()
         BackToHome()
