@@ -195,7 +195,7 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.LastClick = False
                     ' With a five-character default clinic code the input is limited to 6
                     ' characters, otherwise to 11.
-                    If (TalsarelModule.DefaultClinicCode IsNot Nothing AndAlso TalsarelModule.DefaultClinicCode.Length = 5) Then
+                    If (RozanehModule.DefaultClinicCode IsNot Nothing AndAlso RozanehModule.DefaultClinicCode.Length = 5) Then
                         theReadBarcodePageInput.MaxLength = 6
                     Else
                         theReadBarcodePageInput.MaxLength = 11
@@ -211,6 +211,7 @@ Partial Public Class MainWindow
                     CurrentPage = CurrentPages.ReadBarcode
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GalnoroPayment) Then
+                ParaclinicList = TP.CashLessListFullParaclini()
                 Dim n = ParaclinicList.Length
                 Dim m = 10
                 Dim BNL = 0
@@ -281,6 +282,7 @@ Partial Public Class MainWindow
                     Transitioner.ShowPage(theReadBarcodePageInput)
                     CurrentPage = CurrentPages.SelectInput
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.SelectList) Then
+                    ParaclinicList = Ra.CashLessListFullParaclinic()
                     Dim n = ParaclinicList.Length
                     Dim m = 10
                     Dim BNL = 0
@@ -420,6 +422,8 @@ Partial Public Class MainWindow
             LastItemName = Nothing
             LastButtonName = sender.Name
             If (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GalnoroPayment Or Constants.LocalSetting.PaymentSystem = Constants.PaymentType.RaPayment) Then
+                ' The ways are the inventories, whose tiles open their lists through TP (ParaclinicIma below).
+                WayList = TP.CashLessListFullInventory()
                 Dim n = WayList.Length
                 Dim m = 10
                 For i As Integer = 0 To n - 1
