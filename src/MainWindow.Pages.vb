@@ -13,6 +13,8 @@ Partial Public Class MainWindow
         MPO
         MP
         Arrived
+        ''' <summary>The travel's price (a ticket kiosk): any value but the hospital layouts.</summary>
+        Flight
     End Enum
 
     ''' <summary>How insurance shows on the Arrived layout: direct insurance, by insurance type, or neither.</summary>

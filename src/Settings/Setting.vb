@@ -12,7 +12,8 @@ Public Enum eBusiness
     Brirezo724
     Ixmemex
     ChapAli
-    MagicalTech
-    Fadak
+    ''' <summary>The terminal page's names of the two Ixmemex (ship) businesses that the travel page calls Ixmemex and ChapAli.</summary>
+    MagicalTech = Ixmemex
+    Fadak = ChapAli
 End Enum
 End Namespace
