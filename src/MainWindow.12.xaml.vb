@@ -65,12 +65,12 @@ Partial Public Class MainWindow
             ' Clinic kiosks store the number on the patient and go straight to price acceptance,
             ' with no trip summary.
             If KioskConfig.KioskKind = KioskKinds.Clinic Then
-                CurrentPatient.Mobile = Phone
+                Patient.Mobile = Phone
                 ReturnIma.Visibility = Visibility.Visible
                 ResetIma.Visibility = Visibility.Visible
                 CurrentStep = EnumSteps.AcceptPrice
                 theAcceptPricePage = New AcceptPricePage
-                theAcceptPricePage.Patient = CurrentPatient
+                theAcceptPricePage.Patient = Patient
                 theAcceptPricePage.TravelCondition = theTravelCondition
                 theAcceptPricePage.LastClick = False
                 Transitioner.ShowPage(theAcceptPricePage)

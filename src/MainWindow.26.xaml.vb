@@ -126,6 +126,8 @@ Partial Public Class MainWindow
             Else
                 ReturnIma.Visibility = System.Windows.Visibility.Visible
                 ResetIma.Visibility = System.Windows.Visibility.Visible
+                ' The phone page's approval reads the patient from Patient too.
+                Patient = p
                 If theTerminalConfiguration.Security2 Then
                     KhadamatType = KhadamatTypes.CellPhone
                     thePhonePage = New InputPage(False)
@@ -138,7 +140,6 @@ Partial Public Class MainWindow
                     thePhonePage.Title.Text = ""
                     Transitioner.ShowPage(thePhonePage)
                 Else
-                    Patient = p
                     KhadamatType = KhadamatTypes.Normal
                     theAcceptPricePage = New AcceptPricePage()
                     theAcceptPricePage.Patient = Patient
