@@ -156,7 +156,7 @@ Partial Public Class MainWindow
         If Not (p.Error Is Nothing OrElse p.Error = "") Then
             MsgShow("خطای سیستمی: " & p.Error, True, MsgBoxStyle.Exclamation, "", 0)
         Else
-            PrintReqeustOnline(p)
+            printReceiptByBrowser(p)
         End If
     End Sub
 
