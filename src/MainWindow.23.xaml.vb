@@ -22,9 +22,9 @@ Partial Public Class MainWindow
 
     Private Sub printTicket(TrackingCode As String)
         Try
-            ' The browser instance is replaced below, so the handler comes off the old one first;
-            ' otherwise a finished old document could still raise DocumentCompleted.
-            RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+            ' The browser instance is replaced below, so the handler comes off the old one first (if
+            ' there is one yet); otherwise a finished old document could still raise DocumentCompleted.
+            If webBrowserForPrinting IsNot Nothing Then RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
 
             ' Encoding.Default reads the template in the system ANSI code page, so Print.txt must
             ' be saved in that encoding for non-ASCII text to survive.

@@ -111,7 +111,8 @@ Partial Public Class MainWindow
             If Travel.ReserveType = TravelModule.ReserveType.SMS Or Travel.ReserveType = TravelModule.ReserveType.Internet Then
                 theTicketNoPage.LastClick = False
             Else
-                thePhonePage.LastClick = False
+                ' A reservation from the passenger data page (Nira) may come before any phone page.
+                If thePhonePage IsNot Nothing Then thePhonePage.LastClick = False
             End If
         End If
 
@@ -249,10 +250,13 @@ Partial Public Class MainWindow
             Select Case Travel_Vahed
                 Case VahedType.Valnelor
                     RemoveHandler ValnelorModule.Bought, AddressOf TravelBought
+                    RemoveHandler ValnelorModule.Canceled, AddressOf TravelCancel
                 Case VahedType.Nira
                     RemoveHandler NiraModule.Bought, AddressOf TravelBought
+                    RemoveHandler NiraModule.Canceled, AddressOf TravelCancel
                 Case VahedType.Ixmemex, VahedType.IxmemexSMS
                     RemoveHandler IxmemexModule.Bought, AddressOf TravelBought
+                    RemoveHandler IxmemexModule.Canceled, AddressOf TravelCancel
             End Select
 
 
@@ -287,10 +291,13 @@ Partial Public Class MainWindow
         Select Case Travel_Vahed
             Case VahedType.Valnelor
                 RemoveHandler ValnelorModule.Canceled, AddressOf TravelCancel
+                RemoveHandler ValnelorModule.Bought, AddressOf TravelBought
             Case VahedType.Nira
                 RemoveHandler NiraModule.Canceled, AddressOf TravelCancel
+                RemoveHandler NiraModule.Bought, AddressOf TravelBought
             Case VahedType.Ixmemex, VahedType.IxmemexSMS
                 RemoveHandler IxmemexModule.Canceled, AddressOf TravelCancel
+                RemoveHandler IxmemexModule.Bought, AddressOf TravelBought
         End Select
 
 
