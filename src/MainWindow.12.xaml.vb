@@ -9,7 +9,6 @@ Partial Public Class MainWindow
     Inherits Window
 
     Dim CurrentStep As EnumSteps
-    Dim CurrentPatient As MelriLioModule.Patient
 
     Private Enum EnumSteps
         Idle
