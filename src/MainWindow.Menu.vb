@@ -161,8 +161,9 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' The terminal waits for the card holder: the wait is recorded, the busy state holds the idle timer
-    ''' (tim_Elapsed keeps NullCount at 0 while ThreadActive) and the hint is shown.
+    ''' The terminal waits to acknowledge an approved payment: the wait is recorded, the busy state holds the idle
+    ''' timer (tim_Elapsed keeps NullCount at 0 while ThreadActive) and the hint is shown, until the module's
+    ''' payment report (ShowPatientPayment) clears them.
     ''' </summary>
     Private Sub thePayBillPage_WaitforAck(PosResponse As POS.POS.POSResponseData) Handles thePayBillPage.WaitforAck
         WaitforAck_Raised = True
