@@ -20,8 +20,48 @@ Partial Public Class MainWindow
     Inherits Window
 
     Private PageIndex As PageIndexEnum
-    Private theTransitionPresenter As WpfPageTransitions.PageTransition
     Private theTravelCondition As TravelModule.TravelCondition
+
+    ''' <summary>
+    ''' The origins that the terminal page's provider (Setting.Business) last read; each module keeps them
+    ''' under its own name.
+    ''' </summary>
+    Private ReadOnly Property terminals As TravelModule.Terminal()
+        Get
+            Select Case Setting.Business
+                Case eBusiness.Nira : Return MySetting.OriginList
+                Case eBusiness.MagicalTech, eBusiness.Fadak : Return Config.appconfig.TERMINALS
+                Case Else : Return ValnelorGlobals.Terminals
+            End Select
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The destinations of the chosen origin, as the terminal page's provider last read them.
+    ''' </summary>
+    Private ReadOnly Property destinationTerminals As TravelModule.Terminal()
+        Get
+            Select Case Setting.Business
+                Case eBusiness.Nira : Return MySetting.DestinationList
+                Case eBusiness.MagicalTech, eBusiness.Fadak : Return Config.appconfig.DESTINATIONTERMINALS
+                Case eBusiness.Brirezo724 : Return ValnelorGlobals.Terminals
+                Case Else : Return ValnelorGlobals.DestinTerminals
+            End Select
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The id that the terminal page names a terminal's tile by: the abbreviation for Nira, else the city code.
+    ''' </summary>
+    Private Shared Function TerminalId(t As TravelModule.Terminal) As String
+        Return If(Setting.Business = eBusiness.Nira, t.Abb, CStr(t.CityCode))
+    End Function
+
+    Private Enum PageIndexEnum
+        SelectTerminalPage
+        SelectDatePage
+        SelectTravelPage
+    End Enum
 
     ''' <summary>
     ''' Ori_Des False means mainData is the chosen origin; True means it is the chosen destination.
@@ -37,20 +77,20 @@ Partial Public Class MainWindow
         If Ori_Des = False Then
             If KioskConfig.TravelType = TravelEnum.Flight Then
                 If terminals Is Nothing OrElse terminals.Length = 0 Then
-                    Companys = GetCompanies()
+                    Companies = ValnelorModule.GetCompanies()
                     ' A single company entry carrying a non-empty Error is a failure report, so
                     ' its own text is shown instead of the generic message.
-                    If Companys IsNot Nothing AndAlso Companys.Length = 1 AndAlso Companys(0).Error IsNot Nothing AndAlso Companys(0).Error <> "" Then
-                        Me.MsgShow(Companys(0).Error, True, MsgBoxStyle.Exclamation, "خطا", 0)
+                    If Companies IsNot Nothing AndAlso Companies.Length = 1 AndAlso Companies(0).Error IsNot Nothing AndAlso Companies(0).Error <> "" Then
+                        Me.MsgShow(Companies(0).Error, True, MsgBoxStyle.Exclamation, "خطا", 0)
                     Else
                         Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
 
                     End If
-                    GetDestinationTerminal("")
+                    ValnelorModule.GetDestinationTerminal("")
                 Else
                     Me.theTravelCondition.Origin = mainData
                     ' An unknown id gives -1, which leaves OriginName empty instead of throwing.
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     ' The fields are declared WithEvents, so assigning new instances moves the
@@ -64,7 +104,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             ElseIf KioskConfig.TravelType = TravelEnum.Train Then
@@ -72,7 +112,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     Me.theRecipePage = New RecipePage()
@@ -82,7 +122,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             ElseIf KioskConfig.TravelType = TravelEnum.Bus Then
@@ -90,7 +130,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     Me.theRecipePage = New RecipePage()
@@ -100,7 +140,7 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             ElseIf KioskConfig.TravelType = TravelEnum.SHIP Or KioskConfig.TravelType = TravelEnum.BOAT Then
@@ -108,7 +148,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
@@ -117,14 +157,14 @@ Partial Public Class MainWindow
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
-                    Me.theTransitionPresenter.ShowPage(Me.theSelectTerminalPage)
+                    Me.Transitioner.ShowPage(Me.theSelectTerminalPage)
                 End If
 
             End If
 
             ' Also runs when terminals are missing, so the summary then shows whatever OriginName
             ' held before.
-            Me.ShowTravelInfo({Visibility.Visible}, {"شهر مبدا : " & Me.theTravelCondition.OriginName})
+            Me.InfoFill({Visibility.Visible}, {"شهر مبدا : " & Me.theTravelCondition.OriginName})
             InfoGrid.Visibility = Visibility.Visible
 
         Else
@@ -141,15 +181,15 @@ Partial Public Class MainWindow
                     ' If destinationTerminals is Nothing, ToList throws; the catch shows the
                     ' exception text, DestinName keeps its earlier value, and navigation below
                     ' still runs.
-                    i = destinationTerminals.ToList().FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Destin)
+                    i = destinationTerminals.ToList().FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Destin)
                 Else
-                    i = destinationTerminals.ToList().FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Destin)
+                    i = destinationTerminals.ToList().FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Destin)
                 End If
                 Me.theTravelCondition.DestinName = If(i > -1, destinationTerminals(i).CityName_Fa, "")
 
             Catch ex As Exception
                 ' The value returned by LogError is passed as MsgShow's last argument.
-                MsgShow("خطا" & ex.ToString, True, MsgBoxStyle.Exclamation, "", CInt(LogError(ex, 0, "")))
+                MsgShow("خطا" & ex.ToString, True, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
             End Try
 
             ' Ship and boat trips have no date step and go straight to the travel list.
@@ -157,19 +197,19 @@ Partial Public Class MainWindow
                 PageIndex = PageIndexEnum.SelectTravelPage
                 Me.theSelectTravelPage = New SelectTravelPage()
                 Me.theSelectTravelPage.TravelCondition = Me.theTravelCondition
-                Me.theTransitionPresenter.ShowPage(Me.theSelectTravelPage)
+                Me.Transitioner.ShowPage(Me.theSelectTravelPage)
             Else
                 PageIndex = PageIndexEnum.SelectDatePage
                 Me.theSelectDatePage = New SelectDatePage()
                 Me.theSelectDatePage.theTravelCondithion = Me.theTravelCondition
-                Me.theTransitionPresenter.ShowPage(Me.theSelectDatePage)
+                Me.Transitioner.ShowPage(Me.theSelectDatePage)
 
             End If
 
             InfoGrid.Visibility = Visibility.Visible
             ' The two arrays pair by index across five summary slots; only origin and destination
             ' are shown here.
-            Me.ShowTravelInfo({Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, "", "", ""})
+            Me.InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, "", "", ""})
 
 
         End If
@@ -188,13 +228,43 @@ Partial Public Class MainWindow
 
         PageIndex = PageIndexEnum.SelectTravelPage
         Me.theSelectTravelPage.TravelCondition = theTravelCondition
-        Me.theTransitionPresenter.ShowPage(Me.theSelectTravelPage)
+        Me.Transitioner.ShowPage(Me.theSelectTravelPage)
         InfoGrid.Visibility = Visibility.Visible
         ' DayofWeek and Month are 1-based while the name arrays are 0-based; for example Month 3
         ' reads MonthNames(2), and a value of 0 reads index -1.
-        Me.ShowTravelInfo({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, DtfiProperties.DayNames(Me.theTravelCondition.DayofWeek - 1) & Me.theTravelCondition.Day & DtfiProperties.MonthNames(Me.theTravelCondition.Month - 1), "", ""})
+        Me.InfoFill({Visibility.Visible, Visibility.Visible, Visibility.Visible, Visibility.Hidden, Visibility.Hidden}, {"شهر مبدا : " & Me.theTravelCondition.OriginName, "شهر مقصد : " & Me.theTravelCondition.DestinName, WeekDays(Me.theTravelCondition.DayofWeek - 1) & Me.theTravelCondition.Day & DateModule.ArraySadeySmall(Me.theTravelCondition.Month - 1), "", ""})
 
 
+    End Sub
+
+    ''' <summary>
+    ''' The chosen trip goes on to its seat step.
+    ''' </summary>
+    Private Sub theSelectTravelPage_ApproveDown(Travel As TravelModule.Travel) Handles theSelectTravelPage.ApproveDown
+        ChairClicked(Travel)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the seat step for a trip: the seat map, or for Ixmemex, whose trips have no seat map, the
+    ''' passenger counts. Both pages approve into theSelectPassengerNumberPage_ApproveDown. A travel that
+    ''' already holds its ticket number (the ticket-code page hands back an issued ticket) is printed as a
+    ''' bought one instead.
+    ''' </summary>
+    Private Sub ChairClicked(Travel As TravelModule.Travel)
+        If Travel.TicketNo IsNot Nothing Then
+            _TravelBought(Travel)
+            Return
+        End If
+        theTravel = Travel
+        If Travel_Vahed = VahedType.Ixmemex Or Travel_Vahed = VahedType.IxmemexSMS Then
+            theSelectPassengerNumberPageIxmemex = New SelectPassengerNumberPageIxmemex
+            theSelectPassengerNumberPageIxmemex.Travel = Travel
+            Me.Transitioner.ShowPage(theSelectPassengerNumberPageIxmemex)
+        Else
+            theSelectPassengerNumberPage = New SelectPassengerNumberPage
+            theSelectPassengerNumberPage.Travel = Travel
+            Me.Transitioner.ShowPage(theSelectPassengerNumberPage)
+        End If
     End Sub
 
 End Class

@@ -6,16 +6,8 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
     Private currentScreen As MainWindow.ScreenMode
-    Private transitioner As WpfPageTransitions.PageTransition
 
 
-#Region "Field"
-
-
-    Private Property theRecipePage As RecipePage
-
-
-#End Region
 
 #Region "Printing Receipt"
     Private Sub printReceiptByBrowser(cPatient As MelriLioModule.Patient)
@@ -32,9 +24,9 @@ Partial Public Class MainWindow
             tt = tt.Replace("$$Sex$$", cPatient.Sex)
             tt = tt.Replace("$$ReceiptDateTime$$", cPatient.ReceptionDate)
             tt = tt.Replace("$$ReceiptTime$$", cPatient.ReceptionTime)
-            tt = tt.Replace("$$Terminal$$", currentPatient.PaymentData.TerminalID)
-            tt = tt.Replace("$$ReferenceNum$$", currentPatient.PaymentData.RRN)
-            tt = tt.Replace("$$CardNumber$$", currentPatient.PaymentData.CardNumber)
+            tt = tt.Replace("$$Terminal$$", cPatient.PaymentData.TerminalID)
+            tt = tt.Replace("$$ReferenceNum$$", cPatient.PaymentData.RRN)
+            tt = tt.Replace("$$CardNumber$$", cPatient.PaymentData.CardNumber)
             tt = tt.Replace("$$Family$$", cPatient.FirstName & " " & cPatient.LastName)
             tt = tt.Replace("$$ReferenceCode$$", cPatient.ReceptionCode)
             tt = tt.Replace("$$ReceiptCodeParaclinic$$", cPatient.ParaclinicReceptionCode)
@@ -78,8 +70,8 @@ Partial Public Class MainWindow
                     tt = baseXaml.Replace("$$OP$$", "(مالی)")
                 End If
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser()
-                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
-                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf webBrowserForPrinting_DocumentCompleted
+                RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
+                AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
                 webBrowserForPrinting.DocumentText = tt
                 System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(Sub()
@@ -92,7 +84,7 @@ Partial Public Class MainWindow
             InfoGrid.Visibility = System.Windows.Visibility.Hidden
             transitioner.ShowPage(theRecipePage)
         Catch ex As Exception
-            MsgShow(" error in printing is " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(GeneralModule.GetErrorLine(ex, 0, "")))
+            MsgShow(" error in printing is " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
     End Sub
 #End Region
