@@ -120,14 +120,15 @@ Partial Public Class MainWindow
             '''*********************اگه خطا در پرداخت اینترنتی رخ داده بود
             If theTravel.ReserveType = ReserveType.Internet Then
                 ' theTravel is not replaced on error, so the reserve type tested here is the one
-                ' from the last successful ticket data.
+                ' of the request that the ticket-number page made. That request came from the phone
+                ' page only when the number is asked again.
                 If gSettings.AskMobile = True Then
                     CurrentStep = EnumSteps.AddPhone
+                    thePhonePage.LastClick = False
                 Else
                     CurrentStep = EnumSteps.ShowWaitPage
-
+                    theTicketNoPage.LastClick = False
                 End If
-                thePhonePage.LastClick = False
                 '''*********************اگه خطا در پرداخت با سیمکارت سیار رخ داده بود
             ElseIf theTravel.ReserveType = TravelModule.ReserveType.SMS Then
                 CurrentStep = EnumSteps.ShowWaitPage
