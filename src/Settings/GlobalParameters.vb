@@ -6,9 +6,9 @@ Namespace Brirezo
 Public Class GlobalParameters
     Public Class Profile
         ''' <summary>Sample data instead of server calls.</summary>
-        Public TotalTestMode As Boolean = SettingReader.Read("GlobalParameters.TotalTestMode", False)
+        Public TotalTestMode As Boolean = SettingReader.Read("GlobalParameters.CurrentProfile.TotalTestMode", False)
         ''' <summary>2: visits are registered on the server (PatientReception).</summary>
-        Public Url_Address As Integer = SettingReader.Read("GlobalParameters.Url_Address", 2)
+        Public Url_Address As Integer = SettingReader.Read("GlobalParameters.CurrentProfile.Url_Address", 2)
         Public CoverageTypeCode As ULong
         Public SubCoverageTypeCode As ULong
     End Class
