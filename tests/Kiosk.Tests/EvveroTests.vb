@@ -57,16 +57,4 @@ Public Class EvveroTests
         Assert.Equal("1", sent(0).Res)
         Assert.Equal("no unpaid encounter 9001", sent(1).Error)
     End Sub
-
-    ''' <summary>Stepping back by less than the time of day stays on the same day; only a step past midnight wraps to the day before.</summary>
-    <Fact>
-    Public Sub PreHourWrapsOnlyPastMidnight()
-        Dim ra As New EvveroModule
-        Dim day As Integer = 14030510, time As Integer = 1100
-        ra.PreHour(day, time, 100)
-        Assert.Equal((14030510, 1000), (day, time))
-        time = 30
-        ra.PreHour(day, time, 100)
-        Assert.Equal((ra.PreDate(NowDate), 2330), (day, time))
-    End Sub
 End Class

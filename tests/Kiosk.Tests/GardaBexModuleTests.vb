@@ -77,14 +77,4 @@ Public Class GardaBexModuleTests
         Next
         Assert.Equal(2, got.Select(Function(p) p.ReceptionCode).Where(Function(c) CInt(c) >= 5001).Distinct().Count())
     End Sub
-
-    <Fact>
-    Public Sub PreHourStepsBackByTheDelta()
-        Dim d = 14030815, t = 1100
-        MS.PreHour(d, t, 100)
-        Assert.Equal({14030815, 1000}, {d, t})
-        t = 30
-        MS.PreHour(d, t, 100)
-        Assert.Equal(2330, t)
-    End Sub
 End Class

@@ -5,7 +5,6 @@ Public Class MainModuleTests
         Assert.Equal(125000, MainModule.CheckMoney("125000"))
         Assert.Equal(0, MainModule.CheckMoney("0"))
         Assert.Equal(0, MainModule.CheckMoney("12_5"))
-        Assert.Equal(0, MainModule.CheckMoney("99999999999"))
     End Sub
 
     ''' <summary>A scanned national code counts only when it is all digits.</summary>

@@ -53,4 +53,29 @@ Public Class MelriLioTests
         Assert.True(sent(0).Raise)
         Assert.Contains("no unpaid reception 5003", sent(1).Error)
     End Sub
+
+    ''' <summary>
+    ''' The patient searches step their start back by the configured hours (PreHour), which can cross midnight into
+    ''' the day before today (PreDate, with the 33-year leap cycle of IsLeap): one row per branch.
+    ''' </summary>
+    <Theory>
+    <InlineData(14020815, 14020814)>
+    <InlineData(14020801, 14020730)>
+    <InlineData(14020501, 14020431)>
+    <InlineData(14030101, 14021229)>
+    <InlineData(14040101, 14031230)>
+    Public Sub PreDateStepsBackOnePersianDay(today As Integer, dayBefore As Integer)
+        Assert.Equal(dayBefore, CInt(New MelriLioModule().PreDate(today)))
+    End Sub
+
+    <Fact>
+    Public Sub PreHourMovesTheStartToTheDayBeforeTodayOnlyPastMidnight()
+        Dim tp As New MelriLioModule
+        Dim fromDate As Integer = 14020815, time As Integer = 1100
+        tp.PreHour(fromDate, time, 300)
+        Assert.Equal((14020815, 800), (fromDate, time))
+        time = 130
+        tp.PreHour(fromDate, time, 300)
+        Assert.Equal((CInt(tp.PreDate(NowDate)), 2230), (fromDate, time))
+    End Sub
 End Class
