@@ -382,14 +382,16 @@ Public Class EvveroModule
             ItemPatient.ENDRate = Encounter.Mandeh
             ItemPatient.ServiceType = MelriLioModule.ServiceType.Paraclinic
         Catch ex As Exception
-            If ex.Message.Contains("Die Zeitüberschreitung") Or ex.Message.Contains("provider: TCP Provider, error: 0 - A connection attempt failed") Then
-                ItemPatient.Error = "انجام نشد"
-            Else
-                ItemPatient.Error = ex.Message
-            End If
+            ItemPatient.Error = ErrorText(ex)
         End Try
         RaiseEvent PatientDataRecieved(ItemPatient)
     End Sub
+
+    ''' <summary>The Error of a failed lookup or payment, as the lists above write it.</summary>
+    Private Shared Function ErrorText(ex As Exception) As String
+        If ex.Message.Contains("Die Zeitüberschreitung") Or ex.Message.Contains("provider: TCP Provider, error: 0 - A connection attempt failed") Then Return "انجام نشد"
+        Return ex.Message
+    End Function
 
     ''' <summary>
     ''' Thread entry point after the POS: records the card payment of the Patient (PaymentData set)
@@ -415,11 +417,7 @@ Public Class EvveroModule
             End If
             ItemPatient.Res = ResObject.ResultID
         Catch ex As Exception
-            If ex.Message.Contains("Die Zeitüberschreitung") Or ex.Message.Contains("provider: TCP Provider, error: 0 - A connection attempt failed") Then
-                ItemPatient.Error = "انجام نشد"
-            Else
-                ItemPatient.Error = ex.Message
-            End If
+            ItemPatient.Error = ErrorText(ex)
         End Try
         RaiseEvent PatientPaymentDataSend(ItemPatient)
     End Sub
