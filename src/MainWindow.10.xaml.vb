@@ -98,7 +98,7 @@ Partial Public Class MainWindow
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
                     Me.theSelectTerminalPage = New SelectTerminalPage()
-                    PageIndex = PageIndexEnum.SelectTerminalPage
+                    RunningComponent = ComponentName.theSelectTerminalPage : CurProccess = CurentProccess.HintSelectPassengerTicket
                     ' True makes the next ApproveDown from this fresh page take the destination
                     ' branch.
                     Me.theSelectTerminalPage.Ori_Des = True
@@ -118,7 +118,7 @@ Partial Public Class MainWindow
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
                     Me.theSelectTerminalPage = New SelectTerminalPage()
-                    PageIndex = PageIndexEnum.SelectTerminalPage
+                    RunningComponent = ComponentName.theSelectTerminalPage : CurProccess = CurentProccess.HintSelectPassengerTicket
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
@@ -136,7 +136,7 @@ Partial Public Class MainWindow
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
                     Me.theSelectTerminalPage = New SelectTerminalPage()
-                    PageIndex = PageIndexEnum.SelectTerminalPage
+                    RunningComponent = ComponentName.theSelectTerminalPage : CurProccess = CurentProccess.HintSelectPassengerTicket
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
@@ -153,7 +153,7 @@ Partial Public Class MainWindow
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
                     Me.theSelectTerminalPage = New SelectTerminalPage()
-                    PageIndex = PageIndexEnum.SelectTerminalPage
+                    RunningComponent = ComponentName.theSelectTerminalPage : CurProccess = CurentProccess.HintSelectPassengerTicket
                     Me.theSelectTerminalPage.Ori_Des = True
                     Me.theSelectTerminalPage._TravelCondition = Me.theTravelCondition
                     ReturnIma.Visibility = Visibility.Hidden
@@ -194,12 +194,12 @@ Partial Public Class MainWindow
 
             ' Ship and boat trips have no date step and go straight to the travel list.
             If KioskConfig.TravelType = TravelEnum.SHIP Or KioskConfig.TravelType = TravelEnum.BOAT Then
-                PageIndex = PageIndexEnum.SelectTravelPage
+                RunningComponent = ComponentName.theSelectTravelPage : CurProccess = CurentProccess.HintSelectPassengerTicket
                 Me.theSelectTravelPage = New SelectTravelPage()
                 Me.theSelectTravelPage.TravelCondition = Me.theTravelCondition
                 Me.Transitioner.ShowPage(Me.theSelectTravelPage)
             Else
-                PageIndex = PageIndexEnum.SelectDatePage
+                RunningComponent = ComponentName.SelectDatePage : CurProccess = CurentProccess.HintSelectPassengerTicket
                 Me.theSelectDatePage = New SelectDatePage()
                 Me.theSelectDatePage.theTravelCondithion = Me.theTravelCondition
                 Me.Transitioner.ShowPage(Me.theSelectDatePage)
@@ -226,7 +226,7 @@ Partial Public Class MainWindow
         Me.theSelectTravelPage = New SelectTravelPage
         Me.theSelectTerminalPage = New SelectTerminalPage()
 
-        PageIndex = PageIndexEnum.SelectTravelPage
+        RunningComponent = ComponentName.theSelectTravelPage : CurProccess = CurentProccess.HintSelectPassengerTicket
         Me.theSelectTravelPage.TravelCondition = theTravelCondition
         Me.Transitioner.ShowPage(Me.theSelectTravelPage)
         InfoGrid.Visibility = Visibility.Visible
@@ -256,6 +256,7 @@ Partial Public Class MainWindow
             Return
         End If
         theTravel = Travel
+        RunningComponent = ComponentName.PassengerNumberPage : CurProccess = CurentProccess.PassengerType
         If Travel_Vahed = VahedType.Ixmemex Or Travel_Vahed = VahedType.IxmemexSMS Then
             theSelectPassengerNumberPageIxmemex = New SelectPassengerNumberPageIxmemex
             theSelectPassengerNumberPageIxmemex.Travel = Travel

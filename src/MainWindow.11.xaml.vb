@@ -52,7 +52,7 @@ Partial Public Class MainWindow
         If AppType = UserType.Paygah Or AppType = UserType.Nemayandegi Then
 
             Dim Adult = 0, Child = 0, Infant = 0
-            thePage = PageNames.EnterPassengerDataPage
+            RunningComponent = ComponentName.theEnterPassengerDataPagee : CurProccess = CurentProccess.EnterPassengerDate
 
             For n = 0 To theTravel.SelectedSeats.Length - 1
 
@@ -101,7 +101,7 @@ Partial Public Class MainWindow
                 theTravel.FullName = ""
                 If theAskMelliCode Then
 
-                    thePage = PageNames.MelliCodePage
+                    RunningComponent = ComponentName.TheSelectMelliCodePage : CurProccess = CurentProccess.PassengerMelli
                     theMelliCodePage = New InputPage(False)
                     theMelliCodePage.theInputType = InputPage.InputType.MelliCode
                     theMelliCodePage.LastClick = False
@@ -131,7 +131,7 @@ Partial Public Class MainWindow
             Else
                 ' All other cases collect the full name first, and that page's approval continues
                 ' the flow.
-                thePage = PageNames.FullNamePage
+                CurProccess = CurentProccess.PassengerNum
                 theFullNamePage = New FullNamePage
                 Transitioner.ShowPage(theFullNamePage)
                 For n = 0 To theTravel.SelectedSeats.Length - 1
@@ -154,7 +154,7 @@ Partial Public Class MainWindow
         ' Only Nothing is rejected; an empty string is accepted as the name. The page stays on the
         ' full name step.
         If FullName Is Nothing = True Then
-            thePage = PageNames.FullNamePage
+            CurProccess = CurentProccess.PassengerNum
             Call MsgShow(My.MyResources.Resources.LName_is_Null, True, MsgBoxStyle.Exclamation, My.MyResources.Resources.MsgCaution, 0)
             Exit Sub
         End If
@@ -165,7 +165,7 @@ Partial Public Class MainWindow
             ' Online sales use the passenger data page for the ID only. Every seat is counted as
             ' an adult.
             If AppType = UserType.Online Then
-                thePage = PageNames.EnterPassengerDataPage
+                RunningComponent = ComponentName.theEnterPassengerDataPagee : CurProccess = CurentProccess.EnterPassengerDate
                 theEnterPassengerDataPage = New EnterPassengerDataPage
                 theEnterPassengerDataPage.AdultNum = theTravel.SelectedSeats.Length
                 theEnterPassengerDataPage.ChildNum = 0
@@ -174,7 +174,7 @@ Partial Public Class MainWindow
                 theEnterPassengerDataPage.MelliCodeOnly = True
                 Transitioner.ShowPage(theEnterPassengerDataPage)
             Else
-                thePage = PageNames.MelliCodePage
+                RunningComponent = ComponentName.TheSelectMelliCodePage : CurProccess = CurentProccess.PassengerMelli
 
                 theMelliCodePage = New InputPage(False)
                 theMelliCodePage.theInputType = InputPage.InputType.MelliCode

@@ -22,7 +22,7 @@ Partial Public Class MainWindow
         ' short-circuits, so the length is only checked for a typed code.
         If MelliCode Is Nothing OrElse MelliCode.Length = theMelliCodePage.MaxLength Then
             theTravel.MelliCode = MelliCode
-            CurrentStep = EnumSteps.AddPhone
+            RunningComponent = ComponentName.theSelectPhonePage : CurProccess = CurentProccess.PassengerPhone
             thePhonePage = New InputPage(False)
             thePhonePage.theInputType = InputPage.InputType.Phone
             thePhonePage.LastClick = False
@@ -67,7 +67,7 @@ Partial Public Class MainWindow
                 Patient.Mobile = Phone
                 ReturnIma.Visibility = Visibility.Visible
                 ResetIma.Visibility = Visibility.Visible
-                CurrentStep = EnumSteps.AcceptPrice
+                RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
                 theAcceptPricePage = New AcceptPricePage
                 theAcceptPricePage.Patient = Patient
                 theAcceptPricePage.TravelCondition = theTravelCondition
@@ -90,7 +90,7 @@ Partial Public Class MainWindow
                     ' not caught by any Try in this class.
                     TheTh.Start(theTravel)
                 Else
-                    CurrentStep = EnumSteps.AcceptPrice
+                    RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
                     theAcceptPricePage = New AcceptPricePage
                     theAcceptPricePage.Travel = theTravel
                     theAcceptPricePage.TravelCondition = theTravelCondition
@@ -126,7 +126,7 @@ Partial Public Class MainWindow
             ' the summary still uses theTravel.
             If KioskConfig.KioskKind = KioskKinds.Demo Then
                 theTravel.MelliCode = Travel.MelliCode
-                CurrentStep = EnumSteps.AddPhone
+                RunningComponent = ComponentName.theSelectPhonePage : CurProccess = CurentProccess.PassengerPhone
                 thePhonePage = New InputPage(False)
                 thePhonePage.theInputType = InputPage.InputType.Phone
                 thePhonePage.LastClick = False

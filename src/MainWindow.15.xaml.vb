@@ -147,7 +147,7 @@ Partial Public Class MainWindow
             Dim dispatcherOperation = System.Windows.Application.Current.Dispatcher.Invoke(DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
             Thread.Sleep(1000)
 
-            c052b6893014565e9822c9ab08a42c011 = c3d034f4c5dc1b259ddc47cdf51e9d4e1.c411fc62e74736d0910ff8aacc9905794
+            RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
             theRecipePage = New RecipePage()
             ' For tickets the PNR serves as the tracking code on the receipt page.
             theRecipePage.TrackingCode.Text = TravelInfo.PNR
@@ -238,7 +238,7 @@ Partial Public Class MainWindow
                 Thread.Sleep(1000)
             Next
 
-            c052b6893014565e9822c9ab08a42c011 = c3d034f4c5dc1b259ddc47cdf51e9d4e1.c411fc62e74736d0910ff8aacc9905794
+            RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
             theRecipePage = New RecipePage()
             ' The tracking code is Res when present, otherwise ReceptionCode.
             theRecipePage.TrackingCode.Text = If(SelectedPatient.Res Is Nothing, SelectedPatient.ReceptionCode, SelectedPatient.Res)

@@ -78,7 +78,7 @@ Partial Public Class MainWindow
                                                                                                                    End Sub))
                 Thread.Sleep(1000)
             Next
-            currentScreen = MainWindow.ScreenMode.Recipe
+            RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
             theRecipePage = New RecipePage()
             theRecipePage.TrackingCode.Text = If(cPatient.Res Is Nothing, cPatient.ReceptionCode, cPatient.Res)
             InfoGrid.Visibility = System.Windows.Visibility.Hidden

@@ -120,7 +120,7 @@ Partial Public Class MainWindow
                 ' hold the kiosk about three seconds.
                 Thread.Sleep(1000)
             Next
-            State = AppState.Reception
+            RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
             theRecipePage = New RecipePage
             ' The tracking code prefers Res and falls back to the reception code when Res is
             ' Nothing.
@@ -192,7 +192,7 @@ Partial Public Class MainWindow
                     DispatcherPriority.Background, New ThreadStart(AddressOf DoEvents))
                 Thread.Sleep(1000)
             Next
-            State = AppState.Reception
+            RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = If(P.Res Is Nothing, P.ReceptionCode, P.Res)
             InfoGrid.Visibility = Windows.Visibility.Hidden

@@ -280,7 +280,7 @@ Partial Public Class MainWindow
                 MsgShow("Lus1 : " & j & TBCS_ReadTextFa(TBConst.MessageErrorAccure) & i & " " & ex.Message, False, MsgBoxStyle.Exclamation, "", ErrorLogger.GetErrorLine(ex, 0, ""))
             End Try
         Next
-        theActivePage = PageKinds.Recipe
+        RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
 #If CPOS = 0 Then
         ' When CPOS is not 0, theRecipePage must already have been created before this runs.
         theRecipePage = New RecipePage

@@ -49,7 +49,7 @@ Partial Public Class MainWindow
             Dim temp As Object = System.Windows.Application.Current.Dispatcher.Invoke(Windows.Threading.DispatcherPriority.Background,
                 New ThreadStart(Sub()
                                 End Sub))
-            CurrentStep = EnumSteps.Idle
+            RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
 
             theRecipePage = New RecipePage
             theRecipePage.TrackingCode.Text = TrackingCode
@@ -82,12 +82,12 @@ Partial Public Class MainWindow
 
             '''*********************اگه خریدار از طریق کارت بانکی بود
             If theTravel.ReserveType = ReserveType.Internet Then
-                CurrentStep = EnumSteps.Idle
+                RunningComponent = ComponentName.theRecipePage : CurProccess = CurentProccess.HintSelectPassengerTicket
                 PrintTravelTicket(Travel)
                 '''*********************اگه خریدار از طریق شارژ خطوط سیار بود
             ElseIf theTravel.ReserveType = ReserveType.SMS Then
 
-                CurrentStep = EnumSteps.AcceptPrice
+                RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
                 theAcceptPricePage = New AcceptPricePage
                 theAcceptPricePage.Travel = Travel
                 theAcceptPricePage.TravelCondition = theTravelCondition
@@ -123,15 +123,15 @@ Partial Public Class MainWindow
                 ' of the request that the ticket-number page made. That request came from the phone
                 ' page only when the number is asked again.
                 If gSettings.AskMobile = True Then
-                    CurrentStep = EnumSteps.AddPhone
+                    RunningComponent = ComponentName.theSelectPhonePage : CurProccess = CurentProccess.PassengerPhone
                     thePhonePage.LastClick = False
                 Else
-                    CurrentStep = EnumSteps.ShowWaitPage
+                    RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
                     theTicketNoPage.LastClick = False
                 End If
                 '''*********************اگه خطا در پرداخت با سیمکارت سیار رخ داده بود
             ElseIf theTravel.ReserveType = TravelModule.ReserveType.SMS Then
-                CurrentStep = EnumSteps.ShowWaitPage
+                RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
                 theTicketNoPage.LastClick = False
             End If
             MsgShow(Travel.Error, True, MsgBoxStyle.Exclamation, "", 0)

@@ -201,7 +201,7 @@ Partial Public Class MainWindow
                 End Select
 
 
-                Type_Page = Pages.PayBillPage
+                RunningComponent = ComponentName.thePayBillPage
                 ResetIma.Visibility = Visibility.Collapsed
                 Transitioner.ShowPage(thePayBillPage)
 
@@ -272,7 +272,7 @@ Partial Public Class MainWindow
 
                 End If
             Else
-                Type_Page = Pages.PayBillPage
+                RunningComponent = ComponentName.thePayBillPage
                 MsgShow("خطا در فرآیند خرید بلیط" & Travel.Error, True, MsgBoxStyle.Exclamation, Message, 0)
             End If
         Catch ex As Exception

@@ -79,8 +79,9 @@ Partial Public Class MainWindow
                 ' The POS result is paid for this patient.
                 c202edd1fde82ba225f60806dbebde796 = thePatientData
 
-                ' HeadPage is reset and ResetIma hidden before the bill page slides in.
+                ' HeadPage is reset and ResetIma hidden before the bill page slides in; the idle timer then runs the bill page's timeout.
                 HeadPageInstance = HeadPage.MainPage
+                RunningComponent = ComponentName.thePayBillPage
                 ResetIma.Visibility = Windows.Visibility.Hidden
                 Transitioner.ShowPage(thePayBillPage)
 

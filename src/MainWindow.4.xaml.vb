@@ -149,11 +149,11 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.InitialValue = ""
                     theReadBarcodePageInput.Title.Text = AllMessages.TrackingCodeTitle
                     Transitioner.ShowPage(theReadBarcodePageInput)
-                    CurrentPage = CurrentPages.SelectInput
+                    RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.ReadBarcode) Then
                     theReadBarcodePage = New ReadBarcodePage()
                     Transitioner.ShowPage(theReadBarcodePage)
-                    CurrentPage = CurrentPages.ReadBarcode
+                    RunningComponent = ComponentName.ReadBarCodePage : CurProccess = CurentProccess.SelectPassengerData
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.PardazeshPayment) Then
                 PD.Authentication()
@@ -166,11 +166,11 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.InitialValue = ""
                     theReadBarcodePageInput.Title.Text = AllMessages.TrackingCodeTitle
                     Transitioner.ShowPage(theReadBarcodePageInput)
-                    CurrentPage = CurrentPages.SelectInput
+                    RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.ReadBarcode) Then
                     theReadBarcodePage = New ReadBarcodePage()
                     Transitioner.ShowPage(theReadBarcodePage)
-                    CurrentPage = CurrentPages.ReadBarcode
+                    RunningComponent = ComponentName.ReadBarCodePage : CurProccess = CurentProccess.SelectPassengerData
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.PatientCodePayment) Then
                 If (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.Barcode) Then
@@ -182,11 +182,11 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.InitialValue = ""
                     theReadBarcodePageInput.Title.Text = AllMessages.PatientCodeLB
                     Transitioner.ShowPage(theReadBarcodePageInput)
-                    CurrentPage = CurrentPages.SelectInput
+                    RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.ReadBarcode) Then
                     theReadBarcodePage = New ReadBarcodePage()
                     Transitioner.ShowPage(theReadBarcodePage)
-                    CurrentPage = CurrentPages.ReadBarcode
+                    RunningComponent = ComponentName.ReadBarCodePage : CurProccess = CurentProccess.SelectPassengerData
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.EvveroPayment) Then
                 Dim BBB = Rz.Authentication()
@@ -204,11 +204,11 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.InitialValue = ""
                     theReadBarcodePageInput.Title.Text = AllMessages.TrackingCodeTitle
                     Transitioner.ShowPage(theReadBarcodePageInput)
-                    CurrentPage = CurrentPages.SelectInput
+                    RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.ReadBarcode) Then
                     theReadBarcodePage = New ReadBarcodePage()
                     Transitioner.ShowPage(theReadBarcodePage)
-                    CurrentPage = CurrentPages.ReadBarcode
+                    RunningComponent = ComponentName.ReadBarCodePage : CurProccess = CurentProccess.SelectPassengerData
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GalnoroPayment) Then
                 ParaclinicList = TP.CashLessListFullParaclini()
@@ -260,7 +260,7 @@ Partial Public Class MainWindow
                 Else
                     ResetIma.Visibility = Visibility.Hidden
                 End If
-                CurrentPage = CurrentPages.GetWay
+                RunningComponent = ComponentName.SelectItemPage : CurProccess = CurentProccess.SelectItem
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.RaPayment) Then
                 If (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.Barcode) Then
                     theReadBarcodePageInput = New InputPage(True)
@@ -280,7 +280,7 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.Title.FontWeight = FontWeights.Bold
                     theReadBarcodePageInput.Title.FontSize = theReadBarcodePageInput.Title.FontSize + 2
                     Transitioner.ShowPage(theReadBarcodePageInput)
-                    CurrentPage = CurrentPages.SelectInput
+                    RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.SelectList) Then
                     ParaclinicList = Ra.CashLessListFullParaclinic()
                     Dim n = ParaclinicList.Length
@@ -308,11 +308,11 @@ Partial Public Class MainWindow
                             Circle_Down(ImaN, Nothing)
                         End If
                     Next
-                    CurrentPage = CurrentPages.GetWay
+                    RunningComponent = ComponentName.SelectItemPage : CurProccess = CurentProccess.SelectItem
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.ReadBarcode) Then
                     theReadBarcodePage = New ReadBarcodePage()
                     Transitioner.ShowPage(theReadBarcodePage)
-                    CurrentPage = CurrentPages.ReadBarcode
+                    RunningComponent = ComponentName.ReadBarCodePage : CurProccess = CurentProccess.SelectPassengerData
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GardaBexPayment) Then
                 Constants.LocalSetting.ServiceMode = 1
@@ -348,7 +348,7 @@ Partial Public Class MainWindow
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.ReadBarcode) Then
                     theReadBarcodePage = New ReadBarcodePage()
                     Transitioner.ShowPage(theReadBarcodePage)
-                    CurrentPage = CurrentPages.ReadBarcode
+                    RunningComponent = ComponentName.ReadBarCodePage : CurProccess = CurentProccess.SelectPassengerData
                 ElseIf (Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.Barcode) Then
                     theReadBarcodePageInput = New InputPage(True)
                     theReadBarcodePageInput.LastClick = False
@@ -359,13 +359,13 @@ Partial Public Class MainWindow
                     theReadBarcodePageInput.Title.FontWeight = FontWeights.Bold
                     theReadBarcodePageInput.Title.FontSize = theReadBarcodePageInput.Title.FontSize + 2
                     Transitioner.ShowPage(theReadBarcodePageInput)
-                    CurrentPage = CurrentPages.SelectInput
+                    RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
 
                 End If
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.TicketCodePayment) Then
                 theTicketCodePage = New TicketCodePage()
                 Transitioner.ShowPage(theTicketCodePage)
-                CurrentPage = CurrentPages.TicketCode
+                RunningComponent = ComponentName.theTicketCodePage : CurProccess = CurentProccess.TicketCode
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.ValnelorPayment) Then
                 If (TerminalsList Is Nothing OrElse TerminalsList.Length = 0) Then
                     MsgShow(AllMessages.NoCompanies, True, MsgBoxStyle.Exclamation, "", 0)
@@ -381,7 +381,7 @@ Partial Public Class MainWindow
                         theTicketNoPage.InitialValue = If(ReservationCondition.TicketNo Is Nothing, "", ReservationCondition.TicketNo)
                         theTicketNoPage.Title.Text = AllMessages.TicketNumberTitle
                         Transitioner.ShowPage(theTicketNoPage)
-                        CurrentPage = CurrentPages.ReserveNumber
+                        RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
                     Else
                         Dim n = TerminalsList.Length
                         Dim m = 10
@@ -508,7 +508,7 @@ Partial Public Class MainWindow
                     ReturnIma.Visibility = Visibility.Hidden
                     Transitioner.ShowPage(theSelectTerminalPage)
                 End If
-                CurrentPage = CurrentPages.SelectTerminal
+                RunningComponent = ComponentName.theSelectTerminalPage : CurProccess = CurentProccess.HintSelectPassengerTicket
             End If
         ElseIf (sender.Name = "DoneIma") Then
             LastCalendarName = Nothing
@@ -554,7 +554,7 @@ Partial Public Class MainWindow
                 BVX.ParaclinicName = Constants.LocalSetting.FreeService.Name
                 BVX.ReceptTypes.Add(AllMessages.WithOutReceptName)
                 BVX.InsuranceName = ""
-                CurrentPage = CurrentPages.AcceptPrice
+                RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
                 theAcceptPricePage = New AcceptPricePage
                 theAcceptPricePage.Patient = BVX
                 PatientParray = BVX
@@ -581,7 +581,7 @@ Partial Public Class MainWindow
                 theTicketNoPage.Title.Text = AllMessages.ReserveNumberTitle
                 Transitioner.ShowPage(theTicketNoPage)
                 InfoGrid.Visibility = Visibility.Hidden
-                CurrentPage = CurrentPages.ReserveNumber
+                RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
             End If
         ElseIf (sender.Name = "GoIma") Then
         ElseIf (sender.Name.Contains("CalIma")) Then
@@ -610,7 +610,7 @@ Partial Public Class MainWindow
                     Me.PatientThread = New Thread(New ParameterizedThreadStart(AddressOf Ra.GetPatient))
                     PatientThread.Start(PatientParray.PatientCode)
                 Else
-                    CurrentPage = CurrentPages.AcceptPrice
+                    RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
 
                     theAcceptPricePage = New AcceptPricePage
                     theAcceptPricePage.Patient = PatientParray
@@ -623,7 +623,7 @@ Partial Public Class MainWindow
             LastCalendarName = Nothing
             LastItemName = sender.Name
             If (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GalnoroPayment Or Constants.LocalSetting.PaymentSystem = Constants.PaymentType.RaPayment Or Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GardaBexPayment) Then
-                CurrentPage = CurrentPages.GetWay
+                RunningComponent = ComponentName.SelectItemPage : CurProccess = CurentProccess.SelectItem
                 HintGrid.Margin = New Thickness(0, 0, 0, 0)
                 HintGrid.Visibility = Visibility.Visible
                 ReturnIma.Visibility = Visibility.Hidden
@@ -685,7 +685,7 @@ Partial Public Class MainWindow
                 theTicketNoPage.InitialValue = If(ReservationCondition.TicketNo Is Nothing, "", ReservationCondition.TicketNo)
                 theTicketNoPage.Title.Text = AllMessages.ReserveDateTitle
                 Transitioner.ShowPage(theTicketNoPage)
-                CurrentPage = CurrentPages.ReserveNumber
+                RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
             End If
         ElseIf (sender.Name.Contains("DoctorIma")) Then
             If Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GardaBexPayment Then
@@ -718,7 +718,7 @@ Partial Public Class MainWindow
                 theReadBarcodePageInput.Title.FontSize = theReadBarcodePageInput.Title.FontSize + 2
                 Transitioner.ShowPage(theReadBarcodePageInput)
 
-                CurrentPage = CurrentPages.SelectInput
+                RunningComponent = ComponentName.theSelectBarcodePage : CurProccess = CurentProccess.NewTicBarcode
             End If
         ElseIf (sender.Name.Contains("ParaclinicIma")) Then
             LastCalendarName = Nothing
@@ -776,7 +776,7 @@ Partial Public Class MainWindow
                     Panel.SetZIndex(ImaN, 10)
                 Next
             ElseIf (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GalnoroPayment Or Constants.LocalSetting.PaymentSystem = Constants.PaymentType.RaPayment Or Constants.LocalSetting.PaymentSystem = Constants.PaymentType.GardaBexPayment) Then
-                CurrentPage = CurrentPages.GetWay
+                RunningComponent = ComponentName.SelectItemPage : CurProccess = CurentProccess.SelectItem
                 HintGrid.Margin = New Thickness(0, 0, 0, 0)
                 HintGrid.Visibility = Visibility.Visible
                 ThreadActive = True

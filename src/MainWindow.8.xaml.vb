@@ -55,14 +55,14 @@ Partial Public Class MainWindow
                     ResetIma.Visibility = Visibility.Visible
                     MyPatient = Pati
                     If A.Setting.isMobileErsal Then
-                        KeyboardPage = KeyboardPageType.KH_MOBILE_PAGE
+                        RunningComponent = ComponentName.theSelectPhonePage : CurProccess = CurentProccess.PassengerPhone
                         thePhonePage = New InputPage(False) With {.theInputType = InputPage.InputType.Phone, .LastClick = False, .InitialValue = If(MyPatient.Mobile Is Nothing, "", MyPatient.Mobile), .MaxLength = 11, .MinLength = 2}
                         thePhonePage.InitialValue = A.Txt(7389)
                         thePhonePage.Title.Text = A.Txt(7394)
                         Transitioner.ShowPage(thePhonePage)
 
                     Else
-                        KeyboardPage = KeyboardPageType.ACCEPT_PRICE_PAGE
+                        RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
 
                         theAcceptPricePage = New AcceptPricePage() With {
                         .Patient = MyPatient,
@@ -104,14 +104,14 @@ Partial Public Class MainWindow
 
                         MyPatient = Pati
                         If A.Setting.isMobileErsal Then
-                            KeyboardPage = KeyboardPageType.KH_MOBILE_PAGE
+                            RunningComponent = ComponentName.theSelectPhonePage : CurProccess = CurentProccess.PassengerPhone
                             thePhonePage = New InputPage(False) With {.theInputType = InputPage.InputType.Phone, .LastClick = False, .InitialValue = If(MyPatient.Mobile Is Nothing, "", MyPatient.Mobile), .MaxLength = 11, .MinLength = 2}
                             thePhonePage.InitialValue = A.Txt(7389)
                             thePhonePage.Title.Text = A.Txt(7394)
                             Transitioner.ShowPage(thePhonePage)
 
                         Else
-                            KeyboardPage = KeyboardPageType.ACCEPT_PRICE_PAGE
+                            RunningComponent = ComponentName.thePrepayScreenPage : CurProccess = CurentProccess.WaitForPrice
 
                             theAcceptPricePage = New AcceptPricePage() With {
                             .Patient = MyPatient,

@@ -292,7 +292,7 @@ Partial Public Class MainWindow
                     ' The bill page is recorded as the last page before the transition starts, and
                     ' the patient as the one the POS result is paid for.
                     c202edd1fde82ba225f60806dbebde796 = curPatient
-                    LastPageIBan = PageState.PayBill
+                    RunningComponent = ComponentName.thePayBillPage
                     ResetIma.Visibility = Windows.Visibility.Hidden
 
                     Transitioner.ShowPage(thePayBillPage)
