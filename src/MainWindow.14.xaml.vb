@@ -73,6 +73,11 @@ Partial Public Class MainWindow
                     c0b3248f7b6993040977c5f7d078785a1(c537334750ccc15bbf2104c4aea0b78ee, False)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NIRA Then
                     c7f0b61d5311bf3ebe501322c4042e042(c537334750ccc15bbf2104c4aea0b78ee)
+                ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NRA Then
+                    ' Nira buys at once as well, with the threaded path's handlers and purchase thread.
+                    AddHandler NiraModule.Bought, AddressOf TravelBought
+                    AddHandler NiraModule.Canceled, AddressOf TravelCancel
+                    StartBuying(AddressOf cd9d58ce3086bd314830e894e3afce50a, c537334750ccc15bbf2104c4aea0b78ee)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.FRP Then
                     ca03d82e8add4af57d3321c764042fac0(c537334750ccc15bbf2104c4aea0b78ee)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.TP Then
