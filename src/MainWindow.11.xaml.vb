@@ -133,6 +133,7 @@ Partial Public Class MainWindow
                 ' the flow.
                 CurProccess = CurentProccess.PassengerNum
                 theFullNamePage = New FullNamePage
+                theFullNamePage.Travel = theTravel
                 Transitioner.ShowPage(theFullNamePage)
                 For n = 0 To theTravel.SelectedSeats.Length - 1
 
