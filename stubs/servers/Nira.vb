@@ -100,11 +100,7 @@ Namespace StandIn
         End Function
 
         Private Sub Xml1256(ctx As HttpListenerContext, x As XElement)
-            Dim bytes = Persian.GetBytes("<?xml version=""1.0"" encoding=""windows-1256""?>" & x.ToString(SaveOptions.DisableFormatting))
-            ctx.Response.ContentType = "text/xml; charset=windows-1256"
-            ctx.Response.ContentLength64 = bytes.Length
-            ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
-            ctx.Response.Close()
+            Reply(ctx, Persian.GetBytes("<?xml version=""1.0"" encoding=""windows-1256""?>" & x.ToString(SaveOptions.DisableFormatting)), "text/xml; charset=windows-1256")
         End Sub
 
         ''' <summary>Anonymous objects as JSON; a member named ltr__car goes out as "ltr--car".</summary>

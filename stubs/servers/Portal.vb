@@ -27,11 +27,7 @@ Namespace StandIn
                             {"sha256", BitConverter.ToString(hash).Replace("-", "").ToLowerInvariant()}}), "application/json")
                     End Using
                 Case verzia("adresa").ToString()
-                    Dim bytes = File.ReadAllBytes(DataFile(verzia("subor").ToString()))
-                    ctx.Response.ContentType = "application/octet-stream"
-                    ctx.Response.ContentLength64 = bytes.Length
-                    ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                    ctx.Response.Close()
+                    Reply(ctx, File.ReadAllBytes(DataFile(verzia("subor").ToString())), "application/octet-stream")
                 Case "/api/upozornenia"
                     ' Without a known session the portal sends the browser to its home page, as after a sign-out.
                     Dim c = ctx.Request.Cookies("relacia")

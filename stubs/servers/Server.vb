@@ -84,7 +84,10 @@ Namespace StandIn
 
     Public Module Http
         Public Sub Reply(ctx As HttpListenerContext, text As String, Optional contentType As String = "text/xml; charset=utf-8", Optional status As Integer = 200)
-            Dim bytes = System.Text.Encoding.UTF8.GetBytes(text)
+            Reply(ctx, System.Text.Encoding.UTF8.GetBytes(text), contentType, status)
+        End Sub
+
+        Public Sub Reply(ctx As HttpListenerContext, bytes As Byte(), contentType As String, Optional status As Integer = 200)
             ctx.Response.StatusCode = status
             ctx.Response.ContentType = contentType
             ctx.Response.ContentLength64 = bytes.Length
