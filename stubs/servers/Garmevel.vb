@@ -30,8 +30,7 @@ Namespace StandIn
                 Case "SearchTravel"
                     Dim s = XElement.Parse(arg)
                     ' A seed date "today" stands for the day of the request, in the Persian calendar.
-                    Dim pc As New Globalization.PersianCalendar
-                    Dim today = pc.GetYear(Now).ToString("0000") & "/" & pc.GetMonth(Now).ToString("00") & "/" & pc.GetDayOfMonth(Now).ToString("00")
+                    Dim today = PersianToday()
                     Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date.Replace("today", today) = s.<tripdate>.Value)
                     result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date.Replace("today", today), .capacity = t.@capacity})), """Not_Found""")
                 Case "ReserveTicket"

@@ -108,6 +108,12 @@ Namespace StandIn
             Return b?.Elements().FirstOrDefault()
         End Function
 
+        ''' <summary>Today in the Persian calendar, "yyyy/MM/dd".</summary>
+        Public Function PersianToday() As String
+            Dim pc As New Globalization.PersianCalendar
+            Return pc.GetYear(Now).ToString("0000") & "/" & pc.GetMonth(Now).ToString("00") & "/" & pc.GetDayOfMonth(Now).ToString("00")
+        End Function
+
         ''' <summary>A seed file of data/ beside the server's assembly (where it was loaded from, as a test runner shadow-copies it).</summary>
         Public Function DataFile(name As String) As String
             Return Path.Combine(Path.GetDirectoryName(New Uri(GetType(Http).Assembly.CodeBase).LocalPath), "data", name)

@@ -1,7 +1,7 @@
 ' Stand-in for the bus-ticket service of ValnelorModule (SOAP RPC, /valnelor). Each reply's output is
 ' an XML fragment: one element is a result, an Output and an Error element an error. Seeded from
 ' data/valnelor.xml: a search answers the services of the route and day with their free seats, a
-' reservation takes seats, a verify issues the ticket number, a print is counted.
+' reservation takes seats, a verify issues the ticket number (issued now), a print is counted.
 Namespace StandIn
     Public Class Valnelor
         Implements IBackend
@@ -54,7 +54,7 @@ Namespace StandIn
                 Case "saleVerify"
                     Dim r = reservations.FirstOrDefault(Function(x) x.@verifyId = arg("verid"))
                     If r Is Nothing Then Return Failure("no such reservation")
-                    If r.@ticketNo Is Nothing Then r.@ticketNo = "T" & r.@verifyId.Substring(1) : r.@printNo = "0" : r.@issued = "14040920 12:00"
+                    If r.@ticketNo Is Nothing Then r.@ticketNo = "T" & r.@verifyId.Substring(1) : r.@printNo = "0" : r.@issued = PersianToday().Replace("/", "") & Now.ToString(" HH:mm")
                     Dim s = ServiceOf(r)
                     Return <r><VerifyID><%= r.@verifyId %></VerifyID><TicketNo><%= r.@ticketNo %></TicketNo><srcMoveDate><%= s.@date %></srcMoveDate><srcMoveTime><%= s.@time %></srcMoveTime>
                                <TPrice><%= Total(r) %></TPrice><srcCityId><%= s.@src %></srcCityId><desCityId><%= s.@des %></desCityId><SeatCount><%= SeatsOf(r).Count %></SeatCount>
