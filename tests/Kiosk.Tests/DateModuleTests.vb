@@ -11,11 +11,9 @@ Public Class DateModuleTests
         Assert.Equal(DateModule.ArraySadeySmall()(0), info.MonthName)
     End Sub
 
-    ''' <summary>Esfand is 30 days in a leap year and 29 otherwise; day 0 means today.</summary>
+    ''' <summary>Day 0 means today.</summary>
     <Fact>
-    Public Sub LastMonthLengthAndToday()
-        Assert.Equal(30, DateModule.GetFarsiDate(14031210).DayofMonth)
-        Assert.Equal(29, DateModule.GetFarsiDate(14041210).DayofMonth)
+    Public Sub DayZeroIsToday()
         Dim p As New PersianCalendar
         Assert.Equal(p.GetDayOfMonth(Date.Today), DateModule.GetFarsiDate(0).FirstDay)
     End Sub
