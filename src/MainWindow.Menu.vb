@@ -23,17 +23,6 @@ Partial Public Class MainWindow
     Private OrginSelectId As Integer
     Private DateToCompare As Brirezo_Date
     Private GregorianDate, TodayDate, SearchTime As String
-    Private CurrentPage As CurrentPages
-
-    Private Enum CurrentPages
-        SelectInput
-        ReadBarcode
-        GetWay
-        AcceptPrice
-        TicketCode
-        ReserveNumber
-        SelectTerminal
-    End Enum
 #End Region
 
 #Region "Site settings of the payment (appSettings MainWindow.Member)"
@@ -59,12 +48,6 @@ Partial Public Class MainWindow
 
     Private CardPlusErrorPayZero As Boolean
     Private LastPatient As MelriLioModule.Patient
-    Private LastPageIBan As PageState
-
-    Private Enum PageState
-        None
-        PayBill
-    End Enum
 #End Region
 
 #Region "Receipt state"
