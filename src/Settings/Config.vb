@@ -13,11 +13,10 @@ Public Class Config
     ''' <summary>The kiosk's branch GUID, sent in the handshake and with each new ticket.</summary>
     Public Shared ClientCode As String = SettingReader.Read("Config.ClientCode", Guid.Empty.ToString())
 
-    ''' <summary>Today's Persian date as the number yyyyMMdd, so "\ 10000" gives the year.</summary>
+    ''' <summary>Today's Persian date as the number yyyyMMdd (GeneralModule.NowDate), so "\ 10000" gives the year.</summary>
     Public Shared ReadOnly Property PersianToday As Integer
         Get
-            Dim pc As New Globalization.PersianCalendar
-            Return pc.GetYear(Now) * 10000 + pc.GetMonth(Now) * 100 + pc.GetDayOfMonth(Now)
+            Return NowDate
         End Get
     End Property
 
