@@ -51,7 +51,7 @@ Public Class AcceptPricePage
 
             MainGrid.Width = ScreenWidth
             MainGrid.Height = ScreenHeight
-            ' This is 60% of the screen width divided by BaseHorSalce, and it is the common width
+            ' This is 60% of the screen width divided by ScreenRatio.ResolutionX, and it is the common width
             ' for all text rows.
             Dim TextW As Integer = ScreenWidth * 0.6 / ScreenRatio.ResolutionX
 
@@ -236,7 +236,7 @@ Public Class AcceptPricePage
                 MainGrid.Children.Add(OriginText)
                 MainGrid.Children.Add(NewTextBox(0, SY + 280, TextW, 70, "ـ پرواز", "B Roya Bold", "", 36, TextAlignment.Center, Brushes.Black, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                 MainGrid.Children.Add(NewTextBox(0, SY + 290, TextW, 70, Travel.DestinName, "B Roya Bold", "", 24, TextAlignment.Right, Brushes.Black, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
-                ' Month is 1-based here and indexes Month_Names at Month - 1, so 0 means "no date"
+                ' Month is 1-based here and indexes ArraySadeySmall at Month - 1, so 0 means "no date"
                 ' and skips the line. Month_En follows the same rule below.
                 If TravelCondition.Month > 0 Then
                     MainGrid.Children.Add(NewTextBox(0, SY + 350, TextW, 70, TravelCondition.Day & " " & ArraySadeySmall(TravelCondition.Month - 1) & " " & TravelCondition.Year, "B Roya Bold", "", 32, TextAlignment.Left, Brushes.LimeGreen, True, FlowDirection.RightToLeft, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))

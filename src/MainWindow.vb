@@ -299,7 +299,7 @@ Partial Public Class MainWindow
                 End If
             End If
         Catch ex As Exception
-            ' Any failure above lands here with the line reported by GetExceptionLine. If it
+            ' Any failure above lands here with the line reported by ErrorLogger.GetErrorLine. If it
             ' happens before ShowPage, the bill page is not shown.
             MsgShow(sellanexLang.General_InvoiceNumber & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
