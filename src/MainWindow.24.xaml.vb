@@ -29,10 +29,7 @@ Partial Public Class MainWindow
     ''' opens the payment page.
     ''' </summary>
     Private Sub theAcceptPricePage_ApproveDown(ByVal Travel As TravelModule.Travel) Handles theAcceptPricePage.ApproveDown
-        HintGrid.Visibility = Visibility.Visible
-        ThreadActive = True
-        da_Finished = False
-        da1_Completed(Nothing, Nothing)
+        ShowWaitHint()
         theTravel = Travel
         AddReservedHandler(Travel)
         Dim TheTh As New System.Threading.Thread(AddressOf PerformReservation)
@@ -350,12 +347,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub c0b3248f7b6993040977c5f7d078785a1(ByVal _Travel As TravelModule.Travel, ByVal ShowHint As Boolean)
-        If ShowHint Then
-            HintGrid.Visibility = Visibility.Visible
-            ThreadActive = True
-            da_Finished = False
-            da1_Completed(Nothing, Nothing)
-        End If
+        If ShowHint Then ShowWaitHint()
         AddHandler IxmemexModule.Bought, AddressOf TravelBought
         AddHandler IxmemexModule.Canceled, AddressOf TravelCancel
         StartBuying(AddressOf at1_Start, _Travel)

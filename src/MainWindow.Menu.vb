@@ -118,10 +118,7 @@ Partial Public Class MainWindow
 
     ''' <summary>After a reception code was not found, the day's patient list of that paraclinic is asked for.</summary>
     Private Sub GetParaclinicsPatientsData(p As MelriLioModule.Patient)
-        HintGrid.Visibility = Visibility.Visible
-        ThreadActive = True
-        da_Finished = False
-        da1_Completed(Nothing, Nothing)
+        ShowWaitHint()
         WayCondition.Paraclinic_InventoryID = CInt(Val(p.ParaclinicCode))
         Dim WayThread = New Thread(New ParameterizedThreadStart(AddressOf MS.GetStreamForDoctor))
         WayThread.Start(WayCondition)
@@ -152,20 +149,22 @@ Partial Public Class MainWindow
         WaitforAck_Raised = True
         Dispatcher.Invoke(Sub()
                               NullCount = 0
-                              HintGrid.Visibility = Visibility.Visible
-                              ThreadActive = True
-                              da_Finished = False
-                              da1_Completed(Nothing, Nothing)
+                              ShowWaitHint()
                           End Sub)
     End Sub
 
 #Region "After the POS: the hospital module's payment thread"
-    ''' <summary>Shows the busy hint and starts the module's payment with the paid patient (Raise set: the module reports back).</summary>
-    Private Sub StartPatientPayment(start As ParameterizedThreadStart, p As MelriLioModule.Patient)
+    ''' <summary>The busy hint over the screen, while a worker thread runs; the idle timer holds (ThreadActive).</summary>
+    Private Sub ShowWaitHint()
         HintGrid.Visibility = Visibility.Visible
         ThreadActive = True
         da_Finished = False
         da1_Completed(Nothing, Nothing)
+    End Sub
+
+    ''' <summary>Shows the busy hint and starts the module's payment with the paid patient (Raise set: the module reports back).</summary>
+    Private Sub StartPatientPayment(start As ParameterizedThreadStart, p As MelriLioModule.Patient)
+        ShowWaitHint()
         Dim payThread As New Thread(start)
         payThread.Start(p)
     End Sub
