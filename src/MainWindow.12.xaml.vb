@@ -1,5 +1,4 @@
 Imports System.Threading
-Imports Brirezo.TravelModule
 Imports System.Windows
 Imports System.Windows.Controls
 Imports WpfPageTransitions

@@ -4,7 +4,6 @@ Imports System.ServiceModel
 Imports System.Threading
 Imports System.Xml.Serialization
 Imports Newtonsoft.Json
-Imports Brirezo.TravelModule
 Namespace Brirezo
 Public Class ValnelorModule
     ''' <summary>
