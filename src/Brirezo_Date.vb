@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 Namespace Brirezo
 ''' <summary>
 ''' A moment in both calendars, as the main menu's searches use it: the Gregorian date, the Shamsi

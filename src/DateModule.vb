@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 Namespace Brirezo
 ''' <summary>
 ''' Persian (solar hijri) calendar helpers for the date screen, on System.Globalization.PersianCalendar.

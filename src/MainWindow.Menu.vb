@@ -1,7 +1,3 @@
-Imports System.Threading
-Imports System.Windows
-Imports System.Windows.Controls
-
 Namespace Brirezo
 ''' <summary>
 ''' What the main menu and the hospital payment keep between taps (lists, the chosen patient, the search),

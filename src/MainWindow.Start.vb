@@ -1,8 +1,3 @@
-Imports System.Net.NetworkInformation
-Imports System.Windows
-Imports System.Windows.Controls
-Imports System.Windows.Media
-
 Namespace Brirezo
 ''' <summary>
 ''' The start of the kiosk window, and its way back to the home screen.
@@ -27,7 +22,7 @@ Partial Public Class MainWindow
         AddQuestion()
         AddAcceptPriceQuestion()
 
-        PageTxt = NewTextBox(0, 1750, 200, 50, "", "PageTxt", "", 32, TextAlignment.Center, Brushes.White)
+        PageTxt = NewTextBox(0, 1750, 200, 50, "", "PageTxt", "", 32, TextAlignment.Center, Media.Brushes.White)
         ImaPre = NewImage(-300, 1700, 120, 120, "ImaPre", "Images\Previous.png")
         ImaNex = NewImage(300, 1700, 120, 120, "ImaNext", "Images\Next.png")
         For Each item As FrameworkElement In {PageTxt, ImaPre, ImaNex}
@@ -80,7 +75,7 @@ Partial Public Class MainWindow
 
     ''' <summary>Whether the network is up; without it the kiosk is not running.</summary>
     Private Function CheckConnection() As Boolean
-        If Not NetworkInterface.GetIsNetworkAvailable() Then Constants.LocalSetting.IsRunning = False
+        If Not System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable() Then Constants.LocalSetting.IsRunning = False
         Return Constants.LocalSetting.IsRunning
     End Function
 

@@ -1,5 +1,3 @@
-Imports System.Windows.Threading
-
 Namespace Brirezo
 ''' <summary>
 ''' The screen states that the idle timer (tim_Elapsed, Timer_Tick) and the question overlay read.

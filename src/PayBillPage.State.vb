@@ -1,5 +1,3 @@
-Imports System.Windows.Input
-
 Namespace Brirezo
 ''' <summary>
 ''' PayBillPage's busy state while the terminal works, and the head of its cancel-log line.

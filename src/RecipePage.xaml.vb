@@ -1,5 +1,3 @@
-Imports System.Windows.Input
-
 Namespace Brirezo
 ''' <summary>
 ''' The screen shown while the receipt or ticket prints: it shows the tracking code, and a tap on it closes it

@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Windows.Media
-Imports System.Windows.Media.Imaging
-
 Namespace Brirezo
 ''' <summary>
 ''' Loads a picture by its path under the program's folder (or a full path). A picture that isn't there comes back
@@ -27,7 +23,7 @@ Public Module BitmapLoader
     End Function
 
     Private Function BlankPng() As Stream
-        Dim blank As BitmapSource = BitmapSource.Create(1, 1, 96, 96, PixelFormats.Bgra32, Nothing, New Byte(3) {}, 4)
+        Dim blank As BitmapSource = BitmapSource.Create(1, 1, 96, 96, Media.PixelFormats.Bgra32, Nothing, New Byte(3) {}, 4)
         Dim encoder As New PngBitmapEncoder
         encoder.Frames.Add(BitmapFrame.Create(blank))
         Dim stream As New MemoryStream

@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Media
-
 Namespace Brirezo
 ''' <summary>
 ''' Click sounds and spoken hints: each plays Sounds\&lt;name&gt;.wav under the program's folder when that file is there.
@@ -21,8 +18,8 @@ Public Module Feedback
     End Enum
 
     Public Delegate Sub CalltheClick(sound As Sounds)
-    Public ClickPlayer As New SoundPlayer
-    Public VoicePlayer As New SoundPlayer
+    Public ClickPlayer As New System.Media.SoundPlayer
+    Public VoicePlayer As New System.Media.SoundPlayer
 
     Public Sub SetSound(sound As Sounds)
         Play(ClickPlayer, sound.ToString)
@@ -32,7 +29,7 @@ Public Module Feedback
         Play(VoicePlayer, sound.ToString)
     End Sub
 
-    Private Sub Play(player As SoundPlayer, name As String)
+    Private Sub Play(player As System.Media.SoundPlayer, name As String)
         Dim file As String = AppDomain.CurrentDomain.BaseDirectory & "Sounds\" & name & ".wav"
         If Not IO.File.Exists(file) Then Return
         player.SoundLocation = file

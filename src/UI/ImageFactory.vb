@@ -1,7 +1,3 @@
-Imports System.Windows
-Imports System.Windows.Controls
-Imports System.Windows.Media
-
 Namespace Brirezo
 ''' <summary>
 ''' Makes the images that the screens are built of: placed by a margin from the top centre, in the 1080 x 1920
@@ -12,7 +8,7 @@ Public Module ImageFactory
         Dim bmp = LoadBitmap(file, True)
         Dim kx As Double = If(scaled, ScreenRatio.ResolutionX, 1)
         Dim ky As Double = If(scaled, ScreenRatio.ResolutionY, 1)
-        Dim img As New Image With {.Source = bmp, .Stretch = Stretch.Fill, .Name = ElementName(name),
+        Dim img As New Image With {.Source = bmp, .Stretch = Media.Stretch.Fill, .Name = ElementName(name),
             .VerticalAlignment = VerticalAlignment.Top, .HorizontalAlignment = HorizontalAlignment.Center}
         img.Width = If(width = 0, bmp.PixelWidth, width) * kx
         img.Height = If(height = 0, bmp.PixelHeight, height) * ky

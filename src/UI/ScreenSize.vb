@@ -1,5 +1,3 @@
-Imports System.Windows
-
 Namespace Brirezo
 ''' <summary>
 ''' The screen's size, and its scale against the 1080 x 1920 portrait layout that the pages are drawn for.

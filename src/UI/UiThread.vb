@@ -1,5 +1,3 @@
-Imports System.Windows.Threading
-
 Namespace Brirezo
 ''' <summary>
 ''' The dispatcher of the kiosk's UI thread, for work that worker threads and timers hand to the screens.

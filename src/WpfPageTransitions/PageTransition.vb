@@ -1,7 +1,3 @@
-Imports System.Windows
-Imports System.Windows.Controls
-Imports System.Windows.Media.Animation
-
 Namespace WpfPageTransitions
 ''' <summary>
 ''' The page host that sits in MainWindow's MyGrid: ShowPage puts a page in the place of the one shown, fading it in.
@@ -14,7 +10,7 @@ Public Class PageTransition
     Public Sub ShowPage(newPage As UserControl)
         Content = newPage
         If TransitionType = PageTransitionType.Fade Then
-            newPage.BeginAnimation(OpacityProperty, New DoubleAnimation(0, 1, New Duration(TimeSpan.FromMilliseconds(300))))
+            newPage.BeginAnimation(OpacityProperty, New Media.Animation.DoubleAnimation(0, 1, New Duration(TimeSpan.FromMilliseconds(300))))
         End If
     End Sub
 End Class
