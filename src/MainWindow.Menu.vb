@@ -1,7 +1,3 @@
-Imports System.Threading
-Imports System.Windows
-Imports System.Windows.Controls
-
 Namespace Brirezo
 ''' <summary>
 ''' What the main menu and the hospital payment keep between taps (lists, the chosen patient, the search),
@@ -23,17 +19,6 @@ Partial Public Class MainWindow
     Private OrginSelectId As Integer
     Private DateToCompare As Brirezo_Date
     Private GregorianDate, TodayDate, SearchTime As String
-    Private CurrentPage As CurrentPages
-
-    Private Enum CurrentPages
-        SelectInput
-        ReadBarcode
-        GetWay
-        AcceptPrice
-        TicketCode
-        ReserveNumber
-        SelectTerminal
-    End Enum
 #End Region
 
 #Region "Site settings of the payment (appSettings MainWindow.Member)"
@@ -59,12 +44,6 @@ Partial Public Class MainWindow
 
     Private CardPlusErrorPayZero As Boolean
     Private LastPatient As MelriLioModule.Patient
-    Private LastPageIBan As PageState
-
-    Private Enum PageState
-        None
-        PayBill
-    End Enum
 #End Region
 
 #Region "Receipt state"
@@ -135,10 +114,7 @@ Partial Public Class MainWindow
 
     ''' <summary>After a reception code was not found, the day's patient list of that paraclinic is asked for.</summary>
     Private Sub GetParaclinicsPatientsData(p As MelriLioModule.Patient)
-        HintGrid.Visibility = Visibility.Visible
-        ThreadActive = True
-        da_Finished = False
-        da1_Completed(Nothing, Nothing)
+        ShowWaitHint()
         WayCondition.Paraclinic_InventoryID = CInt(Val(p.ParaclinicCode))
         Dim WayThread = New Thread(New ParameterizedThreadStart(AddressOf MS.GetStreamForDoctor))
         WayThread.Start(WayCondition)
@@ -169,20 +145,22 @@ Partial Public Class MainWindow
         WaitforAck_Raised = True
         Dispatcher.Invoke(Sub()
                               NullCount = 0
-                              HintGrid.Visibility = Visibility.Visible
-                              ThreadActive = True
-                              da_Finished = False
-                              da1_Completed(Nothing, Nothing)
+                              ShowWaitHint()
                           End Sub)
     End Sub
 
 #Region "After the POS: the hospital module's payment thread"
-    ''' <summary>Shows the busy hint and starts the module's payment with the paid patient (Raise set: the module reports back).</summary>
-    Private Sub StartPatientPayment(start As ParameterizedThreadStart, p As MelriLioModule.Patient)
+    ''' <summary>The busy hint over the screen, while a worker thread runs; the idle timer holds (ThreadActive).</summary>
+    Private Sub ShowWaitHint()
         HintGrid.Visibility = Visibility.Visible
         ThreadActive = True
         da_Finished = False
         da1_Completed(Nothing, Nothing)
+    End Sub
+
+    ''' <summary>Shows the busy hint and starts the module's payment with the paid patient (Raise set: the module reports back).</summary>
+    Private Sub StartPatientPayment(start As ParameterizedThreadStart, p As MelriLioModule.Patient)
+        ShowWaitHint()
         Dim payThread As New Thread(start)
         payThread.Start(p)
     End Sub
