@@ -15,9 +15,9 @@ Namespace StandIn
         Private ReadOnly Backends As New List(Of IBackend)
 
         ''' <summary>Starts listening on http://127.0.0.1:port/ with every back end of this assembly, and on
-        ''' https://host:httpsPort/ for each of httpsHosts (names that resolve to 127.0.0.1); Mono takes that
-        ''' certificate from ~/.config/.mono/httplistener/&lt;httpsPort&gt;.cer and .pvk.</summary>
-        Public Shared Function Start(port As Integer, Optional httpsPort As Integer = 443, Optional httpsHosts As String = "") As Server
+        ''' https://host/ (port 443, as the callers' URLs name none) for each of httpsHosts (names that resolve to
+        ''' 127.0.0.1); Mono takes that certificate from ~/.config/.mono/httplistener/443.cer and .pvk.</summary>
+        Public Shared Function Start(port As Integer, Optional httpsHosts As String = "") As Server
             Dim s As New Server
             For Each t In Assembly.GetExecutingAssembly().GetTypes()
                 If GetType(IBackend).IsAssignableFrom(t) AndAlso t.IsClass AndAlso Not t.IsAbstract Then
@@ -26,7 +26,7 @@ Namespace StandIn
             Next
             s.Listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
             For Each h In httpsHosts.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
-                s.Listener.Prefixes.Add("https://" & h & ":" & httpsPort & "/")
+                s.Listener.Prefixes.Add("https://" & h & ":443/")
             Next
             s.Listener.Start()
             Dim th As New Thread(AddressOf s.Serve) With {.IsBackground = True}
@@ -70,13 +70,13 @@ Namespace StandIn
             End Try
         End Sub
 
-        ''' <summary>StandInServers.exe [--port N] [--https-hosts a,b [--https-port N]]: serves until Enter is pressed or the process is ended.</summary>
+        ''' <summary>StandInServers.exe [--port N] [--https-hosts a,b]: serves until Enter is pressed or the process is ended.</summary>
         Public Shared Sub Main(args As String())
             Dim port = 8765
             Dim i = Array.IndexOf(args, "--port")
             If i >= 0 Then port = CInt(args(i + 1))
-            Dim h = Array.IndexOf(args, "--https-hosts"), hp = Array.IndexOf(args, "--https-port")
-            Start(port, If(hp >= 0, CInt(args(hp + 1)), 443), If(h >= 0, args(h + 1), ""))
+            Dim h = Array.IndexOf(args, "--https-hosts")
+            Start(port, If(h >= 0, args(h + 1), ""))
             Console.WriteLine("stand-in servers on http://127.0.0.1:" & port & "/")
             Thread.Sleep(Timeout.Infinite)
         End Sub

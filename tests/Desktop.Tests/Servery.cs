@@ -24,7 +24,7 @@ namespace Brirezo
             Environment.SetEnvironmentVariable("XDG_DATA_HOME", Domov);
             File.Copy(typeof(Program).Assembly.Location, NovaVerzia, true);
             File.AppendAllText(NovaVerzia, "verzia 1.6");
-            server = StandIn.Server.Start(8766, 443, "app.portal.example,app.brirezo.example");
+            server = StandIn.Server.Start(8766, "app.portal.example,app.brirezo.example");
         }
 
         /// <summary>The return link that the stand-in's Google sign-in hands the browser.</summary>
