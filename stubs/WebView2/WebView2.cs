@@ -74,15 +74,14 @@ namespace Microsoft.Web.WebView2.Core
         public bool IsStatusBarEnabled { get; set; } = true;
     }
 
-    public enum CoreWebView2CookieSameSiteKind { None, Lax, Strict }
+    public enum CoreWebView2CookieSameSiteKind { Lax }
 
     public class CoreWebView2Cookie
     {
         internal CoreWebView2Cookie(string name) { Name = name; }
         public string Name { get; }
         public string Value { get; set; }
-        public string Domain { get; set; }
-        public string Path { get; set; }
+        internal string Domain, Path;
         public bool IsSecure { get; set; }
         public bool IsHttpOnly { get; set; }
         public CoreWebView2CookieSameSiteKind SameSite { get; set; }
