@@ -45,7 +45,8 @@ namespace Microsoft.Web.WebView2.Core
 
         public CoreWebView2Settings Settings { get; } = new CoreWebView2Settings();
         public CoreWebView2CookieManager CookieManager { get; }
-        public string DocumentTitle { get; private set; } = "";
+        // Without a page, the title is the address, as a browser shows for a page with no title.
+        public string DocumentTitle { get { return Source ?? ""; } }
 
         public event EventHandler<CoreWebView2NavigationStartingEventArgs> NavigationStarting;
         public event EventHandler<CoreWebView2NavigationCompletedEventArgs> NavigationCompleted;
@@ -60,8 +61,6 @@ namespace Microsoft.Web.WebView2.Core
             if (starting.Cancel) return;
             Source = uri;
             view.Invalidate();
-            // Without a page, the title is the address, as a browser shows for a page with no title.
-            DocumentTitle = uri;
             DocumentTitleChanged?.Invoke(this, null);
             NavigationCompleted?.Invoke(this, new CoreWebView2NavigationCompletedEventArgs());
         }
