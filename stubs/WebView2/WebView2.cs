@@ -45,7 +45,8 @@ namespace Microsoft.Web.WebView2.Core
 
         public CoreWebView2Settings Settings { get; } = new CoreWebView2Settings();
         public CoreWebView2CookieManager CookieManager { get; }
-        public string DocumentTitle { get; private set; } = "";
+        // Without a page, the title is the address, as a browser shows for a page with no title.
+        public string DocumentTitle { get { return Source ?? ""; } }
 
         public event EventHandler<CoreWebView2NavigationStartingEventArgs> NavigationStarting;
         public event EventHandler<CoreWebView2NavigationCompletedEventArgs> NavigationCompleted;
@@ -60,8 +61,6 @@ namespace Microsoft.Web.WebView2.Core
             if (starting.Cancel) return;
             Source = uri;
             view.Invalidate();
-            // Without a page, the title is the address, as a browser shows for a page with no title.
-            DocumentTitle = uri;
             DocumentTitleChanged?.Invoke(this, null);
             NavigationCompleted?.Invoke(this, new CoreWebView2NavigationCompletedEventArgs());
         }
@@ -74,15 +73,14 @@ namespace Microsoft.Web.WebView2.Core
         public bool IsStatusBarEnabled { get; set; } = true;
     }
 
-    public enum CoreWebView2CookieSameSiteKind { None, Lax, Strict }
+    public enum CoreWebView2CookieSameSiteKind { Lax }
 
     public class CoreWebView2Cookie
     {
         internal CoreWebView2Cookie(string name) { Name = name; }
         public string Name { get; }
         public string Value { get; set; }
-        public string Domain { get; set; }
-        public string Path { get; set; }
+        internal string Domain, Path;
         public bool IsSecure { get; set; }
         public bool IsHttpOnly { get; set; }
         public CoreWebView2CookieSameSiteKind SameSite { get; set; }
