@@ -49,9 +49,9 @@ Partial Public Class MainWindow
                     ' With InputType 2 under GardaBex, the typed code is stored as the MelliCode
                     ' and the patient is read through ReadPatient instead of ReadInputCode.
                     If E.Config.InputType = 2 Then
-                        theReadBarcodeThreadPatient.MelliCode = inputCode
+                        PatientParray.MelliCode = inputCode
                         ReadBarcodeThread = New Thread(New ParameterizedThreadStart(AddressOf MS.ReadPatient))
-                        ReadBarcodeThread.Start(theReadBarcodeThreadPatient)
+                        ReadBarcodeThread.Start(PatientParray)
                     Else
                         ReadBarcodeThread = New Thread(New ParameterizedThreadStart(AddressOf MS.ReadInputCode))
                         ReadBarcodeThread.Start(inputCode)
