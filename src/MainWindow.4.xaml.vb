@@ -584,7 +584,7 @@ Partial Public Class MainWindow
                 RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
             End If
         ElseIf (sender.Name = "GoIma") Then
-        ElseIf (sender.Name.Contains("CalIma")) Then
+        ElseIf (sender.Name.Contains("CalIma") OrElse sender.Name.Contains("photo")) Then
             ' Taps are ignored while a patient lookup is still running, so only one lookup thread
             ' exists at a time.
             If (PatientThread Is Nothing OrElse Not PatientThread.IsAlive) Then

@@ -103,9 +103,9 @@ Partial Public Class MainWindow
         PrintModule.CurrentState = state
     End Sub
 
-    ''' <summary>A patient tile of the list (Tag holds the patient) opens that patient.</summary>
+    ''' <summary>A patient tile of the list ("photo", Tag holds the patient) goes through Circle_Down's CalIma lookup of the picked patient.</summary>
     Private Sub ImageDown(sender As Object, e As EventArgs)
-        ShowPatientData(CType(sender, Image).Tag)
+        Circle_Down(sender, e)
     End Sub
 
     Private Sub ImageMouseDown(sender As Object, e As EventArgs)
