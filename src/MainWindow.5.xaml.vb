@@ -32,7 +32,7 @@ CodeRunCheck = CodeRunCheck Mod 10000 + 1 : CodeRunCheckKill += 1
                     ' ScreenTag records the last step reached, so the catch message shows where an
                     ' exception was thrown.
                     ScreenTag = 1
-                    If theReadBarcodePage.LostFocus AndAlso MsgGrid.Visibility <> Windows.Visibility.Visible Then
+                    If theReadBarcodePage.LostFocus AndAlso MainDispatcher.Invoke(Function() MsgGrid.Visibility) <> Windows.Visibility.Visible Then
                         ' NullCount is passed by value before it is reset, so Timer_Tick sees
                         ' the count that triggered the call.
                         MainDispatcher.Invoke(DispatcherPriority.Background, New Speak(AddressOf Timer_Tick), NullCount)
