@@ -1,7 +1,7 @@
 Namespace Brirezo
 ''' <summary>
 ''' The REST bus provider's part of TravelModule (Brirezo724Module): its server and sign-in, from
-''' appSettings "TravelModule.Member", the cities it last read, and the ids of its settings texts.
+''' appSettings "TravelModule.Member", the cities it last read, and the names of its settings.
 ''' </summary>
 Partial Public Class TravelModule
     Public Shared Server As String = SettingReader.Read("TravelModule.Server", "http://127.0.0.1:8765/brirezo724/")
@@ -9,7 +9,7 @@ Partial Public Class TravelModule
     Public Shared PassWord As String = SettingReader.Read("TravelModule.PassWord", "")
     Public Shared Cities As Terminal()
 
-    ''' <summary>Ids of the texts that Settings.Read hands back (URLs, HTTP verbs, JSON field names, messages).</summary>
+    ''' <summary>The names of the settings that Settings.Read reads (URLs, HTTP verbs, JSON field names, messages).</summary>
     Public Enum SettingIndex
         [And]
         AuthenticateUrl

@@ -1,21 +1,25 @@
 Imports Brirezo.TravelModule
 
 ''' <summary>
-''' The REST bus provider against the stand-in (stubs/servers/Brirezo724.vb). Its routes and JSON
-''' wrappers are hidden setting texts, so a reply can't be read: the destination list signs in first
-''' and then reports that failure to the page.
+''' The REST bus provider against the stand-in (stubs/servers/Brirezo724.vb, data/brirezo724.xml), with the
+''' kiosk's "Settings.*" keys.
 ''' </summary>
 <Collection("server")>
 Public Class Brirezo724ModuleTests
-    <Fact>
-    Public Sub DestinationListSignsInAndReportsTheUnreadableReply()
+    Private Shared Function Terminals(origin As String) As Terminal()
         Dim got As Terminal() = Nothing
         Dim h = Sub(t As Terminal()) got = t
-        Dim before = StandIn.Brirezo724.Sessions.Count
         AddHandler Brirezo724Module.DataRecieve, h
-        Brirezo724Module.GetDestinationTerminal("11")
+        Brirezo724Module.GetDestinationTerminal(origin)
         RemoveHandler Brirezo724Module.DataRecieve, h
-        Assert.Equal(before + 1, StandIn.Brirezo724.Sessions.Count)
-        Assert.NotEmpty(Assert.Single(got).Error)
+        Return got
+    End Function
+
+    <Fact>
+    Public Sub OriginsAreTheCitiesAndDestinationsTheirRoutes()
+        Dim origins = Terminals("")
+        Assert.Equal({11, 12}, origins.Select(Function(t) t.CityCode))
+        Assert.Equal("Tehran", origins(0).CityName_Fa)
+        Assert.Equal("Shiraz", Assert.Single(Terminals("11")).CityName_En)
     End Sub
 End Class
