@@ -22,4 +22,26 @@ Public Class Brirezo724ModuleTests
         Assert.Equal("Tehran", origins(0).CityName_Fa)
         Assert.Equal("Shiraz", Assert.Single(Terminals("11")).CityName_En)
     End Sub
+
+    <Fact>
+    Public Sub TripSearchGivesTheRoutesTripsAndATripItsSeats()
+        Dim trips As Travel() = Nothing, fare As Travel = Nothing
+        Dim h = Sub(t As Travel()) trips = t
+        Dim f = Sub(t As Travel) fare = t
+        AddHandler Brirezo724Module.DataRecieve_Availibility, h
+        AddHandler Brirezo724Module.DataRecieve_Fare, f
+        Dim destination = Terminals("11")(0).CityCode
+        Brirezo724Module.GetAvailability(New TravelCondition With {.Origin = "11", .Destin = CStr(destination), .Year_En = 2025, .Month_En = 3, .Day_En = 7})
+        Brirezo724Module.GetFare(trips(0))
+        RemoveHandler Brirezo724Module.DataRecieve_Availibility, h
+        RemoveHandler Brirezo724Module.DataRecieve_Fare, f
+        Assert.Equal({"701", "702"}, trips.Select(Function(t) t.MoveCode))
+        Assert.Equal({"2025-03-07", "Line 31", "Shiraz"}, {trips(0).MoveDate, trips(0).LineCoName, trips(0).DestinName})
+        Assert.Equal(New TimeSpan(8, 30, 0), trips(0).MoveTime.TimeOfDay)
+        Assert.Equal(3500000UI, trips(0).Price)
+        Assert.Equal(5US, trips(0).Capacity)
+        Assert.Equal(SeatStatus.Sold, fare.Seats(4).Status)
+        Assert.Equal(Gender.Female, fare.Seats(4).Gender)
+        Assert.Equal(SeatStatus.Free, fare.Seats(2).Status)
+    End Sub
 End Class
