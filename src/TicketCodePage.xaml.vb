@@ -59,7 +59,7 @@ Public Class TicketCodePage
         Me.Width = ScreenWidth
         Me.Height = ScreenHeight
 
-        Dim BackImg As New System.Windows.Media.ImageBrush(New System.Windows.Media.Imaging.BitmapImage(New System.Uri(AppDomain.CurrentDomain.BaseDirectory + StringInput(24))))
+        Dim BackImg As New System.Windows.Media.ImageBrush(LoadBitmap(StringInput(24), True))
         Me.Background = BackImg
         MainGrid.VerticalAlignment = Windows.VerticalAlignment.Top
         MainGrid.HorizontalAlignment = Windows.HorizontalAlignment.Center
