@@ -43,7 +43,7 @@ Public Class AcceptPricePage
             Dim SY As Integer = 200
             Title.Margin = New Thickness(0, (SY + 220) * ScreenRatio.ResolutionY, 0, 0)
 
-            BackIma = NewImage(0, SY + 186, 0, 0, "arrow.png", "Green", True)
+            BackIma = NewImage(0, SY + 186, 0, 0, "arrow.png", "arrow.png", True)
             MainGrid.Children.Add(BackIma)
             ' A ZIndex of -1 keeps the arrow behind the text boxes that are added later in the
             ' same area.
@@ -120,12 +120,12 @@ Public Class AcceptPricePage
                     For J As Integer = 0 To Patient.PatientRates.Count - 1
                         MainGrid.Children.Add(NewImage(0, SY + 50, Convert.ToInt32(ScreenWidth / ScreenRatio.ResolutionX), 100, "بیمار شماره " & J, "B Roya Bold", True))
                         Dim SubButton As Image
-                        ' The only difference between the modes is the button colour: blue for
-                        ' toggle (multi-select), green for pick-and-go.
+                        ' The page names a colour per mode (blue for toggle, multi-select; green
+                        ' for pick-and-go) that the image factory doesn't draw: both show "-.png".
                         If MainWindow.MultiSelect Then
-                            SubButton = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "Blue", True)
+                            SubButton = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "-.png", True)
                         Else
-                            SubButton = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "Green", True)
+                            SubButton = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "-.png", True)
                         End If
                         SubButton.Tag = J
                         If isTouch Then
@@ -186,7 +186,7 @@ Public Class AcceptPricePage
                     SY += 130
                     For J As Integer = 0 To Patient.PatientRates.Count - 1
                         MainGrid.Children.Add(NewImage(0, SY + 50, Convert.ToInt32(ScreenWidth / ScreenRatio.ResolutionX), 100, "بیمار شماره " & J, "B Roya Bold", True))
-                        Dim SubButton As Image = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "Blue", True)
+                        Dim SubButton As Image = NewImage(Convert.ToInt32(-ScreenWidth / ScreenRatio.ResolutionX + 180), SY + 65, 160, 70, "-" & J, "-.png", True)
                         SubButton.Tag = J
                         If isTouch Then
                             AddHandler SubButton.TouchUp, AddressOf Page_AppDown
@@ -274,7 +274,7 @@ Public Class AcceptPricePage
 
             ' The offset 996 - 380 cancels the -996 + 380 applied in the multi-visit branches, so
             ' those branches control the button's Y through SY alone.
-            ApproveIma = NewImage(0, SY + 996 - 380, 0, 0, "Button_Approve.png", "Green", True)
+            ApproveIma = NewImage(0, SY + 996 - 380, 0, 0, "Button_Approve.png", "Button_Approve.png", True)
             MainGrid.Children.Add(ApproveIma)
             ' Only one of TouchUp or MouseUp is wired, because WPF promotes an unhandled touch to
             ' mouse events. Wiring both would run Page_AppDown twice for a single touch.
