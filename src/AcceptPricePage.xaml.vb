@@ -276,6 +276,11 @@ Public Class AcceptPricePage
             ' those branches control the button's Y through SY alone.
             ApproveIma = NewImage(0, SY + 996 - 380, 0, 0, "Button_Approve.png", "Button_Approve.png", True)
             MainGrid.Children.Add(ApproveIma)
+            If MainWindow.MDPCCheck = MainWindow.VIPCCheck.Arrived AndAlso Patient.PatientRates.Count >= 2 Then
+                If MainWindow.NetOp = MainWindow.NetOper.Bimeh_Mostaghim Then
+                    Me.ApproveIma.Visibility = Visibility.Hidden
+                End If
+            End If
             ' Only one of TouchUp or MouseUp is wired, because WPF promotes an unhandled touch to
             ' mouse events. Wiring both would run Page_AppDown twice for a single touch.
             If isTouch Then
@@ -287,7 +292,6 @@ Public Class AcceptPricePage
             ' hidden. Tapping a visit's own button is then the only way on, because that tap both
             ' records the visit and raises ApproveDown_Patient.
             If MainWindow.MDPCCheck = MainWindow.VIPCCheck.MP AndAlso Not MainWindow.MultiSelect AndAlso Patient.PatientRates.Count > 1 Then ApproveIma.Visibility = Visibility.Hidden
-            If MainWindow.MDPCCheck = MainWindow.VIPCCheck.Arrived AndAlso Patient.PatientRates.Count >= 2 AndAlso MainWindow.NetOp = MainWindow.NetOper.Bimeh_Mostaghim Then ApproveIma.Visibility = Visibility.Hidden
             Brirezo.MainWindow.HintGrid.Margin = New Thickness(0, 0, 0, 0)
 
         Catch ex As Exception
