@@ -49,7 +49,7 @@ Partial Public Class SelectDatePage
             Dim txt As New TextBox
 
             MainGrid.Children.Add(NewTextBox(0, DayMargan, 200, 50, theDate.MonthName, "Impact", "White", 32, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
-            MainGrid.Children.Add(NewTextBox(0, DayMargan + 40, 200, 60, theDate.Year, "Tahoma", "White", 40, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+            MainGrid.Children.Add(NewTextBox(0, DayMargan + 40, 200, 60, CStr(theDate.Year), "Tahoma", "White", 40, TextAlignment.Center, Windows.Media.Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
             Dim bmp As New System.Windows.Media.Imaging.BitmapImage
 
             btn = NewImage(500, DayMargan + 40, 0, 0, "Next", "Images\up.png", True)
@@ -114,7 +114,7 @@ Partial Public Class SelectDatePage
                     End If
                 End If
 
-                MainGrid.Children.Add(NewTextBox(CInt(btn.Margin.Left), CInt(btn.Margin.Top), btn.Width, btn.Height, Month, "HijriMounth" & Month, "White", 40 * ScreenRatio.ResolutionX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
+                MainGrid.Children.Add(NewTextBox(CInt(btn.Margin.Left), CInt(btn.Margin.Top), btn.Width, btn.Height, CStr(Month), "HijriMounth" & Month, "White", 40 * ScreenRatio.ResolutionX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                 MainGrid.Children.Add(NewTextBox(CInt(btn.Margin.Left), CInt(btn.Margin.Top + 60 * ScreenRatio.ResolutionY), btn.Width, btn.Height, DateModule.ArraySadeySmall((dateint \ 100 Mod 100) - 1), "HijriMounth" & Month, "White", 24 * ScreenRatio.ResolutionX, TextAlignment.Center, txtbrush, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
             Next
 

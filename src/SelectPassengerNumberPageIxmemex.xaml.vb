@@ -69,7 +69,7 @@ Partial Public Class SelectPassengerNumberPageIxmemex
             If index = If(AdultNumber <> Nothing, AdultNumber, 1) Then
                 AirPort_Down(ChangeImage, Nothing)
             End If
-            MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, index, MainWindow.GetLanguage(1285) & index, MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+            MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, CStr(index), MainWindow.GetLanguage(1285) & index, MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
             MainGrid.Children.Add(NewTextBox(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & index, MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
             If MainWindow.CIP = 2 Or MainWindow.CIP = 3 Then
                 Y = 580
@@ -86,7 +86,7 @@ Partial Public Class SelectPassengerNumberPageIxmemex
                 If index = ChildNumber + 1 Then
                     AirPort_Down(ChangeImage, Nothing)
                 End If
-                MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, (index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+                MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, CStr(index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
                 MainGrid.Children.Add(NewTextBox(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & (index - 1), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
             End If
             ' Infants are offered from 0 to 4 only. If InfantNumber is above 4, no infant image is
@@ -104,7 +104,7 @@ Partial Public Class SelectPassengerNumberPageIxmemex
                     If index = InfantNumber + 1 Then
                         AirPort_Down(ChangeImage, Nothing)
                     End If
-                    MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, (index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
+                    MainGrid.Children.Add(NewTextBox(X + 70, Y, 100, 50, CStr(index - 1), MainWindow.GetLanguage(1285) & (index - 1), MainWindow.GetLanguage(158), 32, TextAlignment.Left, Brushes.Black))
                     MainGrid.Children.Add(NewTextBox(X + 70, Y + 50, 100, 50, MainWindow.GetLanguage(8336), MainWindow.GetLanguage(59277) & (index - 1), MainWindow.GetLanguage(158), 22, TextAlignment.Left, Brushes.Black))
                 End If
             End If
