@@ -1,7 +1,8 @@
 Namespace Brirezo
 ''' <summary>
 ''' Loads a picture by its path under the program's folder (or a full path). A picture that isn't there comes back
-''' as a blank 1 x 1 image, so a screen still builds.
+''' as a blank 200 x 100 image (a tappable button's size, as for the pictures named by hidden ids), so a screen still
+''' builds and its buttons can be tapped.
 ''' </summary>
 Public Module BitmapLoader
     Public Function LoadBitmap(file As Object, Optional cached As Boolean = True) As BitmapImage
@@ -23,7 +24,7 @@ Public Module BitmapLoader
     End Function
 
     Private Function BlankPng() As Stream
-        Dim blank As BitmapSource = BitmapSource.Create(1, 1, 96, 96, Media.PixelFormats.Bgra32, Nothing, New Byte(3) {}, 4)
+        Dim blank As BitmapSource = BitmapSource.Create(200, 100, 96, 96, Media.PixelFormats.Bgra32, Nothing, New Byte(200 * 100 * 4 - 1) {}, 200 * 4)
         Dim encoder As New PngBitmapEncoder
         encoder.Frames.Add(BitmapFrame.Create(blank))
         Dim stream As New MemoryStream
