@@ -11,6 +11,11 @@ Namespace Brirezo.POS
         ''' <summary>Only a test's own call sets this; the terminal then approves the payments it is sent.</summary>
         Public Shared Approve As Boolean
 
+        ''' <summary>The terminal's number and the masked number of the card it reads, as its answers give them
+        ''' (appSettings "POS.Terminal" and "POS.Card").</summary>
+        Public Shared Terminal As String = SettingReader.Read("POS.Terminal", "21004417")
+        Public Shared Card As String = SettingReader.Read("POS.Card", "603799******1234")
+
         Public Class POSResponseData
             Public AffectedAmount As Long
             Public Amount As Long
@@ -47,7 +52,6 @@ Namespace Brirezo.POS
         ''' <summary>Payments sent to this terminal.</summary>
         Public Count As Integer
 
-        Private ReadOnly _Address As String
         Private ReadOnly _WaitForAck As Boolean
         Private _Amount As Long
         Private Shared _Serial As Integer
@@ -55,7 +59,6 @@ Namespace Brirezo.POS
         Public Sub New(kind As String, address As String, port As String, bankType As String, extra As String,
                        waitForAck As Boolean, flag As Boolean, payInfo As String, inquiryCode As String,
                        Optional p10 As String = Nothing, Optional p11 As String = Nothing, Optional p12 As String = Nothing)
-            _Address = address
             _WaitForAck = waitForAck
         End Sub
 
@@ -94,7 +97,7 @@ Namespace Brirezo.POS
                 Raised = True
                 r.Amount = _Amount
                 r.AffectedAmount = If(approved, _Amount, 0)
-                r.TerminalID = _Address
+                r.TerminalID = Terminal
                 r.Successful = approved
                 r.ResponseCode = If(approved, 0, -1)
                 r.ResponseEn = If(approved, "", If(reason, "Declined"))
@@ -102,13 +105,15 @@ Namespace Brirezo.POS
                 Dim now As Date = Date.Now
                 r.Date = now.ToString("yyyyMMdd")
                 r.Time = now.ToString("HHmmss")
-                r.Date_Fa = ToPersian(now)
-                r.DateAndTime = r.Date_Fa & " " & now.ToString("HH:mm:ss")
+                ' Date_Fa as yyyyMMdd (GardaBex reads its first 8 characters as a number), DateAndTime with "/" and seconds.
+                r.Date_Fa = ToPersian(now).Replace("/", "")
+                r.DateAndTime = ToPersian(now) & " " & now.ToString("HH:mm:ss")
                 If approved Then
                     _Serial += 1
                     r.TraceNumber = _Serial.ToString("000000")
                     r.RRN = now.ToString("yyMMdd") & r.TraceNumber
                     r.SNumber = r.TraceNumber
+                    r.CardNumber = Card
                 End If
             End SyncLock
             SetWaiting(False)
