@@ -48,14 +48,14 @@ Namespace StandIn
                                                              End Function).ToList())
                     End If
                 Case "VerifyTicket"
-                    Dim v As XElement
+                    Dim ids As List(Of Long) = Nothing
                     Try
-                        v = XElement.Parse(arg.Trim("#"c))
+                        ids = XElement.Parse(arg.Trim("#"c)).<ticketNum>.Value.Split("#"c).Select(Function(x) CLng(x)).ToList()
                     Catch ex As Exception
-                        Reply(ctx, Soap("<VerifyTicketResponse><return>invalidFormat</return></VerifyTicketResponse>")) : Return True
                     End Try
-                    Dim ids = v.<ticketNum>.Value.Split("#"c).Select(Function(x) CLng(x)).ToList()
-                    If ids.Any(Function(id) Not Tickets.ContainsKey(id)) Then
+                    If ids Is Nothing Then
+                        result = "invalidFormat"
+                    ElseIf ids.Any(Function(id) Not Tickets.ContainsKey(id)) Then
                         result = "Not_Found"
                     Else
                         ids.ForEach(Sub(id) Tickets(id) = True)

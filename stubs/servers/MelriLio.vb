@@ -46,7 +46,7 @@ Namespace StandIn
                     Else
                         Paid += 1
                         r.SetAttributeValue("PayBills.PayAmount", 0)
-                        r.Add(New XElement("Payment", New XAttribute("No", Paid), New XAttribute("Card", arg("CardNumber")), New XAttribute("User", arg("UserCode")), New XAttribute("Inquiry", arg("InquiryCode"))))
+                        r.Add(New XElement("Payment", New XAttribute("No", Paid), New XAttribute("Card", If(arg("CardNumber"), "")), New XAttribute("User", If(arg("UserCode"), "")), New XAttribute("Inquiry", If(arg("InquiryCode"), ""))))
                         Http.Reply(ctx, Http.Soap(New XElement(XName.Get(name & "Response", Ns), New XElement(XName.Get(name & "Result", Ns), Paid)).ToString()))
                     End If
                 Case Else

@@ -51,8 +51,8 @@ Namespace StandIn
         End Sub
 
         Private Sub Answer(ctx As HttpListenerContext)
+            Dim body = ""
             Try
-                Dim body As String
                 Using r As New StreamReader(ctx.Request.InputStream, Text.Encoding.UTF8)
                     body = r.ReadToEnd()
                 End Using
@@ -63,8 +63,14 @@ Namespace StandIn
                 Next
                 Http.Reply(ctx, "no such route", "text/plain", 404)
             Catch ex As Exception
+                ' A request a back end can't fill gets the service's error: a SOAP fault to a SOAP call (the clients
+                ' report its text), else an HTTP error with the text.
                 Try
-                    Http.Reply(ctx, ex.ToString(), "text/plain", 500)
+                    If body.Contains("Envelope") Then
+                        Http.Reply(ctx, Http.Soap(<s:Fault xmlns:s="http://schemas.xmlsoap.org/soap/envelope/"><faultcode>s:Server</faultcode><faultstring><%= ex.Message %></faultstring></s:Fault>.ToString()), status:=500)
+                    Else
+                        Http.Reply(ctx, ex.Message, "text/plain", 500)
+                    End If
                 Catch
                 End Try
             End Try

@@ -13,7 +13,12 @@ Namespace StandIn
             If ctx.Request.Url.AbsolutePath <> "/valnelor" Then Return False
             Dim op = SoapOperation(body)
             Dim arg = Function(n As String) op.Elements().FirstOrDefault(Function(e) e.Name.LocalName = n)?.Value
-            Dim output = Answer(op.Name.LocalName, arg)
+            Dim output As String
+            Try
+                output = Answer(op.Name.LocalName, arg)
+            Catch ex As Exception
+                output = Failure(ex.Message)
+            End Try
             If output Is Nothing Then Return False
             Reply(ctx, Soap(New XElement(op.Name.LocalName & "Response", New XElement("output", output)).ToString()))
             Return True
