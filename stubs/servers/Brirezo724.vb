@@ -9,7 +9,7 @@ Namespace StandIn
     Public Class Brirezo724
         Implements IBackend
 
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("brirezo724.xml"))
+        Private ReadOnly Data As XElement = Seed("brirezo724.xml")
         ''' <summary>Sessions handed out by sign-in.</summary>
         Public Shared ReadOnly Sessions As New List(Of String)
 

@@ -10,7 +10,7 @@ Namespace StandIn
         Private Shared ReadOnly T As XNamespace = "http://tempuri.org/"
         Private Shared ReadOnly B As XNamespace = "http://schemas.datacontract.org/2004/07/Business"
         Private Shared ReadOnly I As XNamespace = "http://www.w3.org/2001/XMLSchema-instance"
-        Private ReadOnly Store As XElement = XElement.Load(Http.DataFile("evvero.xml"))
+        Private ReadOnly Store As XElement = Http.Seed("evvero.xml")
         Private Paid As Integer
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle

@@ -8,7 +8,7 @@ Namespace StandIn
     Public Class GardaBex
         Implements IBackend
 
-        Private ReadOnly Store As XElement = XDocument.Load(Http.DataFile("gardabex.xml")).Root
+        Private ReadOnly Store As XElement = Http.Seed("gardabex.xml")
         Private NextReception As Integer = 5001
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle

@@ -9,7 +9,7 @@ Namespace StandIn
     Public Class Garmevel
         Implements IBackend
 
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("garmevel.xml"))
+        Private ReadOnly Data As XElement = Seed("garmevel.xml")
         Private NextTicket As Long = 880000
         ''' <summary>Tickets reserved (false) and paid (true), by ticket id.</summary>
         Public Shared ReadOnly Tickets As New Dictionary(Of Long, Boolean)
@@ -29,10 +29,8 @@ Namespace StandIn
                              json.Serialize(New With {.person = New With {.FName = p.@FName, .LName = p.@LName, .Jensiat = p.@Jensiat, .birthDate = p.@birthDate}})))
                 Case "SearchTravel"
                     Dim s = XElement.Parse(arg)
-                    ' A seed date "today" stands for the day of the request, in the Persian calendar.
-                    Dim today = PersianToday()
-                    Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date.Replace("today", today) = s.<tripdate>.Value)
-                    result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date.Replace("today", today), .capacity = t.@capacity})), """Not_Found""")
+                    Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date = s.<tripdate>.Value)
+                    result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date, .capacity = t.@capacity})), """Not_Found""")
                 Case "ReserveTicket"
                     Dim s = XElement.Parse(arg)
                     Dim t = Data.Elements("travel").FirstOrDefault(Function(x) x.@moveCode = s.<moveCode>.Value)

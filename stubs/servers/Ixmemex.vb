@@ -8,7 +8,7 @@ Namespace StandIn
 
         Private Shared ReadOnly Ix As XNamespace = "http://ixmemex.ir/"
         Private Shared ReadOnly Sea As XNamespace = "http://seatickets.example/"
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("ixmemex.xml"))
+        Private ReadOnly Data As XElement = Seed("ixmemex.xml")
         Private ReadOnly Tokens As New HashSet(Of String)
         Private NextTicket As Long = 440000
 

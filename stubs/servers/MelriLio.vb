@@ -9,7 +9,7 @@ Namespace StandIn
     Public Class MelriLio
         Implements IBackend
         Private Const Ns As String = "http://tempuri.org/"
-        Private ReadOnly Store As XElement = XElement.Load(Http.DataFile("melrilio.xml"))
+        Private ReadOnly Store As XElement = Http.Seed("melrilio.xml")
         Private Paid As Integer
 
         ' The reception columns every list has; the rows' other attributes add theirs (null where a row lacks one).

@@ -9,7 +9,7 @@ Namespace StandIn
     Public Class Nira
         Implements IBackend
 
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("nira.xml"))
+        Private ReadOnly Data As XElement = Seed("nira.xml")
         Private ReadOnly Persian As Encoding = Encoding.GetEncoding("windows-1256")
         Private NextNo As Integer = 6000
 

@@ -7,7 +7,7 @@ Namespace StandIn
     Public Class Rozaneh
         Implements IBackend
 
-        Private ReadOnly Store As XElement = XDocument.Load(Http.DataFile("rozaneh.xml")).Root
+        Private ReadOnly Store As XElement = Http.Seed("rozaneh.xml")
         Private NextPasCode As Integer = 90001
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle

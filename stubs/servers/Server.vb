@@ -116,8 +116,25 @@ Namespace StandIn
 
         ''' <summary>Today in the Persian calendar, "yyyy/MM/dd".</summary>
         Public Function PersianToday() As String
-            Dim pc As New Globalization.PersianCalendar
-            Return pc.GetYear(Now).ToString("0000") & "/" & pc.GetMonth(Now).ToString("00") & "/" & pc.GetDayOfMonth(Now).ToString("00")
+            Return DayText(Date.Today, "yyyy/MM/dd")
+        End Function
+
+        ''' <summary>A day in the form given, its yyyy, MM and dd filled in from the Persian calendar, or the Gregorian one.</summary>
+        Public Function DayText(day As Date, format As String, Optional gregorian As Boolean = False) As String
+            Dim c As Globalization.Calendar = New Globalization.PersianCalendar
+            If gregorian Then c = New Globalization.GregorianCalendar
+            Return format.Replace("yyyy", c.GetYear(day).ToString("0000")).Replace("MM", c.GetMonth(day).ToString("00")).Replace("dd", c.GetDayOfMonth(day).ToString("00"))
+        End Function
+
+        ''' <summary>A seed file of data/, each "{+N:form}" in its attribute values (form as DayText's, ":gregorian" after it for
+        ''' that calendar) made the date N days after today, the day the server starts: seeded records lie where the kiosk asks.</summary>
+        Public Function Seed(name As String) As XElement
+            Dim x = XElement.Load(DataFile(name))
+            For Each a In x.DescendantsAndSelf().Attributes().ToList()
+                a.Value = Text.RegularExpressions.Regex.Replace(a.Value, "\{([+-]\d+):([^:}]+)(:gregorian)?\}",
+                    Function(m) DayText(Date.Today.AddDays(Integer.Parse(m.Groups(1).Value)), m.Groups(2).Value, m.Groups(3).Success))
+            Next
+            Return x
         End Function
 
         ''' <summary>A seed file of data/ beside the server's assembly (where it was loaded from, as a test runner shadow-copies it).</summary>

@@ -7,7 +7,7 @@ Namespace StandIn
     Public Class Talsarel
         Implements IBackend
 
-        Private ReadOnly Store As XElement = XDocument.Load(Http.DataFile("talsarel.xml")).Root
+        Private ReadOnly Store As XElement = Http.Seed("talsarel.xml")
         Private ReadOnly Tokens As New HashSet(Of String)
         Private NextActivity As Integer = 70001
 

@@ -6,7 +6,7 @@ Namespace StandIn
         Implements IBackend
 
         Private Shared ReadOnly Ns As XNamespace = "https://my.telekish.ir/paymentService?wsdl"
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("telekish.xml"))
+        Private ReadOnly Data As XElement = Seed("telekish.xml")
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             If ctx.Request.Url.AbsolutePath <> "/telekish" Then Return False

@@ -6,7 +6,7 @@ Namespace StandIn
     Public Class Valnelor
         Implements IBackend
 
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("valnelor.xml"))
+        Private ReadOnly Data As XElement = Seed("valnelor.xml")
         Private NextNo As Integer = 1000
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle

@@ -49,7 +49,7 @@ Public Class NiraModuleTests
         Dim got As Travel() = Nothing
         Dim h As NiraModule.DataRecieve_AvailibilityEventHandler = Sub(list) got = list
         AddHandler NiraModule.DataRecieve_Availibility, h
-        NiraModule.GetAvailability(New TravelCondition With {.Origin = "THR", .Destin = "MHD", .Year = 1404, .Month = 9, .Day = 20})
+        NiraModule.GetAvailability(New TravelCondition With {.Origin = "THR", .Destin = "MHD", .Year = NowDate \ 10000, .Month = NowDate \ 100 Mod 100, .Day = NowDate Mod 100})
         RemoveHandler NiraModule.DataRecieve_Availibility, h
         Dim t = Assert.Single(got)
         Assert.Equal("7001", t.MoveCode)

@@ -7,7 +7,7 @@ Public Class ValnelorModuleTests
         Dim got As Travel() = Nothing
         Dim h = Sub(t As Travel()) got = t
         AddHandler ValnelorModule.DataRecieve_Availibility, h
-        ValnelorModule.GetAvailability_old(New TravelCondition With {.Origin = origin, .Destin = destin, .Year = 1404, .Month = 9, .Day = 20})
+        ValnelorModule.GetAvailability_old(New TravelCondition With {.Origin = origin, .Destin = destin, .Year = NowDate \ 10000, .Month = NowDate \ 100 Mod 100, .Day = NowDate Mod 100})
         RemoveHandler ValnelorModule.DataRecieve_Availibility, h
         Return got
     End Function
