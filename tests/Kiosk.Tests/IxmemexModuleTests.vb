@@ -66,7 +66,7 @@ Public Class IxmemexModuleTests
     <Fact>
     Public Sub ZennetroSearchListsTodaysTravelsToTheDestination()
         Dim t = Assert.Single(Search(Config.ServerType.Zennetro, "1", "21"))
-        Assert.Equal("Z501", t.MoveCode)
+        Assert.Equal("501", t.MoveCode)
         Assert.Equal(40, t.Capacity)
         Assert.Empty(Search(Config.ServerType.Zennetro, "1", "22"))
     End Sub
@@ -96,7 +96,7 @@ Public Class IxmemexModuleTests
 
     <Fact>
     Public Sub ZennetroReservationIssuesTicketsThatTheVerifyPays()
-        Dim r = Reserve(Config.ServerType.Zennetro, New Travel With {.MoveCode = "Z502"}, "0012345678", "0012345679")
+        Dim r = Reserve(Config.ServerType.Zennetro, New Travel With {.MoveCode = "502"}, "0012345678", "0012345679")
         Assert.Equal("", r.Error)
         Assert.Equal(3000000, r.TPrice)
         Assert.All(r.SelectedSeats, Sub(s) Assert.False(StandIn.Garmevel.Tickets(s.TicketID)))
