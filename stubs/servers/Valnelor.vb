@@ -70,7 +70,7 @@ Namespace StandIn
                     If op = "saleSMSReserve" Then Return <r><VerifyID><%= r.@verifyId %></VerifyID><TPrice><%= Total(r) %></TPrice></r>.ToString()
                     Return Details(r, <ReserveID><%= r.@reserveNo %></ReserveID>)
                 Case "getTicketInfo2"
-                    Dim r = reservations.FirstOrDefault(Function(x) x.@ticketNo = arg("ticketNo") AndAlso x.@mobile = arg("phone"))
+                    Dim r = reservations.FirstOrDefault(Function(x) x.@ticketNo = arg("ticketNo") AndAlso (arg("phone") = "" OrElse x.@mobile = arg("phone")))
                     If r Is Nothing Then Return Failure("no such ticket")
                     Dim s = ServiceOf(r)
                     Return Details(r, <srcCityName><%= s.@srcName %></srcCityName>, <srcCityId><%= s.@src %></srcCityId>, <MoveNo><%= s.@no %></MoveNo>,
