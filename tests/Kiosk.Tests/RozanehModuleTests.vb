@@ -9,13 +9,13 @@ Public Class RozanehModuleTests
         AddHandler RozanehModule.PatientDataRecieved, handler
         Try
             Rz.Authentication()
-            Rz.ReadInputCode("5001")
+            Rz.ReadInputCode("40300105001")
             Assert.Null(got.Error)
-            Assert.Equal({"Reza Nouri", "M", "5001"}, {got.FirstName, got.Sex, got.ReceptionCode})
+            Assert.Equal({"Reza Nouri", "M", "40300105001"}, {got.FirstName, got.Sex, got.ReceptionCode})
             Assert.Equal({60000L, 40000L, 100000L, 60000L}, {got.Amount, got.InsuranceRate, got.FreeRate, got.ENDRate})
             Assert.Equal({"Visit", "Injection"}, got.Services)
             Assert.Equal({"Dr Karimi", "Nurse"}, got.Doctors)
-            Rz.ReadBarcode("5009")
+            Rz.ReadBarcode("40300105009")
             Assert.Equal("Not Found", got.Error)
         Finally
             RemoveHandler RozanehModule.PatientDataRecieved, handler
