@@ -9,7 +9,7 @@ Namespace StandIn
     Public Class Garmevel
         Implements IBackend
 
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("garmevel.xml"))
+        Private ReadOnly Data As XElement = Seed("garmevel.xml")
         Private NextTicket As Long = 880000
         ''' <summary>Tickets reserved (false) and paid (true), by ticket id.</summary>
         Public Shared ReadOnly Tickets As New Dictionary(Of Long, Boolean)
@@ -29,10 +29,8 @@ Namespace StandIn
                              json.Serialize(New With {.person = New With {.FName = p.@FName, .LName = p.@LName, .Jensiat = p.@Jensiat, .birthDate = p.@birthDate}})))
                 Case "SearchTravel"
                     Dim s = XElement.Parse(arg)
-                    ' A seed date "today" stands for the day of the request, in the Persian calendar.
-                    Dim today = PersianToday()
-                    Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date.Replace("today", today) = s.<tripdate>.Value)
-                    result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date.Replace("today", today), .capacity = t.@capacity})), """Not_Found""")
+                    Dim found = Data.Elements("travel").Where(Function(t) t.@dest = s.<Origin>.Value AndAlso t.@date = s.<tripdate>.Value)
+                    result = If(found.Any(), json.Serialize(found.Select(Function(t) New With {.moveCode = t.@moveCode, .date = t.@date, .capacity = t.@capacity})), """Not_Found""")
                 Case "ReserveTicket"
                     Dim s = XElement.Parse(arg)
                     Dim t = Data.Elements("travel").FirstOrDefault(Function(x) x.@moveCode = s.<moveCode>.Value)
@@ -48,14 +46,14 @@ Namespace StandIn
                                                              End Function).ToList())
                     End If
                 Case "VerifyTicket"
-                    Dim v As XElement
+                    Dim ids As List(Of Long) = Nothing
                     Try
-                        v = XElement.Parse(arg.Trim("#"c))
+                        ids = XElement.Parse(arg.Trim("#"c)).<ticketNum>.Value.Split("#"c).Select(Function(x) CLng(x)).ToList()
                     Catch ex As Exception
-                        Reply(ctx, Soap("<VerifyTicketResponse><return>invalidFormat</return></VerifyTicketResponse>")) : Return True
                     End Try
-                    Dim ids = v.<ticketNum>.Value.Split("#"c).Select(Function(x) CLng(x)).ToList()
-                    If ids.Any(Function(id) Not Tickets.ContainsKey(id)) Then
+                    If ids Is Nothing Then
+                        result = "invalidFormat"
+                    ElseIf ids.Any(Function(id) Not Tickets.ContainsKey(id)) Then
                         result = "Not_Found"
                     Else
                         ids.ForEach(Sub(id) Tickets(id) = True)

@@ -9,7 +9,7 @@ Namespace StandIn
     Public Class MelriLio
         Implements IBackend
         Private Const Ns As String = "http://tempuri.org/"
-        Private ReadOnly Store As XElement = XElement.Load(Http.DataFile("melrilio.xml"))
+        Private ReadOnly Store As XElement = Http.Seed("melrilio.xml")
         Private Paid As Integer
 
         ' The reception columns every list has; the rows' other attributes add theirs (null where a row lacks one).
@@ -46,7 +46,7 @@ Namespace StandIn
                     Else
                         Paid += 1
                         r.SetAttributeValue("PayBills.PayAmount", 0)
-                        r.Add(New XElement("Payment", New XAttribute("No", Paid), New XAttribute("Card", arg("CardNumber")), New XAttribute("User", arg("UserCode")), New XAttribute("Inquiry", arg("InquiryCode"))))
+                        r.Add(New XElement("Payment", New XAttribute("No", Paid), New XAttribute("Card", If(arg("CardNumber"), "")), New XAttribute("User", If(arg("UserCode"), "")), New XAttribute("Inquiry", If(arg("InquiryCode"), ""))))
                         Http.Reply(ctx, Http.Soap(New XElement(XName.Get(name & "Response", Ns), New XElement(XName.Get(name & "Result", Ns), Paid)).ToString()))
                     End If
                 Case Else

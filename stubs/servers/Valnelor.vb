@@ -6,14 +6,19 @@ Namespace StandIn
     Public Class Valnelor
         Implements IBackend
 
-        Private ReadOnly Data As XElement = XElement.Load(DataFile("valnelor.xml"))
+        Private ReadOnly Data As XElement = Seed("valnelor.xml")
         Private NextNo As Integer = 1000
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             If ctx.Request.Url.AbsolutePath <> "/valnelor" Then Return False
             Dim op = SoapOperation(body)
             Dim arg = Function(n As String) op.Elements().FirstOrDefault(Function(e) e.Name.LocalName = n)?.Value
-            Dim output = Answer(op.Name.LocalName, arg)
+            Dim output As String
+            Try
+                output = Answer(op.Name.LocalName, arg)
+            Catch ex As Exception
+                output = Failure(ex.Message)
+            End Try
             If output Is Nothing Then Return False
             Reply(ctx, Soap(New XElement(op.Name.LocalName & "Response", New XElement("output", output)).ToString()))
             Return True
@@ -29,7 +34,7 @@ Namespace StandIn
                     Return <r><%= From p In Data.Elements("path") Select <p><o><%= p.@o %></o><d><%= p.@d %></d></p> %></r>.ToString()
                 Case "srvReq"
                     If Not Data.Elements("path").Any(Function(p) p.@o = arg("sCityCode") AndAlso p.@d = arg("dCityCode")) Then Return Failure("no route between these cities")
-                    Return <r><%= From s In services Where s.@src = arg("sCityCode") AndAlso s.@des = arg("dCityCode") AndAlso s.@date = arg("reqDate")
+                    Return <r><%= From s In services Where s.@src = arg("sCityCode") AndAlso s.@des = arg("dCityCode") AndAlso s.@date.Replace("/", "") = arg("reqDate")
                                   Select <s><token><%= s.@token %></token><coGroup><%= s.@group %></coGroup><coName><%= s.@company %></coName><Service_No><%= s.@no %></Service_No>
                                              <srcCityId><%= s.@src %></srcCityId><srcCityName><%= s.@srcName %></srcCityName><desCityId><%= s.@des %></desCityId><desCityName><%= s.@desName %></desCityName>
                                              <Depart_Date><%= s.@date %></Depart_Date><Depart_Time><%= s.@time %></Depart_Time><Bus_Type><%= s.@busType %></Bus_Type>
@@ -65,7 +70,7 @@ Namespace StandIn
                     If op = "saleSMSReserve" Then Return <r><VerifyID><%= r.@verifyId %></VerifyID><TPrice><%= Total(r) %></TPrice></r>.ToString()
                     Return Details(r, <ReserveID><%= r.@reserveNo %></ReserveID>)
                 Case "getTicketInfo2"
-                    Dim r = reservations.FirstOrDefault(Function(x) x.@ticketNo = arg("ticketNo") AndAlso x.@mobile = arg("phone"))
+                    Dim r = reservations.FirstOrDefault(Function(x) x.@ticketNo = arg("ticketNo") AndAlso (arg("phone") = "" OrElse x.@mobile = arg("phone")))
                     If r Is Nothing Then Return Failure("no such ticket")
                     Dim s = ServiceOf(r)
                     Return Details(r, <srcCityName><%= s.@srcName %></srcCityName>, <srcCityId><%= s.@src %></srcCityId>, <MoveNo><%= s.@no %></MoveNo>,
