@@ -131,7 +131,7 @@ Public Class MicroAfzarModule
                             If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
                             Patient.PatientRate += myDataTable.Rows(i).Item(col.ColumnName)
                             Patient.PatientRates.Add(myDataTable.Rows(i).Item(col.ColumnName))
-                        ElseIf col.ColumnName = "PaymentAmount" Then
+                        ElseIf col.ColumnName = "" Then
                             step1 = 1008
                             If (myDataTable.Rows(i).Item(col.ColumnName).ToString = "NULL") Then myDataTable.Rows(i).Item(col.ColumnName) = 0
                             Patient.PaymentRate += myDataTable.Rows(i).Item(col.ColumnName)
