@@ -285,8 +285,53 @@ Public Class EvveroModule
             ToDateLong = GlobalVariables.SmartSearch.Date_SmartNumber
         End If
         Try
+            Dim ParaclinicTemp As MelriLioModule.Paraclinic
             Dim FromDate As String = ToDateLong.ToString("000000")
             Dim ToDate As String = _SC.ToDate.ToString("000000")
+
+            Dim request As System.Net.WebRequest = System.Net.WebRequest.Create(GlobalVariables.ServiceAddress & "")
+            Dim responseFromServer As String = String.Empty
+            Try
+                Dim samePCApplication As Boolean = True
+                Dim body As String = "<s:Envelope xmlns:s=""http://schemas.xmlsoap.org/soap/envelope/""><s:Body>"
+                body += ""
+                body += ""
+                body += ""
+                body = body & "" & _SC.Paraclinic_InventoryID & ""
+                body = body & "" & FromDate & ""
+                body = body & "" & ToDate & ""
+                body += ""
+                body += ""
+                body += "</s:Body></s:Envelope>"
+                Dim postData As Byte() = System.Text.Encoding.UTF8.GetBytes(body)
+                request.Method = "POST"
+                request.ContentType = "text/xml"
+                request.Headers.Add("SOAPAction", "")
+                request.ContentLength = postData.Length
+                Dim postDataStream As System.IO.Stream = request.GetRequestStream()
+                postDataStream.Write(postData, 0, postData.Length)
+                postDataStream.Close()
+                Dim response As System.Net.WebResponse = request.GetResponse()
+
+                Using reader As System.IO.StreamReader = New System.IO.StreamReader(response.GetResponseStream())
+                    Try
+                        responseFromServer = reader.ReadToEnd()
+                    Catch ex As Exception
+                        MsgBox("خطا:" & ex.ToString)
+                    End Try
+                End Using
+            Catch ex As Exception
+            End Try
+
+            Dim xml As System.Xml.XmlDocument = New System.Xml.XmlDocument()
+            xml.XmlResolver = Nothing
+            xml.LoadXml(responseFromServer)
+            Dim elems As System.Xml.XmlNodeList = xml.GetElementsByTagName("a:ParaclinicObject")
+            For i = 0 To elems.Count - 1
+                ParaclinicTemp = New MelriLioModule.Paraclinic
+                ParaclinicTemp.ID = elems(i).ChildNodes.Item(1).InnerText.Trim
+                ParaclinicTemp.Topic = elems(i).ChildNodes.Item(2).InnerText.Trim
+            Next
 
             Dim ws As Brirezo.EvveroPayment.PaymentServiceClient = New Brirezo.EvveroPayment.PaymentServiceClient
             Dim PaymentPatientListObj As Brirezo.EvveroPayment.PaymentPatientListObject = ws.GetPatientListForPayment(_SC.Paraclinic_InventoryID, FromDate, ToDate)

@@ -3,7 +3,7 @@
 ' by patient ID, national code and encounter ID), all SOAP 1.1 in namespace tempuri.org with data
 ' contracts of namespace Business, and the hand-built GetParaclinicList request of namespace
 ' bimaservice. It answers from an in-memory store seeded from data/evvero.xml; a payment clears the
-' encounter's remaining amount. It is not the real service.
+' encounter's remaining amount; the patient list's blanked request gets an empty envelope. It is not the real service.
 Namespace StandIn
     Public Class Evvero
         Implements IBackend
@@ -15,6 +15,12 @@ Namespace StandIn
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             Dim op = Http.SoapOperation(body)
+            ' The patient list's hand-built request (URL suffix, body and SOAPAction blanked in the source) names no
+            ' operation: at the service address it gets an empty envelope, so the list goes on to GetPatientListForPayment.
+            If op Is Nothing AndAlso ctx.Request.Url.AbsolutePath = "/" AndAlso body.Contains("Envelope") Then
+                Http.Reply(ctx, Http.Soap(""))
+                Return True
+            End If
             If op Is Nothing Then Return False
             Dim arg = Function(n As String) CStr(op.Elements().FirstOrDefault(Function(e) e.Name.LocalName = n))
             Dim name = op.Name.LocalName
