@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Xml
-Imports Brirezo.MelriLioModule
+Imports MelriLioModule
 Imports Newtonsoft.Json
 
 

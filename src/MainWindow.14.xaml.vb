@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports System.Windows
 Imports System.Windows.Media.Animation
-Imports Brirezo.TravelModule
+Imports TravelModule
 Imports System.Drawing
 Imports PcPosClassLibrary
 Imports System.Drawing.Imaging

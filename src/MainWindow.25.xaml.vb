@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Media
 Imports System.Windows.Media.Imaging
 Imports System.Windows.Threading
-Imports Brirezo.MelriLioModule
+Imports MelriLioModule
 
 Namespace Brirezo
 Partial Public Class MainWindow

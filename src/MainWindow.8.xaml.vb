@@ -1,8 +1,8 @@
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
-Imports Brirezo.TravelModule
-Imports Brirezo.MelriLioModule
+Imports TravelModule
+Imports MelriLioModule
 
 Namespace Brirezo
 Partial Public Class MainWindow

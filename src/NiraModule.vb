@@ -1,5 +1,5 @@
 Imports System.Net
-Imports Brirezo.TravelModule
+Imports TravelModule
 Imports System.Threading
 Imports Newtonsoft.Json
 
