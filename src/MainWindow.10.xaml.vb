@@ -20,6 +20,7 @@ Partial Public Class MainWindow
     Inherits Window
 
     Private PageIndex As PageIndexEnum
+    Private theTransitionPresenter As WpfPageTransitions.PageTransition
     Private theTravelCondition As TravelModule.TravelCondition
 
     ''' <summary>

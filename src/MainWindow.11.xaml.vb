@@ -13,6 +13,7 @@ Partial Public Class MainWindow
 
     Dim theTravel As TravelModule.Travel
     Dim thePage As PageNames
+    Dim thePageTransition As PageTransition
     ''' <summary>
     ''' The weekday names from Saturday, the first day of the Persian week (TravelCondition.DayofWeek 1).
     ''' </summary>

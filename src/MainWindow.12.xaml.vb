@@ -8,6 +8,9 @@ Partial Public Class MainWindow
     Inherits Window
 
     Dim CurrentStep As EnumSteps
+    Dim CurrentTravel As Travel
+    Dim CurrentPatient As Patient
+    Dim CurrentTravelCondition As TravelCondition
 
     Private Enum EnumSteps
         Idle

@@ -22,6 +22,8 @@ Partial Public Class MainWindow : Inherits Window
 
 #Region "Variables"
     Private theSelectedTab As MainWindow.TabNames
+    Private myPageTransition As WpfPageTransitions.PageTransition
+    Dim _theTravel As TravelModule.Travel
 
     Enum TabNames
         Mobile

@@ -22,6 +22,7 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
     Dim wait As WaitState
+    Dim mainGoodPage As PageTransition
 
     Private Enum WaitState
         NotWaiting

@@ -18,6 +18,7 @@ Namespace Brirezo
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
+    Dim pageHolder As PageTransition
 
 
     Private Sub printTicket(TrackingCode As String)
