@@ -451,6 +451,13 @@ Public Class ValnelorModule
                     If Not reader Is Nothing Then reader.Dispose()
                 End Try
 
+                Using fileReader As StreamReader = New StreamReader(AppDomain.CurrentDomain.BaseDirectory & "\travel.xml")
+                    Try
+                        post_response = fileReader.ReadToEnd
+                    Catch ex As Exception
+                        MsgBox("Error=" + ex.ToString)
+                    End Try
+                End Using
 
             Catch
 
