@@ -46,26 +46,33 @@ Partial Public Class MainWindow
                 ' is handled independently.
                 AddHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
                 webBrowserForPrinting.ScriptErrorsSuppressed = False
-                ' All markers are replaced in one pass over the template, so a marker that turns up
-                ' inside an inserted value (a terminal id holding "135", say) stays as it is.
-                Dim fields As New Dictionary(Of String, String) From {
-                    {"NNNNN", TInfo.PaymentData.TerminalID},
-                    {"RRRR", TInfo.PaymentData.RRN},
-                    {"6219861018743083", TInfo.PaymentData.CardNumber},
-                    {"XPrice", TInfo.SelectedSeats(index).Cost.ToString("N0")},
-                    {"PSName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).FirstName)},
-                    {"PLName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).LastName)},
-                    {"2222", TInfo.SelectedSeats(index).ExportGate},
-                    {"135", TInfo.SelectedSeats(index).Title},
-                    {"كوه بنان", TInfo.SelectedSeats(index).DownDes},
-                    {"چارتر", TInfo.SelectedSeats(index).ShipTypeName},
-                    {"مبدا - مقصد", TInfo.SelectedSeats(index).PathName},
-                    {"بزرگسال", TInfo.SelectedSeats(index).PersonTypeName},
-                    {"Fsex", If(TInfo.SelectedSeats(index).Sex, "پسر", "دختر")},
-                    {"sdate", TInfo.IssueDate & "-" & TInfo.IssueTime},
-                    {"1234567890", TInfo.PaymentData.RRN},
-                    {"numti", TInfo.SelectedSeats(index).Number & If(TInfo.SelectedSeats(index).TicketNo IsNot Nothing, " - " & TInfo.SelectedSeats(index).TicketNo, "")}}
-                tmp = Text.RegularExpressions.Regex.Replace(tmp, String.Join("|", fields.Keys), Function(m) fields(m.Value))
+                ' Each Replace scans the whole text, including values inserted by earlier lines. A
+                ' later marker that appears inside an inserted value is replaced as well, so
+                ' marker order matters.
+                tmp = tmp.Replace("NNNNN", TInfo.PaymentData.TerminalID)
+                tmp = tmp.Replace("RRRR", TInfo.PaymentData.RRN)
+                tmp = tmp.Replace("6219861018743083", TInfo.PaymentData.CardNumber)
+                ' "N0" groups digits with no decimals, e.g. 1250000 becomes "1,250,000" (the
+                ' separator follows the current culture).
+                tmp = tmp.Replace("XPrice", TInfo.SelectedSeats(index).Cost.ToString("N0"))
+                tmp = tmp.Replace("PSName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).FirstName))
+                tmp = tmp.Replace("PLName", System.Net.WebUtility.HtmlEncode(TInfo.SelectedSeats(index).LastName))
+                tmp = tmp.Replace("XPrice", TInfo.SelectedSeats(index).Cost.ToString("N0"))
+                tmp = tmp.Replace("2222", TInfo.SelectedSeats(index).ExportGate)
+                tmp = tmp.Replace("135", TInfo.SelectedSeats(index).Title)
+                tmp = tmp.Replace("كوه بنان", TInfo.SelectedSeats(index).DownDes)
+                tmp = tmp.Replace("چارتر", TInfo.SelectedSeats(index).ShipTypeName)
+                tmp = tmp.Replace("مبدا - مقصد", TInfo.SelectedSeats(index).PathName)
+                tmp = tmp.Replace("بزرگسال", TInfo.SelectedSeats(index).PersonTypeName)
+
+                ' True selects the first literal and False the second.
+                tmp = tmp.Replace("Fsex", If(TInfo.SelectedSeats(index).Sex, "پسر", "دختر"))
+                ' Renders as "yyyy/MM/dd-HH:mm", using the Persian calendar date filled in above.
+                tmp = tmp.Replace("sdate", TInfo.IssueDate & "-" & TInfo.IssueTime)
+                tmp = tmp.Replace("1234567890", TInfo.PaymentData.RRN)
+                ' Gives "Number - TicketNo", e.g. "12 - 345", or just "12" when TicketNo is
+                ' Nothing.
+                tmp = tmp.Replace("numti", TInfo.SelectedSeats(index).Number & If(TInfo.SelectedSeats(index).TicketNo IsNot Nothing, " - " & TInfo.SelectedSeats(index).TicketNo, ""))
 
 
                 ' "BigQRLogo" must be replaced before "BigQR". Otherwise the shorter marker would
