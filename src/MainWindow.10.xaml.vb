@@ -51,13 +51,6 @@ Partial Public Class MainWindow
         End Get
     End Property
 
-    ''' <summary>
-    ''' The id that the terminal page names a terminal's tile by: the abbreviation for Nira, else the city code.
-    ''' </summary>
-    Private Shared Function TerminalId(t As TravelModule.Terminal) As String
-        Return If(Setting.Business = eBusiness.Nira, t.Abb, CStr(t.CityCode))
-    End Function
-
     Private Enum PageIndexEnum
         SelectTerminalPage
         SelectDatePage
@@ -91,7 +84,7 @@ Partial Public Class MainWindow
                 Else
                     Me.theTravelCondition.Origin = mainData
                     ' An unknown id gives -1, which leaves OriginName empty instead of throwing.
-                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     ' The fields are declared WithEvents, so assigning new instances moves the
@@ -113,7 +106,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     Me.theRecipePage = New RecipePage()
@@ -131,7 +124,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
 
                     Me.theRecipePage = New RecipePage()
@@ -149,7 +142,7 @@ Partial Public Class MainWindow
                     Me.MsgShow("اطلاعات پایانه ها موجود نمیباشد ، لطفا دقایقی دیگر مجددا امتحان نمائید", True, MsgBoxStyle.Exclamation, "خطا", 0)
                 Else
                     Me.theTravelCondition.Origin = mainData
-                    Dim i = terminals.ToList.FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Origin)
+                    Dim i = terminals.ToList.FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Origin)
                     Me.theTravelCondition.OriginName = If(i > -1, terminals(i).CityName_Fa, "")
                     Me.theRecipePage = New RecipePage()
                     Me.theSelectDatePage = New SelectDatePage()
@@ -182,9 +175,9 @@ Partial Public Class MainWindow
                     ' If destinationTerminals is Nothing, ToList throws; the catch shows the
                     ' exception text, DestinName keeps its earlier value, and navigation below
                     ' still runs.
-                    i = destinationTerminals.ToList().FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Destin)
+                    i = destinationTerminals.ToList().FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Destin)
                 Else
-                    i = destinationTerminals.ToList().FindIndex(Function(t) TerminalId(t) = Me.theTravelCondition.Destin)
+                    i = destinationTerminals.ToList().FindIndex(Function(t) t.TerminalId = Me.theTravelCondition.Destin)
                 End If
                 Me.theTravelCondition.DestinName = If(i > -1, destinationTerminals(i).CityName_Fa, "")
 

@@ -201,6 +201,12 @@ Namespace Brirezo
             Public PathID As Integer
             Public [Error] As String
 
+            ''' <summary>The id that the terminal page names a terminal's tile by: the abbreviation for Nira, else the city code.</summary>
+            Public ReadOnly Property TerminalId As String
+                Get
+                    Return If(Setting.Business = eBusiness.Nira, Abb, CStr(CityCode))
+                End Get
+            End Property
         End Structure
 
         Public Structure Company
