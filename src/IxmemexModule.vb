@@ -871,14 +871,17 @@ Public Class IxmemexModule
     ''' become the 300x60 result.
     ''' </summary>
     Public Shared Function Creat_Barcode(_Data As String, _Width As Integer, _Height As Integer)
-        Dim Barcode As New ZXing.BarcodeWriter With {.Format = ZXing.BarcodeFormat.CODE_128, .Options = New ZXing.Common.EncodingOptions With {.Width = _Width * 2, .Height = _Height * 2 * 2, .Margin = 0, .PureBarcode = True}}
+        Dim Barcode As New OnBarcode.Barcode.Linear With {.Data = _Data, .UOM = OnBarcode.Barcode.UnitOfMeasure.PIXEL, .X = 1, .Y = _Height, .LeftMargin = 0, .RightMargin = 0,
+.TopMargin = 0, .BottomMargin = 0, .Resolution = 90 * 2, .BarcodeWidth = _Width * 2, .BarcodeHeight = _Height * 2 * 2, .BarAlignment = OnBarcode.Barcode.AlignmentHori.CENTER,
+ .AutoResize = True, .Rotate = OnBarcode.Barcode.Rotate.Rotate0, .ShowText = False, .TextFont = New Drawing.Font(Chr(98) & Chr(97) & Chr(114) & Chr(99) & Chr(111) & Chr(100) & Chr(101) & Chr(49) & Chr(50) & Chr(56), 16, Drawing.FontStyle.Regular),
+             .TextMargin = 6, .Format = Drawing.Imaging.ImageFormat.Gif}
 
 
         Dim bmp1 As New Drawing.Bitmap(_Width, _Height * 2)
         Dim graph1 As System.Drawing.Graphics
         graph1 = Drawing.Graphics.FromImage(bmp1)
         graph1.Clear(Drawing.Color.White)
-        graph1.DrawImage(Barcode.Write(_Data), New Drawing.Rectangle(0, 0, _Width, _Height * 2))
+        Barcode.drawBarcode(graph1)
         Dim bmp2 As New Drawing.Bitmap(_Width, _Height)
         Dim graph2 As System.Drawing.Graphics = Drawing.Graphics.FromImage(bmp2)
         graph2.DrawImage(bmp1, New Drawing.Rectangle(0, 0, _Width, _Height), New Drawing.Rectangle(0, _Height, _Width, _Height), Drawing.GraphicsUnit.Pixel)
