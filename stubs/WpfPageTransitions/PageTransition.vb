@@ -1,3 +1,5 @@
+' Stand-in for the WpfPageTransitions library (its PageTransition page host), which no package registry serves:
+' only what the kiosk calls (ShowPage, TransitionType, PageTransitionType), compiled into the kiosk.
 Namespace WpfPageTransitions
 ''' <summary>
 ''' The page host that sits in MainWindow's MyGrid: ShowPage puts a page in the place of the one shown, fading it in.
