@@ -1,25 +1,12 @@
 Namespace Brirezo
 ''' <summary>
-''' Helpers the modules call unqualified: the error text and the clock values of the hospital searches.
+''' Helpers the modules call unqualified: the error line and the clock values of the hospital searches.
 ''' </summary>
 Partial Public Module GeneralModule
 
-    ''' <summary>
-    ''' Where an exception was thrown, after the prefix: the method and line of the first stack frame that
-    ''' has a line (lines exist only when symbol files are deployed), else the first method and the default line.
-    ''' </summary>
+    ''' <summary>The error-line helper under the name the hospital modules call: ErrorLogger.GetErrorLine.</summary>
     Public Function GetErrorMessage(ex As Exception, defaultLine As Integer, prefix As String) As String
-        Dim method As String = ""
-        Dim line As Integer = defaultLine
-        For Each frame As StackFrame In If(New StackTrace(ex, True).GetFrames(), {})
-            If method = "" AndAlso frame.GetMethod() IsNot Nothing Then method = frame.GetMethod().Name
-            If frame.GetFileLineNumber() > 0 Then
-                method = frame.GetMethod().Name
-                line = frame.GetFileLineNumber()
-                Exit For
-            End If
-        Next
-        Return prefix & method & " : " & line
+        Return ErrorLogger.GetErrorLine(ex, defaultLine, prefix)
     End Function
 
     ''' <summary>Today's Persian date as yyyymmdd.</summary>

@@ -53,8 +53,6 @@ Partial Public Class MainWindow
 
     Private Enum PageIndexEnum
         SelectTerminalPage
-        SelectDatePage
-        SelectTravelPage
     End Enum
 
     ''' <summary>

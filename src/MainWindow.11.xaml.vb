@@ -21,8 +21,6 @@ Partial Public Class MainWindow
 
     Private Enum PageNames
         EnterPassengerDataPage
-        MelliCodePage
-        FullNamePage
     End Enum
 
 

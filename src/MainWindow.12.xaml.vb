@@ -13,10 +13,7 @@ Partial Public Class MainWindow
     Dim CurrentTravelCondition As TravelCondition
 
     Private Enum EnumSteps
-        Idle
         AddPhone
-        AcceptPrice
-        ShowWaitPage
     End Enum
 
     Private Sub theMelliCodePage_ApproveDown(ByVal MelliCode As String) Handles theMelliCodePage.ApproveDown

@@ -119,7 +119,7 @@ Partial Public Class MainWindow
         PrintModule.PrintTimer.Stop()
         ' FixPrintScreen is queued at Background priority on the print dispatcher, so it runs
         ' after pending higher-priority work there. The print timer is stopped first.
-        PrintModule.PrintDispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, New PrintModule.PrintDelegate(AddressOf FixPrintScreen), PrintModule.PrintState.Ready)
+        MainDispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, New PrintModule.PrintDelegate(AddressOf FixPrintScreen), PrintModule.PrintState.Ready)
         ' A fresh PageTransition replaces the old one on every tap, so the page shown before goes
         ' with it. Z-index 10 keeps it above the other grid children.
         MyGrid.Children.Remove(Transitioner)

@@ -68,11 +68,9 @@ Partial Public Class MainWindow
     End Enum
     Public Enum ScreenMode
         None
-        Recipe
     End Enum
     Private Enum AppState
         None
-        Reception
     End Enum
     Private Enum PageDisplayMode
         None
@@ -80,7 +78,6 @@ Partial Public Class MainWindow
     End Enum
     Private Enum PageKinds
         None
-        Recipe
     End Enum
     Private Enum KhadamatTypes
         Normal

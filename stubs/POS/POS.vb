@@ -2,7 +2,6 @@
 ' network. A device is not rebuilt: this class opens no port and talks to no bank. It declines every
 ' payment (unpaid) unless a test's own call sets Approve; the result arrives on a background thread,
 ' as from a device. Members are those the kiosk calls (PayBillPage and the modules).
-Imports System.Threading
 
 Namespace Brirezo.POS
 
