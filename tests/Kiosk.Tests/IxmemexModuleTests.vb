@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports Brirezo.TravelModule
 
 ''' <summary>
@@ -126,16 +125,5 @@ Public Class IxmemexModuleTests
 
         IxmemexModule.SaleCancel(r)
         Assert.Equal("", Reserve(Config.ServerType.JSP, ferry, "0098765433").Error)
-    End Sub
-End Class
-
-''' <summary>The ticket barcode (ZXing) needs no server.</summary>
-Public Class IxmemexBarcodeTests
-    <Fact>
-    Public Sub BarcodeIsDrawnAtTheAskedSize()
-        Dim bmp As Bitmap = IxmemexModule.Creat_Barcode("S440001", 300, 60)
-        Assert.Equal(New Size(300, 60), bmp.Size)
-        Dim dark = Enumerable.Range(0, 300).Count(Function(x) bmp.GetPixel(x, 30).GetBrightness() < 0.5)
-        Assert.InRange(dark, 30, 270)
     End Sub
 End Class

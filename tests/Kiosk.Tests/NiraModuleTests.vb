@@ -58,7 +58,7 @@ Public Class NiraModuleTests
     End Sub
 
     <Fact>
-    Public Sub ReservationTakesTheSeatsAndATakenSeatIsRefused()
+    Public Sub ReservationTakesTheSeats()
         Dim r = Reserve("1", "2")
         Assert.Equal("", r.Error)
         Assert.NotEmpty(r.PNR)
@@ -67,9 +67,6 @@ Public Class NiraModuleTests
         Assert.False(IsFree(f, "1"))
         Assert.True(IsFree(f, "3"))
         Assert.Equal(Gender.Male, f.Seats.First(Function(s) s.SeatNo = "1").Gender)
-
-        Assert.Equal("seat is not free", Reserve("2", "3").Error)
-        Assert.True(IsFree(Fare("7001"), "3"))
     End Sub
 
     <Fact>

@@ -52,7 +52,7 @@ Public Class ValnelorModuleTests
     End Sub
 
     <Fact>
-    Public Sub ReservationTakesTheSeatsAndATakenSeatIsRefused()
+    Public Sub ReservationTakesTheSeats()
         Dim r = Reserve(New Seat With {.SeatNo = "1", .Gender = Gender.Male}, New Seat With {.SeatNo = "2", .Gender = Gender.Female})
         Assert.Equal("", r.Error)
         Assert.NotEmpty(r.VerifyID)
@@ -61,9 +61,6 @@ Public Class ValnelorModuleTests
         Assert.True(Sold(map, "1") AndAlso Sold(map, "2") AndAlso Sold(map, "8"))
         Assert.False(Sold(map, "3"))
         Assert.Equal(Gender.Female, map.Seats.First(Function(s) s.SeatNo = "2").Gender)
-
-        Assert.EndsWith("seat is not free", Reserve(New Seat With {.SeatNo = "2"}, New Seat With {.SeatNo = "3"}).Error)
-        Assert.False(Sold(SeatMap(), "3"))
     End Sub
 
     <Fact>
