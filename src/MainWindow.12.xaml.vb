@@ -8,12 +8,12 @@ Partial Public Class MainWindow
     Inherits Window
 
     Dim CurrentStep As EnumSteps
+    Dim CurrentTravel As Travel
+    Dim CurrentPatient As Patient
+    Dim CurrentTravelCondition As TravelCondition
 
     Private Enum EnumSteps
-        Idle
         AddPhone
-        AcceptPrice
-        ShowWaitPage
     End Enum
 
     Private Sub theMelliCodePage_ApproveDown(ByVal MelliCode As String) Handles theMelliCodePage.ApproveDown
