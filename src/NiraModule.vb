@@ -173,7 +173,7 @@ Public Class NiraModule
                     If theXDoc.ChildNodes(0).ChildNodes(x).Name = "ltr--car" Then
 
                         If theXDoc.ChildNodes(0).ChildNodes(x).InnerText <> "null" Then
-                            _Travel.Error = theXDoc.ChildNodes(1).ChildNodes(0).InnerText
+                            _Travel.Error = theXDoc.ChildNodes(0).ChildNodes(0).InnerText
                             AvailDataList.Add(_Travel)
 
                         End If
@@ -320,7 +320,7 @@ Ok:
                     If theXDoc.ChildNodes(0).ChildNodes(x).Name = "ltr--car" Then
 
                         If theXDoc.ChildNodes(0).ChildNodes(x).InnerText <> "null" Then
-                            _Travel.Error = theXDoc.ChildNodes(1).ChildNodes(0).InnerText
+                            _Travel.Error = theXDoc.ChildNodes(0).ChildNodes(0).InnerText
 
                         End If
                         GoTo Ok
@@ -685,7 +685,7 @@ Ok:
                 If theXDoc.ChildNodes(0).ChildNodes(x).Name = "ltr--car" Then
 
                     If theXDoc.ChildNodes(0).ChildNodes(x).InnerText <> "null" Then
-                        _Travel.Error &= vbNewLine & theXDoc.ChildNodes(1).ChildNodes(0).InnerText
+                        _Travel.Error &= vbNewLine & theXDoc.ChildNodes(0).ChildNodes(0).InnerText
 
                     End If
                     ' Scanning stops at "ltr--car", so only "ticket_no" and "ticked_ids" that come
@@ -778,7 +778,7 @@ Ok:
                     If theXDoc.ChildNodes(0).ChildNodes(x).Name = "ltr--car" Then
 
                         If theXDoc.ChildNodes(0).ChildNodes(x).InnerText <> "null" Then
-                            _Travel.Error &= vbNewLine & theXDoc.ChildNodes(1).ChildNodes(0).InnerText
+                            _Travel.Error &= vbNewLine & theXDoc.ChildNodes(0).ChildNodes(0).InnerText
 
                         End If
                         Exit For

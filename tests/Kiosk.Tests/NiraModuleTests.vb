@@ -137,4 +137,14 @@ Public Class NiraModuleTests
         Assert.Equal("NT5100", print.TicketNo)
         Assert.Equal("Sara", print.FullName)
     End Sub
+
+    <Fact>
+    Public Sub UnknownTicketCodeGivesTheServersMessage()
+        Dim info As Travel
+        Dim h As NiraModule.TicketDataRecieveEventHandler = Sub(t) info = t
+        AddHandler NiraModule.TicketDataRecieve, h
+        NiraModule.GetTicketInfo(New Travel With {.PNR = "999", .OriginCode = "THR"})
+        RemoveHandler NiraModule.TicketDataRecieve, h
+        Assert.Equal(vbNewLine & "no such ticket", info.Error)
+    End Sub
 End Class
