@@ -199,9 +199,9 @@ Public Class SelectPassengerNumberPage
             If SelectedSeats.FindIndex(Function(si) si.ImaIndex = sender.Name.Replace(StringTable.GetString(58225), "")) = -1 Then
                 ' no selected
                 For I As Integer = 0 To Travel.Seats.Length - 1
-                    ' Tag holds X and Y as written at load time, and the split reads them back by
+                    ' Tag holds X and Y joined by StringTable.GetString(1651) at load time, and the split on that same text reads them back by
                     ' position. The first seat with matching coordinates wins.
-                    If Travel.Seats(I).X = sender.Tag.ToString.Split(",")(0) AndAlso Travel.Seats(I).Y = sender.Tag.ToString.Split(",")(1) Then
+                    If Travel.Seats(I).X = sender.Tag.ToString.Split({StringTable.GetString(1651)}, StringSplitOptions.None)(0) AndAlso Travel.Seats(I).Y = sender.Tag.ToString.Split({StringTable.GetString(1651)}, StringSplitOptions.None)(1) Then
                         Dim Chosen As New TravelModule.Seat
                         Chosen = Travel.Seats(I)
                         Chosen.ImaIndex = sender.Name.Replace(StringTable.GetString(58225), "")
