@@ -332,10 +332,10 @@ Public Class SelectTravelPage
                 ' that row's border because logos are only added for Valnelor and Nira.
                 ' Travel_Down proceeds because Load was set True above.
                 If Travels.Count() = 1 AndAlso (Setting.Business = eBusiness.Ixmemex Or Setting.Business = eBusiness.ChapAli) Then
-                    LastClick = True
+                    Detail_Display.LastClick = True
                     Travel_Down(BoxBorder, Nothing)
                 Else
-                    LastClick = False
+                    Detail_Display.LastClick = False
                 End If
             End If
         Catch ex As Exception
