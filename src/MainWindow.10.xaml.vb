@@ -31,6 +31,7 @@ Partial Public Class MainWindow
             Select Case Setting.Business
                 Case eBusiness.Nira : Return MySetting.OriginList
                 Case eBusiness.MagicalTech, eBusiness.Fadak : Return Config.appconfig.TERMINALS
+                Case eBusiness.Brirezo724 : Return TravelModule.Cities
                 Case Else : Return ValnelorGlobals.Terminals
             End Select
         End Get
