@@ -232,8 +232,12 @@ Partial Public Class MainWindow
         End Get
     End Property
 
-    ''' <summary>The ticket's company details; nothing fills them, so the ticket's company name stays blank.</summary>
-    Private TravelCurrentInfo As Object
+    ''' <summary>The travel whose ticket is printed: the paid travel, kept as c537334750ccc15bbf2104c4aea0b78ee when it was reserved.</summary>
+    Private ReadOnly Property TravelCurrentInfo As Object
+        Get
+            Return c537334750ccc15bbf2104c4aea0b78ee
+        End Get
+    End Property
 
     ''' <summary>Lets the loading browser run between copies (queued at Background priority, it does nothing itself).</summary>
     Private Sub DoEvents()
