@@ -106,7 +106,8 @@ Partial Public Class MainWindow
             End If
         Else
             If Travel.ReserveType = TravelModule.ReserveType.SMS Or Travel.ReserveType = TravelModule.ReserveType.Internet Then
-                theTicketNoPage.LastClick = False
+                ' An SMS reservation from the ticket-code page comes without the ticket-number page.
+                If theTicketNoPage IsNot Nothing Then theTicketNoPage.LastClick = False
             Else
                 ' A reservation from the passenger data page (Nira) may come before any phone page.
                 If thePhonePage IsNot Nothing Then thePhonePage.LastClick = False

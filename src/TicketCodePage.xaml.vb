@@ -121,8 +121,6 @@ Public Class TicketCodePage
             ' success in either case raises ApproveDown with the Travel.
             AddHandler NiraModule.Canceled, AddressOf PrintTicket
         ElseIf AppType.V2 = GeneralClass.Setting.Type Then
-            ' Valnelor's reservation lookup is the whole result: it goes on like a printed ticket.
-            AddHandler ValnelorModule.SMSTicketDataRecieve, AddressOf PrintTicket
         End If
 
         KeyImaName = StringInput(2048)
@@ -330,6 +328,11 @@ Public Class TicketCodePage
                     Dim _Thread As New Thread(AddressOf NiraModule.GetTicketInfo)
                     _Thread.Start(_Travel)
                 ElseIf AppType.V2 = GeneralClass.Setting.Type Then
+                    ' Valnelor's code is an SMS reservation number, handed on as the menu's SMS reservation
+                    ' (DoneIma) hands it: the window's ticket data step takes the details to the price page.
+                    _Travel.ReserveType = TravelModule.ReserveType.SMS
+                    _Travel.ReserveNo = _Travel.PNR
+                    AddHandler ValnelorModule.SMSTicketDataRecieve, AddressOf CType(System.Windows.Application.Current.MainWindow, MainWindow).TicketDataRecieved
                     Dim _Thread As New Thread(AddressOf ValnelorModule.GetSMSReserveInfo)
                     _Thread.Start(_Travel)
                 End If
@@ -459,13 +462,12 @@ Public Class TicketCodePage
         MainWindow.ThreadActive = False
         MainWindow.da_Finished = True
         If _Travel.Error = "" Then '========================Succeffuly
-            ' On success the page unhooks from NiraModule (V1) and ValnelorModule (V2) before raising
-            ' ApproveDown, so later results no longer reach this page. The handlers are attached only
-            ' in Loaded.
+            ' On success the page unhooks from NiraModule before raising ApproveDown, so later
+            ' NiraModule results no longer reach this page. The handlers are attached only in
+            ' Loaded and only for AppType.V1.
             RemoveHandler NiraModule.TicketDataRecieve, AddressOf ShowTicketInfo
             RemoveHandler NiraModule.TicketPrintDataRecieve, AddressOf PrintTicket
             RemoveHandler NiraModule.Canceled, AddressOf PrintTicket
-            RemoveHandler ValnelorModule.SMSTicketDataRecieve, AddressOf PrintTicket
             RaiseEvent ApproveDown(_Travel)
         Else
             ' Resetting PrintData lets the traveller press Approve or Cancel again after a failed

@@ -873,8 +873,7 @@ ReVerify:
         Return _Travel
     End Function
     ''' <summary>
-    ''' Looks up a reservation by ReserveNo, or by PNR when ReserveNo is not set (the ticket-code page
-    ''' sets PNR), and fills _Travel from it. SMSTicketDataRecieve is
+    ''' Looks up a reservation by ReserveNo and fills _Travel from it. SMSTicketDataRecieve is
     ''' raised in every case.
     ''' </summary>
     Public Shared Sub GetSMSReserveInfo(_Travel As Travel)
@@ -885,7 +884,7 @@ ReVerify:
             Dim xmlDoc As New Xml.XmlDocument
             Dim theSvc As New Valnelor.PscoPortTypeClient
             Dim rslt = New Valnelor.getSMSReserveInfoResponse
-            Dim Sndreq = New Valnelor.getSMSReserveInfoRequest(theApiUserName, theApiPass, theCcyCode, If(_Travel.ReserveNo, _Travel.PNR))
+            Dim Sndreq = New Valnelor.getSMSReserveInfoRequest(theApiUserName, theApiPass, theCcyCode, _Travel.ReserveNo)
             Try
                 rslt = theSvc.getSMSReserveInfo(Sndreq)
             Catch ex As Exception

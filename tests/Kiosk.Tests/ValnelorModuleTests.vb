@@ -88,7 +88,7 @@ Public Class ValnelorModuleTests
         Dim found As Travel
         Dim h = Sub(t As Travel) found = t
         AddHandler ValnelorModule.SMSTicketDataRecieve, h
-        ValnelorModule.GetSMSReserveInfo(New Travel With {.PNR = "4455"})
+        ValnelorModule.GetSMSReserveInfo(New Travel With {.ReserveNo = "4455"})
         RemoveHandler ValnelorModule.SMSTicketDataRecieve, h
         Assert.Equal("", found.Error)
         Assert.Equal("Neda", found.FullName)
