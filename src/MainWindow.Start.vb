@@ -9,7 +9,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Builds the overlays (busy hint, info lines, question, message) over the pages, the hand of the hints, the
     ''' questions, the page counter and paging arrows of the patient list and the one page host; then starts the
-    ''' idle timer and the background video. The window then shows the home menu.
+    ''' idle timer and the background video. BackToHome then lays out the home menu.
     ''' </summary>
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         For Each overlay As UIElement In {ShowHintGrid(0, 700, "Images\Hint.png", "Images\HintBack.png"), ShowMsgGrid1(300, "Images\InfoBack.png"),
@@ -44,6 +44,7 @@ Partial Public Class MainWindow
         tim.Interval = 500
         tim.Start()
         StartTheAnimation()
+        BackToHome()
     End Sub
 
     ''' <summary>The return button and every timeout: back to the home screen.</summary>
@@ -53,6 +54,8 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Takes the page, the tiles and the hints off the screen and resets the idle state; a message being shown stays.
+    ''' With SelectList the reset button stays on the home screen, as Circle_Down shows it after every menu tap: on a
+    ''' ticket kiosk it starts the purchase (the terminal page).
     ''' </summary>
     Private Function BackToHome() As Boolean
         Transitioner.Content = Nothing
@@ -60,6 +63,7 @@ Partial Public Class MainWindow
         For Each item As UIElement In {HintGrid, QuesGrid, InfoGrid, HintCan_, PageTxt, ImaPre, ImaNex, ReturnIma, ResetIma}
             item.Visibility = Visibility.Hidden
         Next
+        If Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.SelectList Then ResetIma.Visibility = Visibility.Visible
         ThreadActive = False
         NullCount = 0
         RunningComponent = ComponentName.MainPage
