@@ -1,10 +1,11 @@
 // Stand-in for the WebView2 control (Microsoft.Web.WebView2.Core and .WinForms) where the Edge WebView2
 // runtime can't be had, as under Mono. It renders no page: it shows the address it was sent to, keeps the
-// cookies of each environment in memory and raises NavigationStarting, DocumentTitleChanged and
+// cookies of each user-data folder in a file there and raises NavigationStarting, DocumentTitleChanged and
 // NavigationCompleted as a navigation would. Only the members that the tray program uses are here.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.IO;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using Microsoft.Web.WebView2.Core;
@@ -15,9 +16,10 @@ namespace Microsoft.Web.WebView2.Core
 
     public class CoreWebView2Environment
     {
-        // Environments on one user-data folder share its cookies, as they would share the profile on disk.
+        // Environments on one user-data folder share its cookies, kept in a file there as the profile on disk keeps them,
+        // so they outlast the process; the file is read again when an environment on the folder is created.
         static readonly Dictionary<string, CoreWebView2CookieManager> profiles = new Dictionary<string, CoreWebView2CookieManager>();
-        internal CoreWebView2CookieManager Cookies = new CoreWebView2CookieManager();
+        internal CoreWebView2CookieManager Cookies = new CoreWebView2CookieManager(null);
 
         public static Task<CoreWebView2Environment> CreateAsync(string browserExecutableFolder = null,
             string userDataFolder = null, CoreWebView2EnvironmentOptions options = null)
@@ -25,8 +27,10 @@ namespace Microsoft.Web.WebView2.Core
             var e = new CoreWebView2Environment();
             if (userDataFolder != null)
             {
-                if (!profiles.ContainsKey(userDataFolder)) profiles[userDataFolder] = e.Cookies;
+                Directory.CreateDirectory(userDataFolder);
+                if (!profiles.ContainsKey(userDataFolder)) profiles[userDataFolder] = new CoreWebView2CookieManager(Path.Combine(userDataFolder, "cookies.txt"));
                 e.Cookies = profiles[userDataFolder];
+                e.Cookies.Read();
             }
             return Task.FromResult(e);
         }
@@ -90,6 +94,22 @@ namespace Microsoft.Web.WebView2.Core
     public class CoreWebView2CookieManager
     {
         readonly List<CoreWebView2Cookie> jar = new List<CoreWebView2Cookie>();
+        readonly string file;
+
+        internal CoreWebView2CookieManager(string file) { this.file = file; }
+
+        // One cookie a line: name, value, domain, path, secure, http-only and expiry (ticks), tab-separated.
+        internal void Read()
+        {
+            jar.Clear();
+            if (!File.Exists(file)) return;
+            foreach (var l in File.ReadAllLines(file))
+            {
+                var p = l.Split('\t');
+                jar.Add(new CoreWebView2Cookie(p[0]) { Value = p[1], Domain = p[2], Path = p[3], IsSecure = p[4] == "1",
+                    IsHttpOnly = p[5] == "1", Expires = new DateTime(long.Parse(p[6])) });
+            }
+        }
 
         public CoreWebView2Cookie CreateCookie(string name, string value, string Domain, string Path)
         {
@@ -100,6 +120,9 @@ namespace Microsoft.Web.WebView2.Core
         {
             jar.RemoveAll(c => c.Name == cookie.Name && c.Domain == cookie.Domain && c.Path == cookie.Path);
             jar.Add(cookie);
+            if (file != null)
+                File.WriteAllLines(file, jar.ConvertAll(c => string.Join("\t", c.Name, c.Value, c.Domain, c.Path,
+                    c.IsSecure ? "1" : "0", c.IsHttpOnly ? "1" : "0", c.Expires.Ticks.ToString())));
         }
 
         // The cookies that a request to the address would carry: its host, its path, not expired, secure ones over https only.

@@ -3,6 +3,7 @@
 ' app would). app.brirezo.example: the Google sign-in, a plain stand-in that signs in the seed user without
 ' asking Google, hands the browser back to the program with a one-time code and trades that code for a
 ' session cookie. Seeded from data/portal.json; the version's file lies beside it (the start script puts it there).
+' The sessions outlast a restart of the stand-in, as the portal's own would: each sign-in is kept in data/relacie.txt.
 Imports System.Security.Cryptography
 Imports System.Web.Script.Serialization
 
@@ -12,6 +13,13 @@ Namespace StandIn
         Private ReadOnly Json As New JavaScriptSerializer
         Private ReadOnly Store As Dictionary(Of String, Object) = Json.Deserialize(Of Dictionary(Of String, Object))(File.ReadAllText(DataFile("portal.json")))
         Private ReadOnly Kody As New Dictionary(Of String, String)
+
+        Public Sub New()
+            If Not File.Exists(DataFile("relacie.txt")) Then Return
+            For Each r In File.ReadAllLines(DataFile("relacie.txt"))
+                CType(Store("relacie"), Dictionary(Of String, Object))(r.Split(" "c)(0)) = r.Split(" "c)(1)
+            Next
+        End Sub
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             Dim host = ctx.Request.Url.Host
@@ -56,6 +64,7 @@ Namespace StandIn
                     End If
                     Dim relacia = Guid.NewGuid().ToString("N")
                     relacie(relacia) = Kody(kod)
+                    File.AppendAllText(DataFile("relacie.txt"), relacia & " " & Kody(kod) & vbLf)
                     Kody.Remove(kod)
                     Reply(ctx, Json.Serialize(New Dictionary(Of String, Object) From {
                         {"nazov", "relacia"}, {"cookie", relacia}, {"max_age", 86400}}), "application/json")
