@@ -3,7 +3,7 @@
 # (app.portal.example, app.brirezo.example) are answered by the stand-in server (stubs/servers, back end Portal.vb)
 # on 127.0.0.1:443 through a hosts entry and a self-signed certificate that Mono trusts (cert-sync).
 # The program is installed where it expects its installed copy, and the stand-in serves that build as version 1.6.
-# It signs in through the stand-in's Google sign-in, as the browser would hand it back.
+# When no session is saved, it signs in through the stand-in's Google sign-in, as the browser would hand it back.
 # `stubs/start-desktop.sh setup` only prepares the machine (hosts entry, certificate): the tests need that too.
 set -euo pipefail
 cd "$(dirname "$0")/.."
@@ -23,13 +23,17 @@ fi
 dotnet build src/Desktop -nologo -v q
 dotnet build stubs/servers -nologo -v q
 out=src/Desktop/bin/Debug/net48
-inst="${XDG_DATA_HOME:-$HOME/.local/share}/Programs/Brirezo"
+data="${XDG_DATA_HOME:-$HOME/.local/share}"
+inst="$data/Programs/Brirezo"
 mkdir -p "$inst"
 cp "$out"/*.exe "$out"/*.dll "$out"/*.config "$inst"/
 cp "$out/Brirezo.exe" stubs/servers/bin/Debug/net48/data/Brirezo-1.6.exe
 mono stubs/servers/bin/Debug/net48/StandInServers.exe --port 8767 --https-hosts app.portal.example,app.brirezo.example &
 server=$!
-trap 'kill $server ${xvfb:-} ${tray:-} 2>/dev/null' EXIT
+# The stand-ins stay while a copy of the program runs: an update quits the copy started here, and the downloaded one
+# (in the data folder's aktualizacia/) takes the installed one's place and starts it again.
+trap 'while pgrep -f "$inst/Brirezo.exe|$data/Brirezo/aktualizacia/" >/dev/null; do sleep 2; done
+  kill $server ${xvfb:-} ${tray:-} 2>/dev/null' EXIT
 sleep 2
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :77 -screen 0 1400x900x24 & xvfb=$!
@@ -38,5 +42,7 @@ if [ -z "${DISPLAY:-}" ]; then
 fi
 # A tray for the icon (Debian's trayer), where it is installed.
 if command -v trayer >/dev/null; then trayer --edge bottom --align right --widthtype request & tray=$!; fi
-odkaz=$(curl -s --cacert "$d/443.pem" -D - -o /dev/null https://app.brirezo.example/prihlasenie/google?aplikacia=windows | sed -n 's/^[Ll]ocation: *//p' | tr -d '\r')
-mono "$inst/Brirezo.exe" "$@" "$odkaz"
+odkaz=
+grep -qs '^cookie=.' "$data/Brirezo/nastavenia.txt" ||
+  odkaz=$(curl -s --cacert "$d/443.pem" -D - -o /dev/null https://app.brirezo.example/prihlasenie/google?aplikacia=windows | sed -n 's/^[Ll]ocation: *//p' | tr -d '\r')
+mono "$inst/Brirezo.exe" "$@" ${odkaz:+"$odkaz"}
