@@ -1,7 +1,8 @@
 // Stand-in for the WebView2 control (Microsoft.Web.WebView2.Core and .WinForms) where the Edge WebView2
 // runtime can't be had, as under Mono. It renders no page: it shows the address it was sent to, keeps the
-// cookies of each user-data folder in a file there and raises NavigationStarting, DocumentTitleChanged and
-// NavigationCompleted as a navigation would. Only the members that the tray program uses are here.
+// cookies of each user-data folder in a file there, raises NavigationStarting, DocumentTitleChanged and
+// NavigationCompleted as a navigation would, and loads a requested new window's page in the window handed back.
+// Only the members that the tray program uses are here.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -67,6 +68,15 @@ namespace Microsoft.Web.WebView2.Core
             view.Invalidate();
             DocumentTitleChanged?.Invoke(this, null);
             NavigationCompleted?.Invoke(this, new CoreWebView2NavigationCompletedEventArgs());
+        }
+
+        // What a page's window.open raises; without a page, only a test's own call does. The requested page loads in
+        // the NewWindow that the handler assigns, when its deferral completes or, if it takes none, when it returns.
+        internal void OpenWindow(string uri)
+        {
+            var e = new CoreWebView2NewWindowRequestedEventArgs { Uri = uri };
+            NewWindowRequested?.Invoke(this, e);
+            if (!e.Deferred) e.Load();
         }
     }
 
@@ -144,15 +154,19 @@ namespace Microsoft.Web.WebView2.Core
 
     public class CoreWebView2Deferral
     {
-        public void Complete() { }
+        readonly Action complete;
+        internal CoreWebView2Deferral(Action complete) { this.complete = complete; }
+        public void Complete() { complete(); }
     }
 
     public class CoreWebView2NewWindowRequestedEventArgs : EventArgs
     {
+        internal bool Deferred;
         public string Uri { get; internal set; }
         public bool Handled { get; set; }
         public CoreWebView2 NewWindow { internal get; set; }
-        public CoreWebView2Deferral GetDeferral() { return new CoreWebView2Deferral(); }
+        public CoreWebView2Deferral GetDeferral() { Deferred = true; return new CoreWebView2Deferral(Load); }
+        internal void Load() { NewWindow?.Navigate(Uri); }
     }
 }
 

@@ -195,6 +195,17 @@ namespace Brirezo
         }
 
         [Fact]
+        public void OwnPopUpOpensASecondWindowOnTheRequestedAddress()
+        {
+            app = new Aplikacia(false, false);
+            var web = (WebView2)typeof(Okno).GetField("web", Skryte).GetValue(Okno);
+            web.CoreWebView2.OpenWindow("https://app.brirezo.example/faktury/17/tlac");
+            var druhe = Application.OpenForms.OfType<DruheOkno>().Single();
+            try { Assert.True(Cakaj(() => druhe.Text == "https://app.brirezo.example/faktury/17/tlac – Šafár")); }
+            finally { druhe.Close(); }
+        }
+
+        [Fact]
         public void InstalledCopyDownloadsVerifiesAndReplacesItselfWithTheNewVersion()
         {
             string adresar = Path.GetDirectoryName(Program.InstalExe), bin = Path.GetDirectoryName(typeof(Program).Assembly.Location);
