@@ -13,6 +13,9 @@ Namespace StandIn
         Private ReadOnly Json As New JavaScriptSerializer
         Private ReadOnly Store As Dictionary(Of String, Object) = Json.Deserialize(Of Dictionary(Of String, Object))(File.ReadAllText(DataFile("portal.json")))
         Private ReadOnly Kody As New Dictionary(Of String, String)
+        ''' <summary>Bytes that a test's own call hands in: the next download of the version's file serves them instead,
+        ''' so they don't match the SHA-256 announced for it.</summary>
+        Public Shared Podstrcene As Byte()
 
         Public Sub New()
             If Not File.Exists(DataFile("relacie.txt")) Then Return
@@ -35,7 +38,8 @@ Namespace StandIn
                             {"sha256", BitConverter.ToString(hash).Replace("-", "").ToLowerInvariant()}}), "application/json")
                     End Using
                 Case verzia("adresa").ToString()
-                    Reply(ctx, File.ReadAllBytes(DataFile(verzia("subor").ToString())), "application/octet-stream")
+                    Reply(ctx, If(Podstrcene, File.ReadAllBytes(DataFile(verzia("subor").ToString()))), "application/octet-stream")
+                    Podstrcene = Nothing
                 Case "/api/upozornenia"
                     ' Without a known session the portal sends the browser to its home page, as after a sign-out.
                     Dim c = ctx.Request.Cookies("relacia")

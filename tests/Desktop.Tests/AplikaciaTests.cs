@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -33,15 +34,18 @@ namespace Brirezo
             if (app == null) return;
             // Quit as the menu does; the poll timer is stopped too, since no process end follows here.
             Klikni("Ukončiť Šafár");
-            ((System.Windows.Forms.Timer)typeof(Aplikacia).GetField("casovac", Skryte).GetValue(app)).Stop();
+            Casovac.Stop();
         }
 
         NotifyIcon Ikona { get { return (NotifyIcon)typeof(Aplikacia).GetField("ikona", Skryte).GetValue(app); } }
+        System.Windows.Forms.Timer Casovac { get { return (System.Windows.Forms.Timer)typeof(Aplikacia).GetField("casovac", Skryte).GetValue(app); } }
 
-        void Klikni(string polozka)
+        ToolStripMenuItem Polozka(string text)
         {
-            Ikona.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(i => i.Text == polozka).PerformClick();
+            return Ikona.ContextMenuStrip.Items.OfType<ToolStripMenuItem>().Single(i => i.Text == text);
         }
+
+        void Klikni(string polozka) { Polozka(polozka).PerformClick(); }
 
         static bool Cakaj(Func<bool> podmienka, int sekundy = 30)
         {
@@ -128,6 +132,37 @@ namespace Brirezo
         }
 
         [Fact]
+        public void NewAlertShowsOnTheTimersCheckWithoutAClick()
+        {
+            // A scheduled check holds new alerts back at night (21–07), so the test's clock is put at noon.
+            int h = (12 - DateTime.UtcNow.Hour + 24) % 24;
+            Environment.SetEnvironmentVariable("TZ", "Etc/GMT" + (h > 12 ? "+" + (24 - h) : "-" + h));
+            TimeZoneInfo.ClearCachedData();
+            Prihlas();
+            app = new Aplikacia(true, false);
+            Bublina(() => Klikni(Skontroluj));
+            PridajUpozornenie("u-" + Guid.NewGuid(), "uloha", "Pekáreň Klas", "Dnes o 14:00 porada.", "/kalendar");
+            // The first tick comes 20 s after the start; here at once.
+            Assert.Equal("Na čo nezabudnúť · Pekáreň Klas", Bublina(() => Casovac.Interval = 1).Item1);
+        }
+
+        [Fact]
+        public void SwitchedOffAlertKindIsNotShownAndTheSwitchesAreReadBackAtTheNextStart()
+        {
+            Prihlas();
+            app = new Aplikacia(true, false);
+            Bublina(() => Klikni(Skontroluj));
+            Klikni("Upozornenia: pohyby v banke");
+            PridajUpozornenie("b-" + Guid.NewGuid(), "banka", "Pekáreň Klas", "Prišla platba 80,00 €.", "/banka/pohyby/91");
+            PridajUpozornenie("u-" + Guid.NewGuid(), "uloha", "Kvetinárstvo Ruža", "Zajtra je splatná faktúra.", "/faktury/18");
+            Assert.Equal("Na čo nezabudnúť · Kvetinárstvo Ruža", Bublina(() => Klikni(Skontroluj)).Item1);
+            Dispose();
+            app = new Aplikacia(true, false);
+            Assert.False(Polozka("Upozornenia: pohyby v banke").Checked);
+            Assert.True(Polozka("Upozornenia: termíny a úlohy").Checked);
+        }
+
+        [Fact]
         public void BalloonOfAFailedCheckDoesNotOpenThePreviousAlertsLink()
         {
             Prihlas();
@@ -162,6 +197,17 @@ namespace Brirezo
             Assert.True(okno.IsDisposed);
             Assert.True(skoncila);
             app = null;
+        }
+
+        [Fact]
+        public void WindowComesBackInItsPlaceAndSizeAtTheNextStart()
+        {
+            app = new Aplikacia(false, false);
+            var r = new Rectangle(30, 40, 500, 420);
+            Okno.Bounds = r;
+            Dispose();
+            app = new Aplikacia(false, false);
+            Assert.Equal(r, Okno.Bounds);
         }
 
         [Fact]
@@ -205,15 +251,32 @@ namespace Brirezo
             finally { druhe.Close(); }
         }
 
-        [Fact]
-        public void InstalledCopyDownloadsVerifiesAndReplacesItselfWithTheNewVersion()
+        /// <summary>Installs this build where the program keeps its installed copy and starts it in the background:
+        /// its first tick (after 20 s) checks the version.</summary>
+        static Process SpustiInstalovanu()
         {
             string adresar = Path.GetDirectoryName(Program.InstalExe), bin = Path.GetDirectoryName(typeof(Program).Assembly.Location);
             Directory.CreateDirectory(adresar);
             foreach (var f in new[] { "Brirezo.exe", "Microsoft.Web.WebView2.StandIn.dll" })
                 File.Copy(Path.Combine(bin, f), Path.Combine(adresar, f), true);
-            // Started in the background: the first tick (after 20 s) checks the version.
-            var p = Process.Start(new ProcessStartInfo("mono", "\"" + Program.InstalExe + "\" --na-pozadi --skuska") { UseShellExecute = false });
+            return Process.Start(new ProcessStartInfo("mono", "\"" + Program.InstalExe + "\" --na-pozadi --skuska") { UseShellExecute = false });
+        }
+
+        /// <summary>Ends the started copy and any copy of the installed program that an update started.</summary>
+        static void Zastav(Process p)
+        {
+            if (!p.HasExited) p.Kill();
+            for (int i = 0, id; i < 50 && (id = Proces(Program.InstalExe + "\0")) != 0; i++)
+            {
+                try { Process.GetProcessById(id).Kill(); } catch (ArgumentException) { }
+                Thread.Sleep(100);
+            }
+        }
+
+        [Fact]
+        public void InstalledCopyDownloadsVerifiesAndReplacesItselfWithTheNewVersion()
+        {
+            var p = SpustiInstalovanu();
             try
             {
                 Assert.True(p.WaitForExit(90000), "the installed copy did not quit for the update");
@@ -223,15 +286,21 @@ namespace Brirezo
                 Assert.True(Cakaj(() => { try { return File.ReadAllBytes(Program.InstalExe).SequenceEqual(File.ReadAllBytes(stiahnuta)); } catch (IOException) { return false; } }));
                 Assert.True(Cakaj(() => Proces(Program.InstalExe + "\0--na-pozadi\0--po-aktualizacii") != 0), "not restarted");
             }
-            finally
+            finally { Zastav(p); }
+        }
+
+        [Fact]
+        public void DownloadedUpdateThatDoesNotMatchItsSha256IsRefusedAndDeleted()
+        {
+            StandIn.Portal.Podstrcene = Encoding.UTF8.GetBytes("nie je to Šafár 1.6");
+            var p = SpustiInstalovanu();
+            try
             {
-                if (!p.HasExited) p.Kill();
-                for (int i = 0, id; i < 50 && (id = Proces(Program.InstalExe + "\0")) != 0; i++)
-                {
-                    try { Process.GetProcessById(id).Kill(); } catch (ArgumentException) { }
-                    Thread.Sleep(100);
-                }
+                Assert.True(Cakaj(() => StandIn.Portal.Podstrcene == null, 60), "nothing downloaded");
+                Assert.False(p.WaitForExit(5000), "the installed copy quit to install the damaged update");
+                Assert.False(File.Exists(Path.Combine(Program.DataDir, "aktualizacia", "Brirezo-1.6.exe")));
             }
+            finally { StandIn.Portal.Podstrcene = null; Zastav(p); }
         }
 
         /// <summary>The id of a process whose command line holds the text, or 0.</summary>
