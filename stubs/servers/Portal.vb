@@ -3,6 +3,7 @@
 ' app would). app.brirezo.example: the Google sign-in, a plain stand-in that signs in the seed user without
 ' asking Google, hands the browser back to the program with a one-time code and trades that code for a
 ' session cookie. Seeded from data/portal.json; the version's file lies beside it (the start script puts it there).
+' The sessions outlast a restart of the stand-in, as the portal's own would: each sign-in is kept in data/relacie.txt.
 Imports System.Security.Cryptography
 Imports System.Web.Script.Serialization
 
@@ -12,6 +13,16 @@ Namespace StandIn
         Private ReadOnly Json As New JavaScriptSerializer
         Private ReadOnly Store As Dictionary(Of String, Object) = Json.Deserialize(Of Dictionary(Of String, Object))(File.ReadAllText(DataFile("portal.json")))
         Private ReadOnly Kody As New Dictionary(Of String, String)
+        ''' <summary>Bytes that a test's own call hands in: the next download of the version's file serves them instead,
+        ''' so they don't match the SHA-256 announced for it.</summary>
+        Public Shared Podstrcene As Byte()
+
+        Public Sub New()
+            If Not File.Exists(DataFile("relacie.txt")) Then Return
+            For Each r In File.ReadAllLines(DataFile("relacie.txt"))
+                CType(Store("relacie"), Dictionary(Of String, Object))(r.Split(" "c)(0)) = r.Split(" "c)(1)
+            Next
+        End Sub
 
         Public Function Handle(ctx As HttpListenerContext, body As String) As Boolean Implements IBackend.Handle
             Dim host = ctx.Request.Url.Host
@@ -27,7 +38,8 @@ Namespace StandIn
                             {"sha256", BitConverter.ToString(hash).Replace("-", "").ToLowerInvariant()}}), "application/json")
                     End Using
                 Case verzia("adresa").ToString()
-                    Reply(ctx, File.ReadAllBytes(DataFile(verzia("subor").ToString())), "application/octet-stream")
+                    Reply(ctx, If(Podstrcene, File.ReadAllBytes(DataFile(verzia("subor").ToString()))), "application/octet-stream")
+                    Podstrcene = Nothing
                 Case "/api/upozornenia"
                     ' Without a known session the portal sends the browser to its home page, as after a sign-out.
                     Dim c = ctx.Request.Cookies("relacia")
@@ -56,6 +68,7 @@ Namespace StandIn
                     End If
                     Dim relacia = Guid.NewGuid().ToString("N")
                     relacie(relacia) = Kody(kod)
+                    File.AppendAllText(DataFile("relacie.txt"), relacia & " " & Kody(kod) & vbLf)
                     Kody.Remove(kod)
                     Reply(ctx, Json.Serialize(New Dictionary(Of String, Object) From {
                         {"nazov", "relacia"}, {"cookie", relacia}, {"max_age", 86400}}), "application/json")
