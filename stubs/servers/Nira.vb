@@ -26,7 +26,7 @@ Namespace StandIn
                     Xml1256(ctx, <terminals><%= From c In codes Let t = Data.Elements("terminal").First(Function(x) x.@abb = c)
                                                 Select <terminal><abb><%= c %></abb><en><%= t.@en %></en><fa><%= t.@fa %></fa></terminal> %></terminals>)
                 Case "pcpos/gettravels"
-                    Dim found = travels.Where(Function(t) t.@orig = q("orig") AndAlso t.@dst = q("dst") AndAlso t.@date.Replace("/", "") = q("dat"))
+                    Dim found = travels.Where(Function(t) t.@orig = q("orig") AndAlso t.@dst = q("dst") AndAlso String.Concat(t.@date.Split("/"c).Reverse()) = q("dat"))
                     Json(ctx, New With {.result = New With {.travels = New With {.travel = found.Select(Function(t) TripOf(t)).ToArray()}, .ltr__car = "null"}})
                 Case "pcpos/GetTravels"
                     Dim t = travels.First(Function(x) x.@cd = q("cd"))

@@ -34,7 +34,7 @@ Namespace StandIn
                     Return <r><%= From p In Data.Elements("path") Select <p><o><%= p.@o %></o><d><%= p.@d %></d></p> %></r>.ToString()
                 Case "srvReq"
                     If Not Data.Elements("path").Any(Function(p) p.@o = arg("sCityCode") AndAlso p.@d = arg("dCityCode")) Then Return Failure("no route between these cities")
-                    Return <r><%= From s In services Where s.@src = arg("sCityCode") AndAlso s.@des = arg("dCityCode") AndAlso s.@date.Replace("/", "") = arg("reqDate")
+                    Return <r><%= From s In services Where s.@src = arg("sCityCode") AndAlso s.@des = arg("dCityCode") AndAlso String.Concat(s.@date.Split("/"c).Reverse()) = arg("reqDate")
                                   Select <s><token><%= s.@token %></token><coGroup><%= s.@group %></coGroup><coName><%= s.@company %></coName><Service_No><%= s.@no %></Service_No>
                                              <srcCityId><%= s.@src %></srcCityId><srcCityName><%= s.@srcName %></srcCityName><desCityId><%= s.@des %></desCityId><desCityName><%= s.@desName %></desCityName>
                                              <Depart_Date><%= s.@date %></Depart_Date><Depart_Time><%= s.@time %></Depart_Time><Bus_Type><%= s.@busType %></Bus_Type>
