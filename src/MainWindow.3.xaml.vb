@@ -15,8 +15,8 @@ Partial Public Class MainWindow
     Private TravelNex As Integer
 
     ''' <summary>
-    ''' Runs only once Load is True. Each press moves TravelNex by one step and then redraws
-    ''' Patients at the new position.
+    ''' Runs only once Load is True. Each press moves the patient list's page (Countercz) one step,
+    ''' back for ImaPre and forward for ImaNext, and then redraws the list at the new position.
     ''' </summary>
     Private Sub TravelNexPre_Down(ByVal sender As Image, ByVal e As EventArgs)
 
@@ -24,11 +24,11 @@ Partial Public Class MainWindow
 
 
             If sender.Name = "ImaPre" Then
-                Countercz += 1
+                Countercz -= 1
 
                 ImaPre.Visibility = Windows.Visibility.Visible
             ElseIf sender.Name = "ImaNext" Then
-                Countercz -= 1
+                Countercz += 1
             End If
 
 

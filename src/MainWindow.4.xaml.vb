@@ -65,6 +65,8 @@ Partial Public Class MainWindow
             End If
         End If
 
+        ' The home tiles are shown on the home screen only (BackToHome shows them again).
+        HomeMenu.Visibility = Visibility.Hidden
         ' The tapped control's name is recorded before the canvas tiles are cleared.
         CurrentIma = sender.Name
 

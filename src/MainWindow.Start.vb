@@ -17,6 +17,7 @@ Partial Public Class MainWindow
             Panel.SetZIndex(overlay, 40)
             MyGrid.Children.Add(overlay)
         Next
+        InfoGrid.IsHitTestVisible = False ' the info rows only show the choices made: taps go to the page under them
         HintIma_Hand = NewImage(0, 0, 120, 120, "HintIma_Hand", "Images\Hand.png")
         HintCan_.Children.Add(HintIma_Hand)
         AddQuestion()
@@ -53,7 +54,8 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Takes the page, the tiles and the hints off the screen and resets the idle state; a message being shown stays.
+    ''' Takes the page, the tiles and the hints off the screen, shows the home tiles and resets the idle state; a message
+    ''' being shown stays.
     ''' With SelectList the reset button stays on the home screen, as Circle_Down shows it after every menu tap: on a
     ''' ticket kiosk it starts the purchase (the terminal page).
     ''' </summary>
@@ -63,6 +65,7 @@ Partial Public Class MainWindow
         For Each item As UIElement In {HintGrid, QuesGrid, InfoGrid, HintCan_, PageTxt, ImaPre, ImaNex, ReturnIma, ResetIma}
             item.Visibility = Visibility.Hidden
         Next
+        HomeMenu.Visibility = Visibility.Visible
         If Constants.LocalSetting.PaymentMethod = Constants.PaymentMethodType.SelectList Then ResetIma.Visibility = Visibility.Visible
         ThreadActive = False
         NullCount = 0

@@ -11,16 +11,17 @@ Public Module TextBoxFactory
     End Enum
 
     ''' <param name="text">the text, or the id of a hidden text</param>
+    ''' <param name="layer">the text's Panel.ZIndex: 10 lays it over the picture it names</param>
     ''' <param name="style">a TextBoxStyle, or the font family that overrides <paramref name="font"/></param>
     Public Function NewTextBox(left As Double, top As Double, width As Double, height As Double, text As Object, name As Object, font As String, size As Double,
                                align As TextAlignment, brush As Media.Brush, Optional scaled As Boolean = True, Optional flow As FlowDirection = FlowDirection.LeftToRight,
-                               Optional padding As Integer = 0, Optional wrap As TextWrapping = TextWrapping.NoWrap, Optional style As Object = TextBoxStyle.Normal,
+                               Optional layer As Integer = 0, Optional wrap As TextWrapping = TextWrapping.NoWrap, Optional style As Object = TextBoxStyle.Normal,
                                Optional bold As Boolean = False) As TextBox
         Dim kx As Double = If(scaled, ScreenRatio.ResolutionX, 1)
         Dim ky As Double = If(scaled, ScreenRatio.ResolutionY, 1)
         Dim box As New TextBox With {.Text = If(TypeOf text Is Integer, HiddenText.Token(text), CStr(text)), .Name = ElementName(name),
             .Width = width * kx, .Height = height * ky, .Margin = New Thickness(left * kx, top * ky, 0, 0), .FontSize = size * kx,
-            .TextAlignment = align, .Foreground = brush, .FlowDirection = flow, .Padding = New Thickness(padding), .TextWrapping = wrap,
+            .TextAlignment = align, .Foreground = brush, .FlowDirection = flow, .TextWrapping = wrap,
             .VerticalAlignment = VerticalAlignment.Top, .HorizontalAlignment = HorizontalAlignment.Center,
             .Background = Media.Brushes.Transparent, .BorderThickness = New Thickness(0), .IsReadOnly = True, .Focusable = False, .IsHitTestVisible = False}
         If TypeOf style Is Media.FontFamily Then
@@ -30,6 +31,7 @@ Public Module TextBoxFactory
         End If
         If Not String.IsNullOrEmpty(font) Then box.FontFamily = New Media.FontFamily(font)
         If bold Then box.FontWeight = FontWeights.Bold
+        Panel.SetZIndex(box, layer)
         Return box
     End Function
 
