@@ -278,10 +278,10 @@ Public Class SelectTravelPage
                         Box.Children.Add(NewTextBox(300, Amount + 45, 200, 50, MainWindow.PriceType, "", "Word Article", 20, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                         Box.Children.Add(NewTextBox(150, Amount, 200, 50, Travels(i).MoveTime.Hour.ToString("00") + ":" + Travels(i).MoveTime.Minute.ToString("00"), "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                         Box.Children.Add(NewTextBox(150, Amount + 50, 200, 50, "حرکت", "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
-                        ' A date starting with "12" or "13" is read as year/month/day, so
+                        ' A date whose first part has four digits is read as year/month/day, so
                         ' "1403/06/25" shows "06/25". Otherwise the first part is taken as the
                         ' day, so "25-06-2024" shows "06/25". At least three parts are required.
-                        If Travels(i).MoveDate.Substring(0, 2) = "13" Or Travels(i).MoveDate.Substring(0, 2) = "12" Then
+                        If Travels(i).MoveDate.Split("/"c, "-"c)(0).Length = 4 Then
                             Box.Children.Add(NewTextBox(30, Amount + 50, 200, 50, Travels(i).MoveDate.Split("/"c, "-"c)(1) + "/" + Travels(i).MoveDate.Split("/"c, "-"c)(2), "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
                         Else
                             Box.Children.Add(NewTextBox(30, Amount + 50, 200, 50, Travels(i).MoveDate.Split("/"c, "-"c)(1) + "/" + Travels(i).MoveDate.Split("/"c, "-"c)(0), "", "Word Article", 22, TextAlignment.Right, Brushes.Black, True, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False))
