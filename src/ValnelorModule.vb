@@ -1023,9 +1023,7 @@ ReVerify:
                     If xmlDoc.ChildNodes(0).ChildNodes(j).Name = "VerifyID" Then
                         _Travel.VerifyID = xmlDoc.ChildNodes(0).ChildNodes(j).InnerText
                     ElseIf xmlDoc.ChildNodes(0).ChildNodes(j).Name = "TPrice" Then
-                        ' Price takes the reply's total TPrice as it is, without dividing by the
-                        ' seat count.
-                        _Travel.Price = xmlDoc.ChildNodes(0).ChildNodes(j).InnerText
+                        _Travel.Price = xmlDoc.ChildNodes(0).ChildNodes(j).InnerText / _Travel.SelectedSeats.Length
                     End If
                 Next
                 _Travel.OrderChanel = OrderChanel.SMS

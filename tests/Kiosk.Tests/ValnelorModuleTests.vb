@@ -95,9 +95,10 @@ Public Class ValnelorModuleTests
         Dim sold As Travel
         Dim h2 = Sub(t As Travel) sold = t
         AddHandler ValnelorModule.SMSTicketReserved, h2
-        ValnelorModule.SaleSMSReserve(New Travel With {.ReserveNo = "4455"})
+        ValnelorModule.SaleSMSReserve(found)
         RemoveHandler ValnelorModule.SMSTicketReserved, h2
         Assert.Equal("V900", sold.VerifyID)
+        Assert.Equal(2000000UI, sold.Price)
     End Sub
 
     <Fact>
