@@ -128,7 +128,7 @@ Partial Public Class MainWindow
                     ' Each selected item is an index into the per-paraclinic lists (accounts,
                     ' rates, names, purchase IDs).
                     Dim ParacinicIndex As Integer = CInt(curPatient.SelectedItems(iCnt))
-                    titleInvoice &= If(curPatient.PosAccountNos(ParacinicIndex) Is Nothing, "", curPatient.PosAccountNos(ParacinicIndex)) & ")"
+                    titleInvoice &= If(curPatient.PosAccountNos IsNot Nothing AndAlso curPatient.PosAccountNos.Count > ParacinicIndex AndAlso curPatient.PosAccountNos(ParacinicIndex) IsNot Nothing AndAlso curPatient.PosAccountNos(ParacinicIndex).Replace(" ", "") <> "", curPatient.PosAccountNos(ParacinicIndex), "") & ")"
                     ' The total includes every selected rate, whether or not its account is routed
                     ' anywhere.
                     TotalAmount += curPatient.ENDRates(ParacinicIndex)
