@@ -390,22 +390,23 @@ Public Class EvveroModule
         FindPatient(Function(ws) ws.GetPatientInfoByNationalCode(o))
     End Sub
 
-    ''' <summary>Thread entry point: the patient of the encounter whose code the barcode holds.</summary>
+    ''' <summary>Thread entry point: the encounter whose code the barcode holds, with its patient.</summary>
     Public Sub ReadBarcode(ByVal o As Object)
-        FindPatient(Function(ws) ws.GetPatientInfoByEncounterID(o))
+        FindPatient(Function(ws) ws.GetPatientInfoByEncounterID(o), o)
     End Sub
 
     ''' <summary>
     ''' Looks the patient up through the patient service and raises PatientDataRecieved once, with the
-    ''' first encounter that still has an amount to pay, or with Error set.
+    ''' first encounter that still has an amount to pay (the encounter EncounterID, when given, if it
+    ''' has), or with Error set.
     ''' </summary>
-    Private Sub FindPatient(ByVal Lookup As Func(Of Brirezo.EvveroPatient.PatientServiceClient, Brirezo.EvveroPatient.PatientInfoObject))
+    Private Sub FindPatient(ByVal Lookup As Func(Of Brirezo.EvveroPatient.PatientServiceClient, Brirezo.EvveroPatient.PatientInfoObject), Optional ByVal EncounterID As Object = Nothing)
         Dim ItemPatient As New MelriLioModule.Patient
         Try
             Dim PatientInfoObj As Brirezo.EvveroPatient.PatientInfoObject = Lookup(New Brirezo.EvveroPatient.PatientServiceClient)
             Dim Encounter As Brirezo.EvveroPatient.EncounterInfoObject = Nothing
             If PatientInfoObj IsNot Nothing AndAlso PatientInfoObj.EncounterInfoObject IsNot Nothing Then
-                Encounter = PatientInfoObj.EncounterInfoObject.FirstOrDefault(Function(x) x.Mandeh > 0)
+                Encounter = PatientInfoObj.EncounterInfoObject.FirstOrDefault(Function(x) x.Mandeh > 0 AndAlso (EncounterID Is Nothing OrElse x.EncounterID = EncounterID))
             End If
             If Encounter Is Nothing Then
                 Dim Message As String = PatientInfoObj?.ResObject?.ResultMessage

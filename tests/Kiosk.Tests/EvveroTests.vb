@@ -43,6 +43,12 @@ Public Class EvveroTests
         Assert.Equal("patient not found", Lookup(Sub(ra) ra.ReadBarcode("1234")).Error)
     End Sub
 
+    ''' <summary>A scanned visit is the one billed: a paid one has nothing left to pay, though its patient has another visit to pay.</summary>
+    <Fact>
+    Public Sub ScannedPaidVisitHasNothingToPay()
+        Assert.Equal("لیست داده خالی بود.", Lookup(Sub(ra) ra.ReadBarcode("9002")).Error)
+    End Sub
+
     ''' <summary>The payment after the POS is recorded once: the encounter is then paid, so a second one fails.</summary>
     <Fact>
     Public Sub PaymentIsRecordedOnce()
