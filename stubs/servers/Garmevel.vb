@@ -36,7 +36,7 @@ Namespace StandIn
                     Dim t = Data.Elements("travel").FirstOrDefault(Function(x) x.@moveCode = s.<moveCode>.Value)
                     Dim codes = Regex.Matches(s.<passengers>.Value, "nationalCode\$\$(\d+)\$\$").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
                     If t Is Nothing OrElse CInt(t.@capacity) < codes.Count Then
-                        result = "[]"
+                        result = If(t Is Nothing, "Not_Found", "noCapacity")
                     Else
                         t.@capacity = CInt(t.@capacity) - codes.Count
                         result = json.Serialize(codes.Select(Function(c)

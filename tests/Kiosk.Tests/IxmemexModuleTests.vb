@@ -126,4 +126,9 @@ Public Class IxmemexModuleTests
         IxmemexModule.SaleCancel(r)
         Assert.Equal("", Reserve(Config.ServerType.JSP, ferry, "0098765433").Error)
     End Sub
+
+    <Fact>
+    Public Sub ZennetroReservationBeyondThePlacesIsRefused()
+        Assert.Equal("Ixmemex_00016", Reserve(Config.ServerType.Zennetro, New Travel With {.MoveCode = "502"}, "0012345678", "0012345679", "0012345670").Error)
+    End Sub
 End Class
