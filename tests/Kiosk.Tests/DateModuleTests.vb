@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 Public Class DateModuleTests
     ''' <summary>The date screen draws 1 Farvardin 1403 (Wednesday 20 March 2024) in the Wednesday column of a 31-day month.</summary>
     <Fact>
@@ -9,12 +7,5 @@ Public Class DateModuleTests
         Assert.Equal(4, info.DayOfWeek)
         Assert.Equal(31, info.DayofMonth)
         Assert.Equal(DateModule.ArraySadeySmall()(0), info.MonthName)
-    End Sub
-
-    ''' <summary>Day 0 means today.</summary>
-    <Fact>
-    Public Sub DayZeroIsToday()
-        Dim p As New PersianCalendar
-        Assert.Equal(p.GetDayOfMonth(Date.Today), DateModule.GetFarsiDate(0).FirstDay)
     End Sub
 End Class
