@@ -2,8 +2,8 @@
 ' names that the kiosk's "Settings.*" keys (src/App.config) give: sign-in (POST authenticate) hands out a
 ' session id that the other requests send as "Authorization: Bearer <id>"; then (GET) cities, routes,
 ' availability/<origin>/<destination>/<yyyy-MM-dd> (the trips of that route, which run every day at their
-' time, with their free seats and fee), availability/<trip code> (that trip's seats, taken by a man or a
-' woman or empty) and verify (POST {"moveCode":...}: a trip it holds), from data/brirezo724.xml.
+' time, with their free seats and fee) and availability/<trip code> (that trip's seats, taken by a man or a
+' woman or empty), from data/brirezo724.xml.
 Imports System.Web.Script.Serialization
 
 Namespace StandIn
@@ -35,10 +35,6 @@ Namespace StandIn
                 Else
                     answer = Data.Elements("trip").Where(Function(t) t.@code = part(1)).Select(Function(t) New Dictionary(Of String, Object) From {{"code", t.@code}, {"seats", Seats(t)}})
                 End If
-            ElseIf route = "verify" Then
-                Dim code = New JavaScriptSerializer().Deserialize(Of Dictionary(Of String, String))(body)("moveCode")
-                If Not Data.Elements("trip").Any(Function(t) t.@code = code) Then Reply(ctx, "no such trip", "text/plain", 404) : Return True
-                answer = New Dictionary(Of String, String) From {{"code", code}, {"status", "verified"}}
             Else
                 Return False
             End If
