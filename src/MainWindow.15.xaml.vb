@@ -195,9 +195,11 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{BLOODGROUP}", "")
             ticketHTML = ticketHTML.Replace("{RECEPTIONDATE}", SelectedPatient.ReceptionDate)
             ticketHTML = ticketHTML.Replace("{RECEPTIONTIME}", SelectedPatient.ReceptionTime)
-            ticketHTML = ticketHTML.Replace("{TERMINALNO}", SelectedPatient.PaymentData.TerminalID)
-            ticketHTML = ticketHTML.Replace("{RRN}", SelectedPatient.PaymentData.RRN)
-            ticketHTML = ticketHTML.Replace("{CARDNO}", SelectedPatient.PaymentData.CardNumber)
+            ' Terminal, RRN and card number come from the c202edd1fde82ba225f60806dbebde796 field,
+            ' not from SelectedPatient.
+            ticketHTML = ticketHTML.Replace("{TERMINALNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.TerminalID)
+            ticketHTML = ticketHTML.Replace("{RRN}", c202edd1fde82ba225f60806dbebde796.PaymentData.RRN)
+            ticketHTML = ticketHTML.Replace("{CARDNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.CardNumber)
             ticketHTML = ticketHTML.Replace("{AMOUNT}", SelectedPatient.Amount.ToString("#,#"))
             ticketHTML = ticketHTML.Replace("{PATIENTNAME}", SelectedPatient.FirstName & " " & SelectedPatient.LastName)
             ticketHTML = ticketHTML.Replace("{INSURANCENAME}", SelectedPatient.InsuranceName)
