@@ -122,8 +122,8 @@ Partial Public Class GardaBexModule
                 For indexO As Integer = 0 To dataList.Length - 1
                     Dim tmpP As New MelriLioModule.Patient
                     For index As Integer = 0 To dataList(indexO).Split(",").Length - 1
-                        ' Keys are matched together with their surrounding quote, brace or escape
-                        ' text, so each field must appear in exactly that form to be picked up.
+                        ' Keys are matched together with the text just before them: the escape text and
+                        ' quote of ReceptionCode, the quote of the others, so each must appear in that form.
                         If dataList(indexO).Split(",")(index).Split(":")(0).Contains("\u200f""ReceptionCode") Then
                             tmpP.ReceptionCode = dataList(indexO).Split(",")(index).Split(":")(1)
                         ElseIf dataList(indexO).Split(",")(index).Split(":")(0).Contains("""FirstName") Then
