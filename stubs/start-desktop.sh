@@ -2,7 +2,8 @@
 # Starts the tray program here, under Mono and Xvfb, with its stand-ins: the two HTTPS hosts that its code names
 # (app.portal.example, app.brirezo.example) are answered by the stand-in server (stubs/servers, back end Portal.vb)
 # on 127.0.0.1:443 through a hosts entry and a self-signed certificate that Mono trusts (cert-sync).
-# The program is installed where it expects its installed copy, and the stand-in serves that build as version 1.6.
+# The program is installed where it expects its installed copy, and the stand-in serves as version 1.6 a copy of it
+# built with its version set to 1.6, so the program updates once and the 1.6 copy then finds itself up to date.
 # When no session is saved, it signs in through the stand-in's Google sign-in, as the browser would hand it back.
 # `stubs/start-desktop.sh setup` only prepares the machine (hosts entry, certificate): the tests need that too.
 set -euo pipefail
@@ -27,7 +28,13 @@ data="${XDG_DATA_HOME:-$HOME/.local/share}"
 inst="$data/Programs/Brirezo"
 mkdir -p "$inst"
 cp "$out"/*.exe "$out"/*.dll "$out"/*.config "$inst"/
-cp "$out/Brirezo.exe" stubs/servers/bin/Debug/net48/data/Brirezo-1.6.exe
+# The served copy is built from a temporary copy of the sources, with every 1.5 the code names set to 1.6.
+kopia=$(mktemp -d)
+tar -c --exclude=bin --exclude=obj src/Desktop stubs/WebView2 | tar -x -C "$kopia"
+sed -i 's/1\.5/1.6/g' "$kopia"/src/Desktop/*.cs "$kopia"/src/Desktop/Desktop.csproj
+dotnet build "$kopia/src/Desktop" -nologo -v q
+cp "$kopia/$out/Brirezo.exe" stubs/servers/bin/Debug/net48/data/Brirezo-1.6.exe
+rm -rf "$kopia"
 mono stubs/servers/bin/Debug/net48/StandInServers.exe --port 8767 --https-hosts app.portal.example,app.brirezo.example &
 server=$!
 # The stand-ins stay while a copy of the program runs: an update quits the copy started here, and the downloaded one
