@@ -89,7 +89,7 @@ Public Class IxmemexModuleTests
     End Sub
 
     <Fact>
-    Public Sub ZennetroReservationIssuesTicketsThatTheVerifyPays()
+    Public Sub ZennetroReservationIssuesTicketsThatTheVerifyAccepts()
         Dim r = Reserve(Config.ServerType.Zennetro, New Travel With {.MoveCode = "502"}, "0012345678", "0012345679")
         Assert.Equal("", r.Error)
         Assert.Equal(3000000, r.TPrice)
