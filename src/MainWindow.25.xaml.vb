@@ -129,8 +129,8 @@ Partial Public Class MainWindow
         If thePatientsDataResp IsNot Nothing AndAlso thePatientsDataResp.Count = 1 AndAlso thePatientsDataResp(0).Error <> "" Then
             MsgShow("اطلاعات طرف قرارداد در خواندن اطلاعات با مشکل مواجه شده است : " + thePatientsDataResp(0).Error, True, MsgBoxStyle.Exclamation, "خطا", 0)
         Else
-            ' OnPatientsDataReceived clears listPatientData before dispatching, so every new
-            ' response removes the previous page's tiles first.
+            ' OnPatientsDataReceived and TravelNexPre_Down clear listPatientData before calling, so
+            ' every new response and every page turn removes the previous page's tiles and names first.
             If listPatientData Is Nothing Then
 
                 ' Matches are collected first and removed afterwards because removing from
@@ -146,7 +146,7 @@ Partial Public Class MainWindow
                 Next
                 Dim patientTxt = New List(Of TextBox)
                 For Each t In MainCanvas.Children.OfType(Of TextBox)()
-                    If t.Name.Contains("photo") Then ' find textboxes with "photo" name
+                    If t.Name.Contains("titel") Then ' find textboxes with "titel" name
                         patientTxt.Add(t)
                     End If
                 Next
@@ -166,8 +166,9 @@ Partial Public Class MainWindow
                 NextEnabled = False
             End If
 
-            For i As Integer = 0 To ImagEnd - 1
-                ' Tile i of page Countercz maps to patient Countercz*60 + i.
+            For i As Integer = 0 To Math.Min(ImagEnd, thePatientsDataResp.Length - Countercz * ImagEnd) - 1
+                ' Tile i of page Countercz maps to patient Countercz*60 + i; the last page draws only
+                ' the patients left.
                 Dim index As Integer = Countercz * PageNum * 3 + i
 
                 Dim bitPatient As BitmapImage = LoadBitmap("/Images/nouser.png", True) ' declare BitmapImage variable and set it to nouser.png image
@@ -205,21 +206,23 @@ Partial Public Class MainWindow
             Next
 
             If NextEnabled = True Then
-                ' With 150 patients, 150\60 = 2, so Next shows on pages 1 and 2 and not on page 3.
-                If Countercz < thePatientsDataResp.Length \ ImagEnd Then
+                ' With 150 patients, (150 - 1)\60 = 2, so Next shows on pages 1 and 2 and not on page 3.
+                ' Each arrow is hidden where there is no page in its direction.
+                If Countercz < (thePatientsDataResp.Length - 1) \ ImagEnd Then
                     ImaNex.Visibility = Windows.Visibility.Visible
+                Else
+                    ImaNex.Visibility = Windows.Visibility.Hidden
                 End If
-                If Countercz > 0 Then ImaPre.Visibility = Windows.Visibility.Visible
+                If Countercz > 0 Then ImaPre.Visibility = Windows.Visibility.Visible Else ImaPre.Visibility = Windows.Visibility.Hidden
 
                 PageTxt.Visibility = Windows.Visibility.Visible
                 ' For 150 patients the label reads "1از3".
-                PageTxt.Text = Countercz + 1 & "از" & thePatientsDataResp.Length \ ImagEnd + 1
+                PageTxt.Text = Countercz + 1 & "از" & (thePatientsDataResp.Length - 1) \ ImagEnd + 1
             End If
 
         End If
 
-        ' The list is kept even on the error path. A later call made without
-        ' OnPatientsDataReceived keeps the existing tiles.
+        ' The list is kept even on the error path; TravelNexPre_Down draws its pages from it.
         listPatientData = thePatientsDataResp ' send thePatientsDataResp data to listPatientData
     End Sub
 

@@ -32,7 +32,10 @@ Partial Public Class MainWindow
             End If
 
 
-            PatientsDataFinished(listPatientData)
+            ' Cleared as a new list clears it, so the previous page's tiles and names are taken off.
+            Dim thePatients = listPatientData
+            listPatientData = Nothing
+            PatientsDataFinished(thePatients)
 
         End If
 
