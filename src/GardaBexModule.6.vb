@@ -84,14 +84,14 @@ Partial Public Class GardaBexModule
                     aA.DiscountRate += ac(j).Split(":")(1)
                 ElseIf ac(j).Split(":")(0).Contains("ENDRates") Then
                     aA.ENDRate += ac(j).Split(":")(1)
-                ElseIf ac(j).Split(":")(0).Contains("ScheduleCode") Then
+                ElseIf ac(j).Split(":")(0).Contains("ScheduleCode") AndAlso Not ac(j).Split(":")(0).Contains("ScheduleCodes") Then
                     aA.ScheduleCode = ac(j).Split(":")(1)
                     aA.ParaclinicReceptionCode = ac(j).Split(":")(1)
                 ElseIf ac(j).Split(":")(0).Contains("Doctor") Then
                     aA.Doctor = ac(j).Split(":")(1)
                 ElseIf ac(j).Split(":")(0).Contains("ScheduleCodes") Then
                     If ac(j).Contains("321|8717") Or ac(j).Contains("321|8724") Or ac(j).Contains("321|7954") Then
-                        ac(j) = ac(j).Replace("EndRate", "EndRates").Replace(";", "").Replace("¦", "")
+                        ac(j) = ac(j).Replace("EndRate", "EndRates").Replace("¦", "")
                         Dim abc = ac(j).Replace("#", "").Replace("¥", "")
                         Dim ads As String = abc.Split(New String() {"EndRates"}, StringSplitOptions.RemoveEmptyEntries)(1)
                         Dim acv = ads.Split(";")
@@ -115,6 +115,7 @@ Partial Public Class GardaBexModule
                 End If
             Next
         Next
+        Return aA
     End Function
 End Class
 End Namespace
