@@ -103,10 +103,10 @@ Partial Public Class GardaBexModule
                 Try
                     postData = sr.ReadToEnd()
                 Catch ex As Exception
-                    ' A failed read only shows a message, and parsing still runs on whatever was
-                    ' read.
+                    ' A failed read shows a message and is passed on to the outer handler.
                     MsgBox("خطا در دریافت اطلاعات " &
                         ex.ToString)
+                    Throw
                 Finally
                     If Not sr Is Nothing Then
                         CType(sr, IDisposable).Dispose()
