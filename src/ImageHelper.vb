@@ -16,11 +16,10 @@ Public Class ImageHelper
     End Function
     Public Shared Function ImageFromBase64String(ByVal base64 As String)
         ' Invalid base64 text throws FormatException before any image is read.
-        Using m As New MemoryStream(Convert.FromBase64String(base64))
-            Dim imgResult As Image = Image.FromStream(m)
-            m.Close()
-            Return imgResult
-        End Using
+        ' The stream stays open for the image's lifetime, as GDI+ reads from it lazily.
+        Dim m As New MemoryStream(Convert.FromBase64String(base64))
+        Dim imgResult As Image = Image.FromStream(m)
+        Return imgResult
     End Function
 
 End Class
