@@ -108,7 +108,7 @@ Partial Public Class MainWindow
                         ' Start passes the patient object as the thread parameter, so the worker
                         ' method must take a single Object.
                         da2_thread.Start(c202edd1fde82ba225f60806dbebde796)
-                        MsgShow(ThreadActive & " کد تراکنش " &
+                        MsgShow(c202edd1fde82ba225f60806dbebde796.PatientCode & " کد تراکنش " &
                                    PosResponse.RRN, False, MsgBoxStyle.Exclamation, "", 0)
                     End If
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.KBS Then
