@@ -27,24 +27,22 @@ Partial Public Class MainWindow
 
 
             If TravelInfo.OriginName IsNot Nothing Then
-                OriginPlace = ""
-                DestinationPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
+                OriginPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
             ElseIf TravelInfo.OriginCode IsNot Nothing Then
                 Dim indexOrigin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.OriginCode)
 
                 OriginPlace = ""
                 If indexOrigin > -1 Then
-                    DestinationPlace = Terminals(indexOrigin).CityName_Fa
+                    OriginPlace = Terminals(indexOrigin).CityName_Fa
                 End If
             End If
 
             If TravelInfo.DestinName IsNot Nothing Then
-                OriginPlace = ""
-                DestinationPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
+                DestinationPlace = If(TravelInfo.DestinName Is Nothing, "", TravelInfo.DestinName)
             ElseIf Not TravelInfo.DestinCode Is Nothing Then
                 Dim indexDestin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.DestinCode)
 
-                OriginPlace = ""
+                DestinationPlace = ""
                 If indexDestin > -1 Then
                     DestinationPlace = Terminals(indexDestin).CityName_Fa
                 End If
@@ -86,7 +84,7 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{COMPANYNAME}", If(TravelCurrentInfo Is Nothing, "", TravelInfo.LineCoName))
             ticketHTML = ticketHTML.Replace("{ISSUEDATE}", TravelInfo.IssueDate)
             ticketHTML = ticketHTML.Replace("{ISSUETIME}", TravelInfo.IssueTime)
-            ticketHTML = ticketHTML.Replace("{ORIGANDDESTIN}", TravelInfo.OriginName & " - " & TravelInfo.DestinName)
+            ticketHTML = ticketHTML.Replace("{ORIGANDDESTIN}", OriginPlace & " - " & DestinationPlace)
             ' The "#,#" format groups thousands with the current culture's separator, e.g. 1234567
             ' becomes "1,234,567". A value of 0 gives an empty string, not "0".
             ticketHTML = ticketHTML.Replace("{PRICE}", TravelInfo.Price.ToString("#,#"))
@@ -110,6 +108,7 @@ Partial Public Class MainWindow
             ' Image.FromFile keeps the file open while the Image object is alive.
             Dim image As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeVeryimportant)
             Dim imageInBase64 As String = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+            image.Dispose()
 
             ticketHTML = ticketHTML.Replace("{IMPORTANTCODE}", imageInBase64)
 
@@ -123,20 +122,24 @@ Partial Public Class MainWindow
                 image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeIran)
             End If
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
+            image.Dispose()
             ticketHTML = ticketHTML.Replace("{LINECOMLOGO}", imageInBase64)
 
             Dim barcode As System.Drawing.Image
             barcode = GenerateBarCode39(TravelInfo.TicketNo, 300, 60, False)
 
             imageInBase64 = ImageHelper.ImageToBase64String(barcode, ImageFormat.Jpeg)
+            barcode.Dispose()
             ticketHTML = ticketHTML.Replace("{TICKETNOBARCODE}", imageInBase64)
 
             image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeLogo)
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
+            image.Dispose()
             ticketHTML = ticketHTML.Replace("{LOGOAJA}", imageInBase64)
 
             image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeBusinessman)
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
+            image.Dispose()
             ticketHTML = ticketHTML.Replace("{BUSINESSMAN}", imageInBase64)
             webBrowserForPrinting.DocumentText = ticketHTML
             ' Invoke is synchronous: it returns only after DoEvents has run on the
@@ -222,6 +225,7 @@ Partial Public Class MainWindow
 
             Dim image As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeMelriLioLogo)
             Dim imageInBase64 As String = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+            image.Dispose()
 
             ticketHTML = ticketHTML.Replace("{LINECOMLOGO}", imageInBase64)
 
