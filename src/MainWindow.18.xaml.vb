@@ -57,9 +57,10 @@ Partial Public Class MainWindow
             Dim txtBarcodeMain0 = "<div class=""BarcodeText"">" & retStr.Split(New String() {"<div class=""BarcodeText"">", "</div>"}, StringSplitOptions.None)(1) & "</div>"
             Dim txtBarcode = ""
             tt = tt.Replace(txtBarcodeMain0, txtBarcode)
-            Dim image1 As System.Drawing.Image = System.Drawing.Image.FromFile(System.AppDomain.CurrentDomain.BaseDirectory & "Logo\logojpg.jpg")
-            Dim m_strBase64 As String = ImageHelper.ImageToBase64String(image1, System.Drawing.Imaging.ImageFormat.Jpeg)
-            tt = tt.Replace("$$MainImage$$", m_strBase64)
+            Using image1 As System.Drawing.Image = System.Drawing.Image.FromFile(System.AppDomain.CurrentDomain.BaseDirectory & "Logo\logojpg.jpg")
+                Dim m_strBase64 As String = ImageHelper.ImageToBase64String(image1, System.Drawing.Imaging.ImageFormat.Jpeg)
+                tt = tt.Replace("$$MainImage$$", m_strBase64)
+            End Using
             Dim baseXaml = tt
             For j As Integer = 0 To GeneralModule.AppSettings.ReceiptCopies - 1
                 If j = 0 Then
