@@ -89,9 +89,11 @@ Partial Public Class MainWindow
             ' reports it.
             Dim cut As String = "<tr class=""star1"">" & str.Split(New String() {"<tr class=""star1"">", "</tr>"}, StringSplitOptions.None)(1) & "</tr>"
             str1 = str1.Replace(cut, "")
-            Dim image = Drawing.Image.FromFile(
+            Dim imgbase64 As String
+            Using image = Drawing.Image.FromFile(
                 AppDomain.CurrentDomain.BaseDirectory & "sylerio_logo_blue.png")
-            Dim imgbase64 As String = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+                imgbase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+            End Using
             str1 = str1.Replace("{LogoImage}", imgbase64)
             Dim str2 As String = str1
             ' Each copy gets its own barcode label. From the fourth copy on, str1 is not
@@ -168,9 +170,11 @@ Partial Public Class MainWindow
                 TrRows &= TrRow
             Next
             str1 = str1.Replace(cut, TrRows)
-            Dim image = Drawing.Image.FromFile(
+            Dim imgbase64 As String
+            Using image = Drawing.Image.FromFile(
                 AppDomain.CurrentDomain.BaseDirectory & "sylerio_logo_blue.png")
-            Dim imgbase64 As String = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+                imgbase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+            End Using
             str1 = str1.Replace("{LogoImage}", imgbase64)
             Dim str2 As String = str1
             For i = 0 To Tools.Config.PrintCopies - 1
