@@ -67,9 +67,9 @@ Partial Public Class MainWindow
             ' event.
             timeline = New MediaTimeline(New Uri(AppDomain.CurrentDomain.BaseDirectory & SelectedFilm))
             player = New MediaPlayer()
-            clock = timeline.CreateClock()
             timeline.RepeatBehavior = RepeatBehavior.Forever
             timeline.AutoReverse = True
+            clock = timeline.CreateClock()
             player.Clock = clock
             video.Rect = New Rect(0, 0, 300, 200)
             ' The same VideoDrawing stays inside the window background brush, so swapping its
