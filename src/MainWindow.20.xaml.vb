@@ -77,6 +77,7 @@ Partial Public Class MainWindow
             Dim imgBase64String As String
             img = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & ProjectSetting.FileAddress.RelativePath.SignImage)
             imgBase64String = ImageHelper.ImageToBase64String(img, Drawing.Imaging.ImageFormat.Jpeg)
+            img.Dispose()
             tempHolder = tempHolder.Replace(KeyWord.SignImage, imgBase64String)
 
             charindex = 38
@@ -84,6 +85,7 @@ Partial Public Class MainWindow
             If System.IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory & ProjectSetting.FileAddress.RelativePath.CheckImage) Then
                 img = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & ProjectSetting.FileAddress.RelativePath.CheckImage)
                 imgBase64String = ImageHelper.ImageToBase64String(img, Drawing.Imaging.ImageFormat.Jpeg)
+                img.Dispose()
                 tempHolder = tempHolder.Replace(KeyWord.CheckImage, imgBase64String)
             Else
                 ' The placeholder is blanked when no check image exists, so it never appears in
