@@ -36,8 +36,10 @@ Partial Public Class MainWindow
             webBrowserForPrinting.ScriptErrorsSuppressed = False
 
 
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "\Resources\logo.jpg")
-            Dim base64 As String = ImageHelper.ImageToBase64String(img, ImageFormat.Jpeg)
+            Dim base64 As String
+            Using img As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "\Resources\logo.jpg")
+                base64 = ImageHelper.ImageToBase64String(img, ImageFormat.Jpeg)
+            End Using
             ' Only the literal tokens [logo] and [trackingCode] are replaced; a template without
             ' them is printed unchanged.
             html = html.Replace("[logo]", base64)
