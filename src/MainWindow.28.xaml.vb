@@ -33,7 +33,11 @@ Partial Public Class MainWindow
     Sub PrintDocumentModuleCallback(browser As System.Windows.Forms.WebBrowser, e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
         ' Late-bound call: the stored module must expose PrinterBrowserCompleted, or this fails at
         ' run time.
-        ModuleREF.PrinterBrowserCompleted()
+        If ModuleREF IsNot Nothing Then
+            ModuleREF.PrinterBrowserCompleted()
+        End If
+        RemoveHandler browser.DocumentCompleted, AddressOf PrintDocumentModuleCallback
+        browser.Dispose()
 
     End Sub
 
