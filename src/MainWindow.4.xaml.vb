@@ -54,11 +54,13 @@ Partial Public Class MainWindow
         If (Constants.LocalSetting.PaymentSystem = Constants.PaymentType.ValnelorPayment) Then
             If (TerminalsList Is Nothing) Then
                 TerminalsList = ValnelorModule.GetCompanies()
-                ' A one-element list whose entry has a non-empty Error is the failure signal and
-                ' is thrown. If GetCompanies returns Nothing, TerminalsList stays Nothing and the
-                ' fetch is repeated on the next tap.
+                ' A one-element list whose entry has a non-empty Error is the failure signal. It
+                ' is thrown and not kept, so, as when GetCompanies returns Nothing, the fetch is
+                ' repeated on the next tap.
                 If Not TerminalsList Is Nothing AndAlso TerminalsList.Length = 1 AndAlso Not TerminalsList(0).Error Is Nothing AndAlso Not TerminalsList(0).Error = "" Then
-                    Throw New Exception(TerminalsList(0).Error)
+                    Dim CompaniesError = TerminalsList(0).Error
+                    TerminalsList = Nothing
+                    Throw New Exception(CompaniesError)
                 Else
                     ValnelorModule.GetDestinationTerminal("")
                 End If
@@ -71,12 +73,12 @@ Partial Public Class MainWindow
         CurrentIma = sender.Name
 
         ' Children are collected first and removed afterwards, because removing from
-        ' MainCanvas.Children while enumerating it would break the enumeration. Only names
-        ' containing "WayIma" match. "ParaclinicIma…", "DoctorIma…" and "WayTextIma…" controls are
-        ' not matched by either loop.
+        ' MainCanvas.Children while enumerating it would break the enumeration. List tiles
+        ' ("WayIma…", "ParaclinicIma…", "DoctorIma…") and their text boxes ("WayTextIma…",
+        ' "ParaclinicTextIma…", "DoctorTextIma…") are matched.
         Dim BL = New List(Of Image)
         For Each item In Me.MainCanvas.Children.OfType(Of Image)()
-            If item.Name.Contains("WayIma") Then
+            If item.Name.Contains("WayIma") OrElse item.Name.Contains("ParaclinicIma") OrElse item.Name.Contains("DoctorIma") Then
                 BL.Add(item)
             End If
         Next
@@ -85,7 +87,7 @@ Partial Public Class MainWindow
         Next
         Dim BLB = New List(Of TextBox)
         For Each item In Me.MainCanvas.Children.OfType(Of TextBox)()
-            If item.Name.Contains("WayIma") Then
+            If item.Name.Contains("WayIma") OrElse item.Name.Contains("WayTextIma") OrElse item.Name.Contains("ParaclinicTextIma") OrElse item.Name.Contains("DoctorTextIma") Then
                 BLB.Add(item)
             End If
         Next
@@ -113,6 +115,10 @@ Partial Public Class MainWindow
         Dim A = ((DateToCompare.Time.Split(":"))(0) + 100).ToString().Substring(1)
         Dim B = ((DateToCompare.Time.Split(":"))(1) + 100).ToString().Substring(1)
         SearchTime = A & B
+        If (tim IsNot Nothing) Then
+            tim.Stop()
+            tim.Dispose()
+        End If
         tim = New System.Timers.Timer(500)
 
         tim.Enabled = True
@@ -685,7 +691,7 @@ Partial Public Class MainWindow
                 theTicketNoPage.MinMaxLength = 1
                 theTicketNoPage.MinLength = 0
                 theTicketNoPage.InitialValue = If(ReservationCondition.TicketNo Is Nothing, "", ReservationCondition.TicketNo)
-                theTicketNoPage.Title.Text = AllMessages.ReserveDateTitle
+                theTicketNoPage.Title.Text = AllMessages.TicketNumberTitle
                 Transitioner.ShowPage(theTicketNoPage)
                 RunningComponent = ComponentName.theSelectTicketNoPage : CurProccess = CurentProccess.PassengerTicket
             End If
