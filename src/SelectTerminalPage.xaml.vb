@@ -244,12 +244,16 @@ Public Class SelectTerminalPage
                             ' measured width is not capped by wrapping at the tile edge.
                             sizeF = g.MeasureString(_Terminal(i).CityName_Fa, drawFont, ScreenWidth, drawFormat)
                             If sizeF.Width >= Ima.Width Then
+                                drawFont.Dispose()
                                 fSize -= 1
                                 _Cost += 0.7
                             Else
                                 Exit While
                             End If
                         End While
+                        drawFont.Dispose()
+                        g.Dispose()
+                        _GDI.Dispose()
 
                         Dim TxtTerminal As TextBox = NewTextBox(CInt(Ima.Margin.Left), CInt(Ima.Margin.Top + (CDec(13 + _Cost) * ScreenRatio.ResolutionY)), Ima.Width, Ima.Height, _Terminal(i).CityName_Fa, Resources("TerminalName") & _Terminal(i).CityCode, Resources("Yekan"), CInt(fSize * ScreenRatio.ResolutionX), TextAlignment.Center, Brushes.Black, False, FlowDirection.LeftToRight, 0, TextWrapping.NoWrap, TextBoxStyle.Normal, False)
                         TxtTerminal.FlowDirection = Windows.FlowDirection.RightToLeft
