@@ -31,6 +31,18 @@ Public Class TeleKishModule
 
     Private Shared Delay As Integer = 100
 
+    Private Shared Sub CloseClient(client As System.ServiceModel.ICommunicationObject)
+        Try
+            If client.State = System.ServiceModel.CommunicationState.Faulted Then
+                client.Abort()
+            Else
+                client.Close()
+            End If
+        Catch
+            client.Abort()
+        End Try
+    End Sub
+
     Public Shared Sub bill(_Service As Service)
 
         ' Blocks the calling thread for Delay milliseconds (100) before every request.
@@ -49,6 +61,8 @@ Public Class TeleKishModule
                 bill = client.bill(Token.Telekish, _Service.Mobile, False) ' Send Request
             Catch ex As Exception
                 Throw New Exception(Lang.TimeOut)
+            Finally
+                CloseClient(client)
             End Try
 
             If bill Is Nothing Then
@@ -88,6 +102,8 @@ Public Class TeleKishModule
                 bill = client.confirm(Token.Telekish, _Service.Mobile, _Service.Amount, _Service.Period, _Service.SamanData.RRN, _Service.SamanData.TerminalID)
             Catch ex As Exception
                 Throw New Exception(Lang.TimeOut)
+            Finally
+                CloseClient(client)
             End Try
 
             If bill Is Nothing Then
@@ -123,6 +139,8 @@ Public Class TeleKishModule
                 bill = client.billConfirm(Token.Telekish, _Service.BillID, _Service.PayID, _Service.SamanData.RRN, _Service.SamanData.TerminalID)
             Catch ex As Exception
                 Throw New Exception(Lang.TimeOut)
+            Finally
+                CloseClient(client)
             End Try
 
             If bill Is Nothing Then
