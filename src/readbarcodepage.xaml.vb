@@ -131,9 +131,9 @@ Public Class ReadBarcodePage
     End Sub
     Private Sub TxtInput_KeyDown(sender As Object, e As KeyEventArgs) Handles TxtInput.KeyDown
         ' Digit keys are named "D0" to "D9" and "NumPad0" to "NumPad9", so stripping those
-        ' prefixes leaves a numeric string. Keys that fail this check and are not minus are
-        ' swallowed.
-        If IsNumeric(e.Key.ToString.Replace("D", "").Replace("NumPad", "")) OrElse (e.Key = Key.Subtract OrElse e.Key = Key.OemMinus OrElse ChrW(e.Key) = "٫") Then
+        ' prefixes leaves a numeric string. Keys that fail this check and are not minus or the
+        ' decimal separator are swallowed.
+        If IsNumeric(e.Key.ToString.Replace("D", "").Replace("NumPad", "")) OrElse (e.Key = Key.Subtract OrElse e.Key = Key.OemMinus OrElse e.Key = Key.Decimal) Then
         Else
             e.Handled = True
         End If
