@@ -234,6 +234,7 @@ Partial Public Class MainWindow
                 ' all remaining prints.
                 Dim recipeImage As Image = Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & "M6.png")
                 Dim base64String As String = ImageHelper.ImageToBase64String(recipeImage, ImageFormat.Jpeg)
+                recipeImage.Dispose()
 
                 b = b.Replace("[#IMAGECODE#]", base64String)
                 ' AS1 keeps the filled page without a copy label, so every copy starts from the

@@ -268,6 +268,7 @@ Partial Public Class MainWindow
             ' reached and nothing is printed.
             Dim _imagPrint As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "\bar.png")
             Dim barcodeStr As String = ImageHelper.ImageToBase64String(_imagPrint, System.Drawing.Imaging.ImageFormat.Jpeg)
+            _imagPrint.Dispose()
 
             FileTextTemp = FileTextTemp.Replace("#Barcode#", barcodeStr)
 

@@ -210,6 +210,7 @@ Partial Public Class MainWindow
                 ' the Catch skips this receipt entirely.
                 Dim PatientShahiedIcon As System.Drawing.Image = Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & "Resources\Images\ShaheediImage.jpg")
                 Dim Base64PatientShahiedIcon = ImageHelper.ImageToBase64String(PatientShahiedIcon, ImageFormat.Jpeg)
+                PatientShahiedIcon.Dispose()
                 strTemp = strTemp.Replace("[ShahidiIconBase64]", Base64PatientShahiedIcon)
                 i = 38
                 If theCurrentPatient.Barcodes IsNot Nothing AndAlso theCurrentPatient.Barcodes.Count > j Then
@@ -217,9 +218,11 @@ Partial Public Class MainWindow
                     ' and one with swapped proportions for the "_V" placeholder.
                     Dim imgBarcode = GenerateBarCode39(theCurrentPatient.Barcodes(j), 300, 60, False)
                     Dim BarcodeBase64 = ImageHelper.ImageToBase64String(imgBarcode, Drawing.Imaging.ImageFormat.Jpeg)
+                    imgBarcode.Dispose()
                     strTemp = strTemp.Replace("[BarcodeBase64]", BarcodeBase64)
                     imgBarcode = GenerateBarCode39(theCurrentPatient.Barcodes(j), 60, 500, True)
                     BarcodeBase64 = ImageHelper.ImageToBase64String(imgBarcode, Drawing.Imaging.ImageFormat.Jpeg)
+                    imgBarcode.Dispose()
                     strTemp = strTemp.Replace("[BarcodeBase64_V]", BarcodeBase64)
                 Else
                     strTemp = strTemp.Replace("[BarcodeBase64]", "")
@@ -230,6 +233,7 @@ Partial Public Class MainWindow
                 If IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory & "images\logo.jpg") Then
                     Dim PatientMelriLioIcon As System.Drawing.Image = Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & "images\logo.jpg")
                     Dim Base64PatientMelriLioIcon = ImageHelper.ImageToBase64String(PatientMelriLioIcon, ImageFormat.Jpeg)
+                    PatientMelriLioIcon.Dispose()
 
                     strTemp = strTemp.Replace("[MelriLioIconBase64]", Base64PatientMelriLioIcon)
 

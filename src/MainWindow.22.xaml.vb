@@ -79,10 +79,12 @@ Partial Public Class MainWindow
                 ' match inside the longer one.
                 Dim bimg As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "bankmellat.png")
                 Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+                bimg.Dispose()
                 tmp = tmp.Replace("BigQRLogo", b64)
 
                 bimg = RStrCore.QR.GetQrCode(TInfo.SelectedSeats(index).QR, "", 3, "Selam Brirezo", 4)
                 b64 = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+                bimg.Dispose()
                 tmp = tmp.Replace("BigQR", b64)
                 webBrowserForPrinting.DocumentText = tmp
                 ' A no-op invoked at Background priority returns only after queued higher-priority
@@ -120,6 +122,7 @@ Partial Public Class MainWindow
             If IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory + "cropTicketImage.png") Then
                 Dim bimg As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "cropTicketImage.png")
                 Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+                bimg.Dispose()
                 tmp = tmp.Replace("BigQRLogo", b64)
             End If
 
@@ -157,6 +160,7 @@ Partial Public Class MainWindow
                 tmp = tmp.Replace("asas", TInfo.TicketNo)
                 Dim bimg As System.Drawing.Image = GenerateBarCode39(TInfo.TicketNo, 300, 60, False)
                 Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+                bimg.Dispose()
                 tmp = tmp.Replace("BigQR", b64)
                 webBrowserForPrinting = New System.Windows.Forms.WebBrowser
                 RemoveHandler webBrowserForPrinting.DocumentCompleted, AddressOf PrintDocument
@@ -191,6 +195,7 @@ Partial Public Class MainWindow
 
                     Dim bimg As System.Drawing.Image = GenerateBarCode39(TInfo.SelectedSeats(pIndex).TicketID, 300, 60, False)
                     Dim b64 As String = ImageHelper.ImageToBase64String(bimg, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    bimg.Dispose()
                     tmp = tmp.Replace("BigQR", b64)
 
                     webBrowserForPrinting = New System.Windows.Forms.WebBrowser
@@ -241,19 +246,23 @@ Partial Public Class MainWindow
             webBrowserForPrinting.ScriptErrorsSuppressed = False
             Dim BImg As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "logo.jpg")
             Dim b64 As String = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
+            BImg.Dispose()
             tmp = tmp.Replace("BigQR", b64)
 
             BImg = GenerateBarCode39("Selam Brirezo", 300, 60, False)
             b64 = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
+            BImg.Dispose()
             tmp = tmp.Replace("Pelneriaimage", b64)
 
             ' Width 60 and height 500, for the vertical barcode marker.
             BImg = GenerateBarCode39("0000000000", 60, 500, True)
             b64 = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Jpeg)
+            BImg.Dispose()
             tmp = tmp.Replace("VerticalBarcode", b64)
 
             BImg = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory + "Pelneriaers.png")
             b64 = ImageHelper.ImageToBase64String(BImg, System.Drawing.Imaging.ImageFormat.Png)
+            BImg.Dispose()
             tmp = tmp.Replace("QRQR", b64)
 
 
