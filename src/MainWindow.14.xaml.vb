@@ -21,9 +21,9 @@ Namespace Brirezo
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
-    Private ca66a584564cc94ed8fd8dc2ffee7d005 As WpfPageTransitions.PageTransition
-    Private c537334750ccc15bbf2104c4aea0b78ee As TravelModule.Travel
-    Private c202edd1fde82ba225f60806dbebde796 As MelriLioModule.Patient
+    Private CurrentTransitioner As WpfPageTransitions.PageTransition
+    Private PaidTravel As TravelModule.Travel
+    Private PaidPatient As MelriLioModule.Patient
 
     Private Sub theTicketCodePage_ApproveDown(SelectedTravel As TravelModule.Travel) Handles theTicketCodePage.ApproveDown
         Try
@@ -54,7 +54,7 @@ Partial Public Class MainWindow
     ''' Otherwise the hint grid is shown and the provider runs on a new background thread.
     ''' </summary>
     Private Sub thePayBillPage_App(PosResponse As POS.POS.POSResponseData) Handles thePayBillPage.App
-        MsgShow(c202edd1fde82ba225f60806dbebde796.PatientCode &
+        MsgShow(PaidPatient.PatientCode &
                     " کد تراکنش " &
                    PosResponse.RRN, False, MsgBoxStyle.Exclamation, "", 0)
         If Valnelor.PaymentAPIInfo.ProductionMode Then
@@ -64,36 +64,36 @@ Partial Public Class MainWindow
                 Valnelor.PaymentAPIInfo.LogString = Valnelor.PaymentAPIInfo.LogString & " " & "ابطال خرید " & Now.TimeOfDay.ToString
                 ValnelorChoosen("ابطال خرید")
             Else
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
+                PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
                 ' PrintWithoutCodeDKHL is tested before TravelType, so when it is set no provider
                 ' is called, whatever the travel type.
                 If Valnelor.PrintWithoutCodeDKHL Then
-                    c9ccaca50fae755e6681f6e92c297e507()
+                    PrintPaidPatientReceipt()
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.ATO Then
-                    c0b3248f7b6993040977c5f7d078785a1(c537334750ccc15bbf2104c4aea0b78ee, False)
+                    BuyFromIxmemex(PaidTravel, False)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NIRA Then
-                    c7f0b61d5311bf3ebe501322c4042e042(c537334750ccc15bbf2104c4aea0b78ee)
+                    BuyNiraFromIxmemex(PaidTravel)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NRA Then
                     ' Nira buys at once as well, with the threaded path's handlers and purchase thread.
                     AddHandler NiraModule.Bought, AddressOf TravelBought
                     AddHandler NiraModule.Canceled, AddressOf TravelCancel
-                    StartBuying(AddressOf cd9d58ce3086bd314830e894e3afce50a, c537334750ccc15bbf2104c4aea0b78ee)
+                    StartBuying(AddressOf nr1_Start, PaidTravel)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.FRP Then
-                    ca03d82e8add4af57d3321c764042fac0(c537334750ccc15bbf2104c4aea0b78ee)
+                    BuyFromValnelor(PaidTravel)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.TP Then
-                    c9a559abfd364a15aa91951aca72d3fda(c202edd1fde82ba225f60806dbebde796)
+                    StartMelriLioPayment(PaidPatient)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.RAJA Then
-                    c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
-                    ca89fd9f76d7c71de1ff8c1fcf4975e77(c202edd1fde82ba225f60806dbebde796, True)
+                    PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
+                    StartEvveroPayment(PaidPatient, True)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.JNM Then
                     ' When JNMV2 is False, JNM runs through the same threaded path as in
                     ' non-production mode.
                     If Valnelor.JNMV2 Then
-                        ca4d5e2fa0f880615b6df0c8c0092e3e1(c202edd1fde82ba225f60806dbebde796)
+                        StartGardaBexPayment(PaidPatient)
                     Else
-                        c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse
-                        c202edd1fde82ba225f60806dbebde796.Raise = True
-                        c202edd1fde82ba225f60806dbebde796.GetPrintData = True
+                        PaidPatient.PaymentData = PosResponse
+                        PaidPatient.Raise = True
+                        PaidPatient.GetPrintData = True
                         HintGrid.Visibility = Windows.Visibility.Visible
                         ' The shared flags are set before the worker thread starts, so the worker
                         ' never sees values left by an earlier payment.
@@ -107,24 +107,24 @@ Partial Public Class MainWindow
                         Dim da2_thread As New System.Threading.Thread(AddressOf MS.da2_Start)
                         ' Start passes the patient object as the thread parameter, so the worker
                         ' method must take a single Object.
-                        da2_thread.Start(c202edd1fde82ba225f60806dbebde796)
-                        MsgShow(c202edd1fde82ba225f60806dbebde796.PatientCode & " کد تراکنش " &
+                        da2_thread.Start(PaidPatient)
+                        MsgShow(PaidPatient.PatientCode & " کد تراکنش " &
                                    PosResponse.RRN, False, MsgBoxStyle.Exclamation, "", 0)
                     End If
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.KBS Then
-                    c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse
-                    c5f273ea7f9b2bf855a30cdd221bba105(c202edd1fde82ba225f60806dbebde796)
+                    PaidPatient.PaymentData = PosResponse
+                    StartTalsarelPayment(PaidPatient)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.PVD Then
-                    c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse
-                    c93eb5a12784ec9f43fd753ead70692dd(c202edd1fde82ba225f60806dbebde796)
+                    PaidPatient.PaymentData = PosResponse
+                    StartPeyvandPayment(PaidPatient)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NBZ Then
-                    c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse
-                    c01edf85d0661c6be1d7d8961b94272c0(c202edd1fde82ba225f60806dbebde796)
+                    PaidPatient.PaymentData = PosResponse
+                    StartMicroAfzarPayment(PaidPatient)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.KBSTRN Then
-                    c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse
-                    ce9646a4a2315bc857626baad7cfce8e1(c202edd1fde82ba225f60806dbebde796)
+                    PaidPatient.PaymentData = PosResponse
+                    StartRozanehPayment(PaidPatient)
                 Else
-                    ChairClicked(c537334750ccc15bbf2104c4aea0b78ee)
+                    ChairClicked(PaidTravel)
                 End If
             End If
         Else
@@ -138,45 +138,45 @@ Partial Public Class MainWindow
             ' PrintWithoutCodeDKHL path shows the hint grid.
             da1_Completed(Nothing, Nothing)
             If Valnelor.PrintWithoutCodeDKHL Then
-                c9ccaca50fae755e6681f6e92c297e507()
+                PrintPaidPatientReceipt()
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.KBS Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
+                PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
                 ' Raise and PaymentData are assigned before Start, because the worker reads them
                 ' from the object it is given.
-                c202edd1fde82ba225f60806dbebde796.Raise = True
+                PaidPatient.Raise = True
                 Dim th1_thread As New System.Threading.Thread(AddressOf TH.th1_Start)
-                th1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                th1_thread.Start(PaidPatient)
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.PVD Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
-                c202edd1fde82ba225f60806dbebde796.Raise = True
+                PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
+                PaidPatient.Raise = True
                 Dim pd1_thread As New System.Threading.Thread(AddressOf PD.pd1_Start)
-                pd1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                pd1_thread.Start(PaidPatient)
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NBZ Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
-                c202edd1fde82ba225f60806dbebde796.Raise = True
+                PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
+                PaidPatient.Raise = True
                 Dim ma1_thread As New System.Threading.Thread(AddressOf MA.ma1_Start)
-                ma1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                ma1_thread.Start(PaidPatient)
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.KBSTRN Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
-                c202edd1fde82ba225f60806dbebde796.Raise = True
+                PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
+                PaidPatient.Raise = True
                 Dim rz1_thread As New System.Threading.Thread(AddressOf Rz.rz1_Start)
-                rz1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                rz1_thread.Start(PaidPatient)
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.TP Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse      'PosResponse.Amount01
-                c202edd1fde82ba225f60806dbebde796.Raise = True
+                PaidPatient.PaymentData = PosResponse      'PosResponse.Amount01
+                PaidPatient.Raise = True
                 Dim tp1_thread As New System.Threading.Thread(AddressOf TP.tp1_Start)
-                tp1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                tp1_thread.Start(PaidPatient)
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.RAJA Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse 'PosResponse.Amount01
-                c202edd1fde82ba225f60806dbebde796.Raise = True
+                PaidPatient.PaymentData = PosResponse 'PosResponse.Amount01
+                PaidPatient.Raise = True
                 Dim ra1_thread As New System.Threading.Thread(AddressOf Ra.ra1_Start)
-                ra1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                ra1_thread.Start(PaidPatient)
             ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.JNM Then
-                c202edd1fde82ba225f60806dbebde796.PaymentData = PosResponse ' PosResponse.Amount01
-                c202edd1fde82ba225f60806dbebde796.Raise = True
-                c202edd1fde82ba225f60806dbebde796.GetPrintData = True
+                PaidPatient.PaymentData = PosResponse ' PosResponse.Amount01
+                PaidPatient.Raise = True
+                PaidPatient.GetPrintData = True
                 Dim da1_thread As New System.Threading.Thread(AddressOf MS.da1_Start)
-                da1_thread.Start(c202edd1fde82ba225f60806dbebde796)
+                da1_thread.Start(PaidPatient)
             Else
                 ' The Bought handler is attached before the thread starts, so a Bought event
                 ' raised by the worker cannot be missed.
@@ -193,17 +193,17 @@ Partial Public Class MainWindow
                 End If
                 ' Status and PaymentData are set before the thread starts, because the thread
                 ' receives this same Travel object.
-                c537334750ccc15bbf2104c4aea0b78ee.Status = TravelModule.TicketStatuse.Buy
-                c537334750ccc15bbf2104c4aea0b78ee.PaymentData = PosResponse  'PosResponse.Amount01
+                PaidTravel.Status = TravelModule.TicketStatuse.Buy
+                PaidTravel.PaymentData = PosResponse  'PosResponse.Amount01
                 If Valnelor.TravelType = Valnelor.TravelTypeEnum.FRP Then
-                    Dim frp1_thread As New System.Threading.Thread(AddressOf cb78d92f54333fdf769c4ef9d97cb2af3)
-                    frp1_thread.Start(c537334750ccc15bbf2104c4aea0b78ee)
+                    Dim frp1_thread As New System.Threading.Thread(AddressOf frp1_Start)
+                    frp1_thread.Start(PaidTravel)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NRA Then
-                    Dim nr1_thread As New System.Threading.Thread(AddressOf cd9d58ce3086bd314830e894e3afce50a)
-                    nr1_thread.Start(c537334750ccc15bbf2104c4aea0b78ee)
+                    Dim nr1_thread As New System.Threading.Thread(AddressOf nr1_Start)
+                    nr1_thread.Start(PaidTravel)
                 ElseIf Valnelor.TravelType = Valnelor.TravelTypeEnum.NIRA Or Valnelor.TravelType = Valnelor.TravelTypeEnum.ATO Then
                     Dim at1_thread As New System.Threading.Thread(AddressOf at1_Start)
-                    at1_thread.Start(c537334750ccc15bbf2104c4aea0b78ee)
+                    at1_thread.Start(PaidTravel)
                 End If
             End If
         End If
@@ -212,10 +212,10 @@ Partial Public Class MainWindow
 
     Private Sub theRecipePage_Close() Handles theRecipePage.Close
         Try
-            ' The page transition is removed from MyGrid before cc5dda82c549304338228be8671b916ef
+            ' The page transition is removed from MyGrid before RecipeClosed
             ' runs.
-            MyGrid.Children.Remove(ca66a584564cc94ed8fd8dc2ffee7d005)
-            cc5dda82c549304338228be8671b916ef()
+            MyGrid.Children.Remove(CurrentTransitioner)
+            RecipeClosed()
         Catch ex As Exception
             MsgShow("" & ex.Message, True, 48, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try

@@ -159,7 +159,7 @@ Partial Public Class MainWindow
             ' page is shown.
             InfoGrid.Visibility = System.Windows.Visibility.Hidden
 
-            ca66a584564cc94ed8fd8dc2ffee7d005.ShowPage(theRecipePage)
+            CurrentTransitioner.ShowPage(theRecipePage)
 
         Catch ex As Exception
             ' Any exception in the method, such as a missing template or image file, ends up here
@@ -198,11 +198,11 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{BLOODGROUP}", "")
             ticketHTML = ticketHTML.Replace("{RECEPTIONDATE}", SelectedPatient.ReceptionDate)
             ticketHTML = ticketHTML.Replace("{RECEPTIONTIME}", SelectedPatient.ReceptionTime)
-            ' Terminal, RRN and card number come from the c202edd1fde82ba225f60806dbebde796 field,
+            ' Terminal, RRN and card number come from the PaidPatient field,
             ' not from SelectedPatient.
-            ticketHTML = ticketHTML.Replace("{TERMINALNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.TerminalID)
-            ticketHTML = ticketHTML.Replace("{RRN}", c202edd1fde82ba225f60806dbebde796.PaymentData.RRN)
-            ticketHTML = ticketHTML.Replace("{CARDNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.CardNumber)
+            ticketHTML = ticketHTML.Replace("{TERMINALNO}", PaidPatient.PaymentData.TerminalID)
+            ticketHTML = ticketHTML.Replace("{RRN}", PaidPatient.PaymentData.RRN)
+            ticketHTML = ticketHTML.Replace("{CARDNO}", PaidPatient.PaymentData.CardNumber)
             ticketHTML = ticketHTML.Replace("{AMOUNT}", SelectedPatient.Amount.ToString("#,#"))
             ticketHTML = ticketHTML.Replace("{PATIENTNAME}", SelectedPatient.FirstName & " " & SelectedPatient.LastName)
             ticketHTML = ticketHTML.Replace("{INSURANCENAME}", SelectedPatient.InsuranceName)
@@ -251,7 +251,7 @@ Partial Public Class MainWindow
 
             InfoGrid.Visibility = System.Windows.Visibility.Hidden
 
-            ca66a584564cc94ed8fd8dc2ffee7d005.ShowPage(theRecipePage)
+            CurrentTransitioner.ShowPage(theRecipePage)
         Catch ex As Exception
             MsgShow("خطا در چاپ: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try

@@ -127,7 +127,7 @@ Partial Public Class MainWindow
 
             If Travel.Error = "" Then
                 ' The travel that the card payment buys (thePayBillPage_App).
-                c537334750ccc15bbf2104c4aea0b78ee = Travel
+                PaidTravel = Travel
                 thePayBillPage = New PayBillPage
 
                 ' In test mode the amount is fixed at 2000 instead of the ticket price.
@@ -320,11 +320,11 @@ Partial Public Class MainWindow
     ''' The purchase threads that thePayBillPage_App starts after the card payment: each confirms the
     ''' paid travel with its provider, whose Bought event comes back to TravelBought.
     ''' </summary>
-    Private Sub cb78d92f54333fdf769c4ef9d97cb2af3(ByVal _Travel As Object)
+    Private Sub frp1_Start(ByVal _Travel As Object)
         ValnelorModule.Buy(_Travel)
     End Sub
 
-    Private Sub cd9d58ce3086bd314830e894e3afce50a(ByVal _Travel As Object)
+    Private Sub nr1_Start(ByVal _Travel As Object)
         NiraModule.Buy(_Travel)
     End Sub
 
@@ -333,21 +333,21 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Production mode: the card payment (kept on the record c202edd1...) buys the paid travel at once, from
+    ''' Production mode: the card payment (kept on PaidPatient) buys the paid travel at once, from
     ''' Valnelor (FRP) or from Ixmemex (NIRA, and ATO, which may show the busy hint first); Bought and Canceled
     ''' come back to TravelBought and TravelCancel, as in the threaded path of thePayBillPage_App.
     ''' </summary>
-    Private Sub ca03d82e8add4af57d3321c764042fac0(ByVal _Travel As TravelModule.Travel)
+    Private Sub BuyFromValnelor(ByVal _Travel As TravelModule.Travel)
         AddHandler ValnelorModule.Bought, AddressOf TravelBought
         AddHandler ValnelorModule.Canceled, AddressOf TravelCancel
-        StartBuying(AddressOf cb78d92f54333fdf769c4ef9d97cb2af3, _Travel)
+        StartBuying(AddressOf frp1_Start, _Travel)
     End Sub
 
-    Private Sub c7f0b61d5311bf3ebe501322c4042e042(ByVal _Travel As TravelModule.Travel)
-        c0b3248f7b6993040977c5f7d078785a1(_Travel, False)
+    Private Sub BuyNiraFromIxmemex(ByVal _Travel As TravelModule.Travel)
+        BuyFromIxmemex(_Travel, False)
     End Sub
 
-    Private Sub c0b3248f7b6993040977c5f7d078785a1(ByVal _Travel As TravelModule.Travel, ByVal ShowHint As Boolean)
+    Private Sub BuyFromIxmemex(ByVal _Travel As TravelModule.Travel, ByVal ShowHint As Boolean)
         If ShowHint Then ShowWaitHint()
         AddHandler IxmemexModule.Bought, AddressOf TravelBought
         AddHandler IxmemexModule.Canceled, AddressOf TravelCancel
@@ -356,7 +356,7 @@ Partial Public Class MainWindow
 
     Private Sub StartBuying(ByVal start As System.Threading.ParameterizedThreadStart, ByVal _Travel As TravelModule.Travel)
         _Travel.Status = TravelModule.TicketStatuse.Buy
-        _Travel.PaymentData = c202edd1fde82ba225f60806dbebde796.PaymentData
+        _Travel.PaymentData = PaidPatient.PaymentData
         Dim TheTh As New System.Threading.Thread(start)
         TheTh.Start(_Travel)
     End Sub
@@ -366,7 +366,7 @@ Partial Public Class MainWindow
     ''' (IxmemexModule.SaleCancel on a worker thread).
     ''' </summary>
     Private Sub E_CancelBought(ByVal Seats As TravelModule.Seat())
-        Dim _Travel As TravelModule.Travel = c537334750ccc15bbf2104c4aea0b78ee
+        Dim _Travel As TravelModule.Travel = PaidTravel
         _Travel.SelectedSeats = Seats
         Dim TheTh As New System.Threading.Thread(AddressOf IxmemexModule.SaleCancel)
         TheTh.Start(_Travel)
@@ -377,7 +377,7 @@ Partial Public Class MainWindow
     ''' (NiraModule.Refund on a worker thread).
     ''' </summary>
     Private Sub CancelBought(ByVal MelliCode As String)
-        Dim _Travel As TravelModule.Travel = c537334750ccc15bbf2104c4aea0b78ee
+        Dim _Travel As TravelModule.Travel = PaidTravel
         _Travel.MelliCode = MelliCode
         Dim TheTh As New System.Threading.Thread(AddressOf NiraModule.Refund)
         TheTh.Start(_Travel)

@@ -77,7 +77,7 @@ Partial Public Class MainWindow
 
                 pData.SelectedItems = thePatientData.SelectedItems
                 ' The POS result is paid for this patient.
-                c202edd1fde82ba225f60806dbebde796 = thePatientData
+                PaidPatient = thePatientData
 
                 ' HeadPage is reset and ResetIma hidden before the bill page slides in; the idle timer then runs the bill page's timeout.
                 HeadPageInstance = HeadPage.MainPage

@@ -26,23 +26,23 @@ Partial Public Class MainWindow
                 If theTerminalConfiguration.AutoLanguage Then
                     SelectTheFallBackLanguage()
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider1 Then
-                    c9a559abfd364a15aa91951aca72d3fda(p)
+                    StartMelriLioPayment(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider2 Then
-                    ca89fd9f76d7c71de1ff8c1fcf4975e77(p, True)
+                    StartEvveroPayment(p, True)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider3 Then
                     If theTerminalConfiguration.ProviderSubType = 3 Then
                         RequestProvider3Special(p)
                     Else
-                        ca4d5e2fa0f880615b6df0c8c0092e3e1(p)
+                        StartGardaBexPayment(p)
                     End If
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider4 Then
-                    c5f273ea7f9b2bf855a30cdd221bba105(p)
+                    StartTalsarelPayment(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider5 Then
-                    c93eb5a12784ec9f43fd753ead70692dd(p)
+                    StartPeyvandPayment(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider6 Then
-                    c01edf85d0661c6be1d7d8961b94272c0(p)
+                    StartMicroAfzarPayment(p)
                 ElseIf theTerminalConfiguration.ProviderType = Providers.Provider7 Then
-                    ce9646a4a2315bc857626baad7cfce8e1(p)
+                    StartRozanehPayment(p)
                 End If
             End If
         Else

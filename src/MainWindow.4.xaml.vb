@@ -132,7 +132,7 @@ Partial Public Class MainWindow
         ' with it. Z-index 10 keeps it above the other grid children.
         MyGrid.Children.Remove(Transitioner)
         Transitioner = New WpfPageTransitions.PageTransition
-        ca66a584564cc94ed8fd8dc2ffee7d005 = Transitioner
+        CurrentTransitioner = Transitioner
         Panel.SetZIndex(Transitioner, 10)
         MyGrid.Children.Add(Transitioner)
 

@@ -162,45 +162,45 @@ Partial Public Class MainWindow
         payThread.Start(p)
     End Sub
 
-    Private Sub c9a559abfd364a15aa91951aca72d3fda(p As MelriLioModule.Patient)
+    Private Sub StartMelriLioPayment(p As MelriLioModule.Patient)
         p.Raise = True
         StartPatientPayment(AddressOf TP.tp1_Start, p)
     End Sub
 
-    Private Sub ca89fd9f76d7c71de1ff8c1fcf4975e77(p As MelriLioModule.Patient, raise As Boolean)
+    Private Sub StartEvveroPayment(p As MelriLioModule.Patient, raise As Boolean)
         p.Raise = raise
         StartPatientPayment(AddressOf Ra.ra1_Start, p)
     End Sub
 
-    Private Sub ca4d5e2fa0f880615b6df0c8c0092e3e1(p As MelriLioModule.Patient)
+    Private Sub StartGardaBexPayment(p As MelriLioModule.Patient)
         p.Raise = True
         p.GetPrintData = True
         StartPatientPayment(AddressOf MS.da1_Start, p)
     End Sub
 
-    Private Sub c5f273ea7f9b2bf855a30cdd221bba105(p As MelriLioModule.Patient)
+    Private Sub StartTalsarelPayment(p As MelriLioModule.Patient)
         p.Raise = True
         StartPatientPayment(AddressOf TH.th1_Start, p)
     End Sub
 
-    Private Sub c93eb5a12784ec9f43fd753ead70692dd(p As MelriLioModule.Patient)
+    Private Sub StartPeyvandPayment(p As MelriLioModule.Patient)
         p.Raise = True
         StartPatientPayment(AddressOf PD.pd1_Start, p)
     End Sub
 
-    Private Sub c01edf85d0661c6be1d7d8961b94272c0(p As MelriLioModule.Patient)
+    Private Sub StartMicroAfzarPayment(p As MelriLioModule.Patient)
         p.Raise = True
         StartPatientPayment(AddressOf MA.ma1_Start, p)
     End Sub
 
-    Private Sub ce9646a4a2315bc857626baad7cfce8e1(p As MelriLioModule.Patient)
+    Private Sub StartRozanehPayment(p As MelriLioModule.Patient)
         p.Raise = True
         StartPatientPayment(AddressOf Rz.rz1_Start, p)
     End Sub
 
     ''' <summary>The bill is printed without a provider code (Valnelor.PrintWithoutCodeDKHL): the paid patient's receipt, at once.</summary>
-    Private Sub c9ccaca50fae755e6681f6e92c297e507()
-        ShowPatientPayment(c202edd1fde82ba225f60806dbebde796)
+    Private Sub PrintPaidPatientReceipt()
+        ShowPatientPayment(PaidPatient)
     End Sub
 
     ''' <summary>The terminal cancelled the purchase: the reason is shown and the kiosk goes home.</summary>
@@ -210,7 +210,7 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>The receipt page was closed: back to the home screen.</summary>
-    Private Sub cc5dda82c549304338228be8671b916ef()
+    Private Sub RecipeClosed()
         BackToHome()
     End Sub
 #End Region
@@ -229,10 +229,10 @@ Partial Public Class MainWindow
         End Get
     End Property
 
-    ''' <summary>The travel whose ticket is printed: the paid travel, kept as c537334750ccc15bbf2104c4aea0b78ee when it was reserved.</summary>
+    ''' <summary>The travel whose ticket is printed: the paid travel, kept as PaidTravel when it was reserved.</summary>
     Private ReadOnly Property TravelCurrentInfo As Object
         Get
-            Return c537334750ccc15bbf2104c4aea0b78ee
+            Return PaidTravel
         End Get
     End Property
 

@@ -291,7 +291,7 @@ Partial Public Class MainWindow
 
                     ' The bill page is recorded as the last page before the transition starts, and
                     ' the patient as the one the POS result is paid for.
-                    c202edd1fde82ba225f60806dbebde796 = curPatient
+                    PaidPatient = curPatient
                     RunningComponent = ComponentName.thePayBillPage
                     ResetIma.Visibility = Windows.Visibility.Hidden
 
