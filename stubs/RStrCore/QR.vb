@@ -1,4 +1,4 @@
-' Stand-in for the RStrCore QR code library that the ship ticket printer (MainWindow.22) calls.
+' Stand-in for the RStrCore QR code library that the ship ticket printer (MainWindow.BusTicketPrint.vb) calls.
 ' It hands the work on to ZXing.Net.
 Imports System.Drawing
 Imports ZXing
