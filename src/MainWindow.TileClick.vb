@@ -115,10 +115,8 @@ Partial Public Class MainWindow
         Dim A = ((DateToCompare.Time.Split(":"))(0) + 100).ToString().Substring(1)
         Dim B = ((DateToCompare.Time.Split(":"))(1) + 100).ToString().Substring(1)
         SearchTime = A & B
-        If (tim IsNot Nothing) Then
-            tim.Stop()
-            tim.Dispose()
-        End If
+        tim.Stop()
+        tim.Dispose()
         tim = New System.Timers.Timer(500)
 
         tim.Enabled = True

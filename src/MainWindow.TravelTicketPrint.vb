@@ -27,7 +27,7 @@ Partial Public Class MainWindow
 
 
             If TravelInfo.OriginName IsNot Nothing Then
-                OriginPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
+                OriginPlace = TravelInfo.OriginName
             ElseIf TravelInfo.OriginCode IsNot Nothing Then
                 Dim indexOrigin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.OriginCode)
 
@@ -38,7 +38,7 @@ Partial Public Class MainWindow
             End If
 
             If TravelInfo.DestinName IsNot Nothing Then
-                DestinationPlace = If(TravelInfo.DestinName Is Nothing, "", TravelInfo.DestinName)
+                DestinationPlace = TravelInfo.DestinName
             ElseIf Not TravelInfo.DestinCode Is Nothing Then
                 Dim indexDestin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.DestinCode)
 
