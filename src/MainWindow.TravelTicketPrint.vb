@@ -27,24 +27,22 @@ Partial Public Class MainWindow
 
 
             If TravelInfo.OriginName IsNot Nothing Then
-                OriginPlace = ""
-                DestinationPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
+                OriginPlace = TravelInfo.OriginName
             ElseIf TravelInfo.OriginCode IsNot Nothing Then
                 Dim indexOrigin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.OriginCode)
 
                 OriginPlace = ""
                 If indexOrigin > -1 Then
-                    DestinationPlace = Terminals(indexOrigin).CityName_Fa
+                    OriginPlace = Terminals(indexOrigin).CityName_Fa
                 End If
             End If
 
             If TravelInfo.DestinName IsNot Nothing Then
-                OriginPlace = ""
-                DestinationPlace = If(TravelInfo.OriginName Is Nothing, "", TravelInfo.OriginName)
+                DestinationPlace = TravelInfo.DestinName
             ElseIf Not TravelInfo.DestinCode Is Nothing Then
                 Dim indexDestin = Terminals.ToList().FindIndex(Function(x) CStr(x.CityCode) = TravelInfo.DestinCode)
 
-                OriginPlace = ""
+                DestinationPlace = ""
                 If indexDestin > -1 Then
                     DestinationPlace = Terminals(indexDestin).CityName_Fa
                 End If
@@ -86,7 +84,7 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{COMPANYNAME}", If(TravelCurrentInfo Is Nothing, "", TravelInfo.LineCoName))
             ticketHTML = ticketHTML.Replace("{ISSUEDATE}", TravelInfo.IssueDate)
             ticketHTML = ticketHTML.Replace("{ISSUETIME}", TravelInfo.IssueTime)
-            ticketHTML = ticketHTML.Replace("{ORIGANDDESTIN}", TravelInfo.OriginName & " - " & TravelInfo.DestinName)
+            ticketHTML = ticketHTML.Replace("{ORIGANDDESTIN}", OriginPlace & " - " & DestinationPlace)
             ' The "#,#" format groups thousands with the current culture's separator, e.g. 1234567
             ' becomes "1,234,567". A value of 0 gives an empty string, not "0".
             ticketHTML = ticketHTML.Replace("{PRICE}", TravelInfo.Price.ToString("#,#"))
@@ -110,6 +108,7 @@ Partial Public Class MainWindow
             ' Image.FromFile keeps the file open while the Image object is alive.
             Dim image As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeVeryimportant)
             Dim imageInBase64 As String = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+            image.Dispose()
 
             ticketHTML = ticketHTML.Replace("{IMPORTANTCODE}", imageInBase64)
 
@@ -123,20 +122,24 @@ Partial Public Class MainWindow
                 image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeIran)
             End If
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
+            image.Dispose()
             ticketHTML = ticketHTML.Replace("{LINECOMLOGO}", imageInBase64)
 
             Dim barcode As System.Drawing.Image
             barcode = GenerateBarCode39(TravelInfo.TicketNo, 300, 60, False)
 
             imageInBase64 = ImageHelper.ImageToBase64String(barcode, ImageFormat.Jpeg)
+            barcode.Dispose()
             ticketHTML = ticketHTML.Replace("{TICKETNOBARCODE}", imageInBase64)
 
             image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeLogo)
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
+            image.Dispose()
             ticketHTML = ticketHTML.Replace("{LOGOAJA}", imageInBase64)
 
             image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeBusinessman)
             imageInBase64 = ImageHelper.ImageToBase64String(image, ImageFormat.Png)
+            image.Dispose()
             ticketHTML = ticketHTML.Replace("{BUSINESSMAN}", imageInBase64)
             webBrowserForPrinting.DocumentText = ticketHTML
             ' Invoke is synchronous: it returns only after DoEvents has run on the
@@ -156,7 +159,7 @@ Partial Public Class MainWindow
             ' page is shown.
             InfoGrid.Visibility = System.Windows.Visibility.Hidden
 
-            ca66a584564cc94ed8fd8dc2ffee7d005.ShowPage(theRecipePage)
+            CurrentTransitioner.ShowPage(theRecipePage)
 
         Catch ex As Exception
             ' Any exception in the method, such as a missing template or image file, ends up here
@@ -195,11 +198,11 @@ Partial Public Class MainWindow
             ticketHTML = ticketHTML.Replace("{BLOODGROUP}", "")
             ticketHTML = ticketHTML.Replace("{RECEPTIONDATE}", SelectedPatient.ReceptionDate)
             ticketHTML = ticketHTML.Replace("{RECEPTIONTIME}", SelectedPatient.ReceptionTime)
-            ' Terminal, RRN and card number come from the c202edd1fde82ba225f60806dbebde796 field,
+            ' Terminal, RRN and card number come from the PaidPatient field,
             ' not from SelectedPatient.
-            ticketHTML = ticketHTML.Replace("{TERMINALNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.TerminalID)
-            ticketHTML = ticketHTML.Replace("{RRN}", c202edd1fde82ba225f60806dbebde796.PaymentData.RRN)
-            ticketHTML = ticketHTML.Replace("{CARDNO}", c202edd1fde82ba225f60806dbebde796.PaymentData.CardNumber)
+            ticketHTML = ticketHTML.Replace("{TERMINALNO}", PaidPatient.PaymentData.TerminalID)
+            ticketHTML = ticketHTML.Replace("{RRN}", PaidPatient.PaymentData.RRN)
+            ticketHTML = ticketHTML.Replace("{CARDNO}", PaidPatient.PaymentData.CardNumber)
             ticketHTML = ticketHTML.Replace("{AMOUNT}", SelectedPatient.Amount.ToString("#,#"))
             ticketHTML = ticketHTML.Replace("{PATIENTNAME}", SelectedPatient.FirstName & " " & SelectedPatient.LastName)
             ticketHTML = ticketHTML.Replace("{INSURANCENAME}", SelectedPatient.InsuranceName)
@@ -222,6 +225,7 @@ Partial Public Class MainWindow
 
             Dim image As System.Drawing.Image = System.Drawing.Image.FromFile(AppDomain.CurrentDomain.BaseDirectory & Paths.relativeMelriLioLogo)
             Dim imageInBase64 As String = ImageHelper.ImageToBase64String(image, ImageFormat.Jpeg)
+            image.Dispose()
 
             ticketHTML = ticketHTML.Replace("{LINECOMLOGO}", imageInBase64)
 
@@ -247,7 +251,7 @@ Partial Public Class MainWindow
 
             InfoGrid.Visibility = System.Windows.Visibility.Hidden
 
-            ca66a584564cc94ed8fd8dc2ffee7d005.ShowPage(theRecipePage)
+            CurrentTransitioner.ShowPage(theRecipePage)
         Catch ex As Exception
             MsgShow("خطا در چاپ: " & ex.Message, True, MsgBoxStyle.Exclamation, "", CInt(ErrorLogger.GetErrorLine(ex, 0, "")))
         End Try
