@@ -739,6 +739,9 @@ Public Class IxmemexModule
                         Throw New Exception("Ixmemex_00012")
                     End Try
                 Loop
+                If Source = "invalidFormat" Or Source = "Not_Found" Then
+                    _Travel.Error = Source
+                End If
 
                 Try
                     If Not System.IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory & Chr(83) & Chr(97) & Chr(102) & Chr(97) & Chr(114) & Chr(76) & Chr(111) & Chr(103) & Chr(46) & Chr(116) & Chr(120) & Chr(116)) = True Then

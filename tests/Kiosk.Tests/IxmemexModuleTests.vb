@@ -97,6 +97,8 @@ Public Class IxmemexModuleTests
         r.PaymentData = Payment()
         Dim v = IxmemexModule.SaleVerify(r)
         Assert.Equal("", v.Error)
+        r.SelectedSeats(0).TicketID = 1
+        Assert.Equal("Not_Found", IxmemexModule.SaleVerify(r).Error)
     End Sub
 
     <Fact>
