@@ -176,12 +176,12 @@ Partial Public Class GardaBexModule
                         tJson.Replace("[{""property"":", "").Replace("@", ""))
                 Section = doc.ChildNodes(0).ChildNodes(0).ChildNodes(0).InnerText
                 Dim costParts As String() = Section.Split(New String() {"},{"}, StringSplitOptions.RemoveEmptyEntries)
-                ' These lists are rebuilt for every insurance. After the loop they hold only the
-                ' costs of the last insurance.
-                thePatient.InsuranceRates = New List(Of Long)
-                thePatient.PatientRates = New List(Of Long)
-                thePatient.FreeRates = New List(Of Long)
-                thePatient.ENDRates = New List(Of Long)
+                ' These lists are made at the first insurance and filled for every insurance, so
+                ' index 0 holds the costs of InsuranceCodes(0).
+                If index = 0 Then thePatient.InsuranceRates = New List(Of Long)
+                If index = 0 Then thePatient.PatientRates = New List(Of Long)
+                If index = 0 Then thePatient.FreeRates = New List(Of Long)
+                If index = 0 Then thePatient.ENDRates = New List(Of Long)
                 For costIndex As Integer = 0 To costParts.Length - 1
                     For i As Integer = 0 To costParts(costIndex).Split(","c).Length - 1
                         If costParts(costIndex).Split(","c)(i).Split(":"c)(0).Contains("FreeParticipate") Then
