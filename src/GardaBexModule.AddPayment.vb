@@ -235,17 +235,17 @@ Partial Public Class GardaBexModule
 
             _PreDate = _NowDate - 1
 
-        ElseIf (Math.Floor(_NowDate Mod 10000 / 100) > 7) Then
+        ElseIf (Math.Floor((_NowDate Mod 10000) / 100) > 7) Then
 
             _PreDate = _NowDate - 100 + 29
 
 
-        ElseIf (Math.Floor(_NowDate Mod 10000 / 100) > 1) Then
+        ElseIf (Math.Floor((_NowDate Mod 10000) / 100) > 1) Then
 
             _PreDate = _NowDate - 100 + 30
 
 
-        ElseIf (Math.Floor(_NowDate Mod 10000 / 100) = 1) Then
+        ElseIf (Math.Floor((_NowDate Mod 10000) / 100) = 1) Then
             ' 14030101 steps back to 14021229, or to 14021230 when the previous year is leap.
             If Not IsLeap(Math.Floor(_NowDate / 10000) - 1) Then
 
