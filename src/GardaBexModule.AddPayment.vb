@@ -135,13 +135,12 @@ Partial Public Class GardaBexModule
                             ElseIf _Rows(i).Split(","c)(j).Split(":"c)(0).Contains("") Then
                                 _Status = CInt(_Rows(i).Split(","c)(j).Split(":"c)(1).Replace("", ""))
                             ElseIf _Rows(i).Split(","c)(j).Split(":"c)(0).Contains("") Then
-                                ' The settlement value is read from the whole row split on colons,
-                                ' not from the current pair. Its first 15 characters go to
+                                ' The settlement value is read from the current pair. Its first 15 characters go to
                                 ' SettlementId1 and the rest to SettlementId2, so a 20-digit value
                                 ' yields 15 and 5 digits. A value shorter than 15 characters
                                 ' throws.
-                                GlobalParameters.SettlementId1 = CULng(_Rows(i).Split(":"c)(1).Substring(0, 15))
-                                GlobalParameters.SettlementId2 = CULng(_Rows(i).Split(":"c)(1).Substring(15))
+                                GlobalParameters.SettlementId1 = CULng(_Rows(i).Split(","c)(j).Split(":"c)(1).Substring(0, 15))
+                                GlobalParameters.SettlementId2 = CULng(_Rows(i).Split(","c)(j).Split(":"c)(1).Substring(15))
                             End If
                         Next
                     Next
