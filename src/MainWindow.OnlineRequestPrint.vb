@@ -28,7 +28,7 @@ Partial Public Class MainWindow
             ' so the Persian text must be saved in that code page or with a BOM.
             Dim FileText As String = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "\Recipe.html", System.Text.Encoding.Default)
             Dim FileTextTemp As String = FileText
-            FileTextTemp = FileTextTemp.Replace("#RECEPTION_CODE", theResultModel.ReceptionCode)
+            FileTextTemp = FileTextTemp.Replace("#RECEPTION_CODE_FOR_USER", theResultModel.ReceptionCode)
             ' The counter in the error message shows how far filling got. Each header placeholder
             ' adds 1, for 47 in all. Each row placeholder adds 100. So C = 12 means header step 13
             ' threw. C = 747 with drugs means five drug-row replacements plus two more were done,
@@ -69,7 +69,7 @@ Partial Public Class MainWindow
             FileTextTemp = FileTextTemp.Replace("#PATIENT_NAME", theResultModel.FirstName & " " & theResultModel.LastName)
             LOGICAL_PRESET_LOG += 1
 
-            FileTextTemp = FileTextTemp.Replace("#RECEPTION_CODE_FOR_USER", theResultModel.ReceptionCode)
+            FileTextTemp = FileTextTemp.Replace("#RECEPTION_CODE", theResultModel.ReceptionCode)
             LOGICAL_PRESET_LOG += 1
 
             FileTextTemp = FileTextTemp.Replace("#PARA_CLINIC_RECEPTION_CODE", theResultModel.ParaclinicReceptionCode)
