@@ -243,16 +243,19 @@ Partial Public Class MainWindow
                 temp = temp.Replace("#patient_share", "")
                 temp = temp.Replace("#insurance_share", "")
 
+                temp = temp.Replace("#expert_name", "")
                 temp = temp.Replace("#doctor", "")
                 temp = temp.Replace("#paraclinic_name", "")
                 temp = temp.Replace("#beneficiary_name", "")
                 temp = temp.Replace("#reception_code", "")
 
+                temp = temp.Replace("#pas_code", "")
                 temp = temp.Replace("#cash_activity_type", "")
                 temp = temp.Replace("#end_rate", "")
                 temp = temp.Replace("#patient_rate", "")
                 temp = temp.Replace("#discount_rate", "")
                 temp = temp.Replace("#remaining_rate", "")
+                temp = temp.Replace("#subsidy_rate", "")
 
                 temp = temp.Replace("#reception_date", "")
 
