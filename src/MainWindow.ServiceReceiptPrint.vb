@@ -62,10 +62,10 @@ Partial Public Class MainWindow
 
                 Dim b = template
 
-                ' Replace swaps every occurrence, so when a placeholder is filled twice (Amount,
-                ' InsuranceRate, PatientRate, ScheduleCode, Servicedescription,
-                ' DiscountRate), the first call decides the printed text. Reordering these calls
-                ' changes which value appears.
+                ' Replace swaps every occurrence, so when a placeholder is filled twice the first
+                ' call decides the printed text. InsuranceRate, PatientRate, ScheduleCode,
+                ' Servicedescription and DiscountRate are filled here only when their per-service
+                ' list has no entry for this service.
                 b = b.Replace("[#PATIENTCODE#]", Pat.PatientCode)
 
                 ipart += 1
@@ -112,16 +112,16 @@ Partial Public Class MainWindow
                 b = b.Replace("[#InsuranceBimeCode#]", Pat.InsuranceCode)
 
                 ipart += 1
-                b = b.Replace("[#InsuranceRate#]", Pat.InsuranceRate.ToString(CultureInfo.InvariantCulture))
+                If Pat.InsuranceRates Is Nothing OrElse Pat.InsuranceRates.Count <= i Then b = b.Replace("[#InsuranceRate#]", Pat.InsuranceRate.ToString(CultureInfo.InvariantCulture))
 
                 ipart += 1
-                b = b.Replace("[#PatientRate#]", Pat.PatientRate.ToString(CultureInfo.InvariantCulture))
+                If Pat.PatientRates Is Nothing OrElse Pat.PatientRates.Count <= i Then b = b.Replace("[#PatientRate#]", Pat.PatientRate.ToString(CultureInfo.InvariantCulture))
                 ipart += 1
                 b = b.Replace("[#PaymentRate#]", Pat.PaymentRate.ToString(CultureInfo.InvariantCulture))
                 ipart += 1
                 b = b.Replace("[#FreeRate#]", Pat.FreeRate.ToString(CultureInfo.InvariantCulture))
                 ipart += 1
-                b = b.Replace("[#DiscountRate#]", Pat.DiscountRate.ToString(CultureInfo.InvariantCulture))
+                If Pat.DiscountRates Is Nothing OrElse Pat.DiscountRates.Count <= i Then b = b.Replace("[#DiscountRate#]", Pat.DiscountRate.ToString(CultureInfo.InvariantCulture))
 
                 ipart += 1
                 b = b.Replace("[#Amount#]", Pat.Amount.ToString(CultureInfo.InvariantCulture))
@@ -140,7 +140,7 @@ Partial Public Class MainWindow
                 b = b.Replace("[#HospitalName#]", Pat.HospitalName)
 
                 ipart += 1
-                b = b.Replace("[#Servicedescription#]", Pat.ServiceDescription)
+                If Pat.MasterMasterServices Is Nothing OrElse Pat.MasterMasterServices.Count <= i Then b = b.Replace("[#Servicedescription#]", Pat.ServiceDescription)
 
                 ipart += 1
                 b = b.Replace("[#Comment#]", Pat.Comment)
@@ -152,7 +152,7 @@ Partial Public Class MainWindow
                 b = b.Replace("[#BeneficiaryName#]", Pat.BeneficiaryName)
 
                 ipart += 1
-                b = b.Replace("[#ScheduleCode#]", If(Pat.ScheduleCode Is Nothing, "", Pat.ScheduleCode))
+                If Pat.ScheduleCodes Is Nothing OrElse Pat.ScheduleCodes.Count <= i Then b = b.Replace("[#ScheduleCode#]", If(Pat.ScheduleCode Is Nothing, "", Pat.ScheduleCode))
 
                 ipart += 1
                 b = b.Replace("[#InsuranceSupplementaryName#]", Pat.InsuranceSupplementaryName)
@@ -160,7 +160,7 @@ Partial Public Class MainWindow
                 b = b.Replace("[#InsuranceSupplementaryRate#]", Pat.InsuranceSupplementaryRate.ToString(CultureInfo.InvariantCulture))
 
                 ipart += 1
-                b = b.Replace("[#InsuranceRate#]", Pat.InsuranceRate.ToString(CultureInfo.InvariantCulture))
+                If Pat.InsuranceRates Is Nothing OrElse Pat.InsuranceRates.Count <= i Then b = b.Replace("[#InsuranceRate#]", Pat.InsuranceRate.ToString(CultureInfo.InvariantCulture))
 
                 ipart += 1
                 b = b.Replace("[#Barcode#]", If(Pat.Barcodes IsNot Nothing, If(Pat.Barcodes.Count > 0,
@@ -172,7 +172,8 @@ Partial Public Class MainWindow
                 Try
                     ipart = 1000 * i
                     ' Each per-service list is guarded by a null check and Count > i. A list
-                    ' shorter than ReceptionCodes prints empty text for that service.
+                    ' shorter than ReceptionCodes prints empty text for that service, or the
+                    ' patient's value where one was filled above.
                     b = b.Replace("[#Doctors_1#]", If(Pat.Doctors_1 IsNot Nothing,
                                                 If(Pat.Doctors_1.Count > i, Pat.Doctors_1(i), ""), ""))
 
