@@ -360,10 +360,9 @@ AfterStep3:
 
             If _Step \ 3 >= PassengerCount Then 'kol pasenger ha be etmam residand
                 Theplace = -1
-                ' Assumes Travel.SelectedSeats holds exactly one seat per passenger. The save step
-                ' writes seat _Step \ 3 - 1 for every passenger, and this loop reads Passengers(i)
-                ' for every seat.
-                For i = 0 To Travel.SelectedSeats.Length - 1
+                ' The save step writes seat _Step \ 3 - 1 for every passenger, and this loop copies
+                ' each passenger onto its seat; seats past the ninth keep their own details.
+                For i = 0 To Math.Min(PassengerCount, Travel.SelectedSeats.Length) - 1
                     ' Theplace ends as the first step of the last passenger with a missing field,
                     ' or stays -1 when all are filled.
                     If Passengers(i).MelliCode Is Nothing OrElse Passengers(i).MelliCode = "" Then
