@@ -126,6 +126,11 @@ Public Class TicketCodePage
         KeyImaName = StringInput(2048)
         KeyDelImaName = StringInput(1317)
     End Sub
+    Private Sub TicketCodePage_Unloaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Unloaded
+        RemoveHandler NiraModule.TicketDataRecieve, AddressOf ShowTicketInfo
+        RemoveHandler NiraModule.TicketPrintDataRecieve, AddressOf PrintTicket
+        RemoveHandler NiraModule.Canceled, AddressOf PrintTicket
+    End Sub
 
     Private Sub Ima_TicketCode_Del_Up(ByVal sender As Image, ByVal e As System.EventArgs)
         If Not ClickDown Then
