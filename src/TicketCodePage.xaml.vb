@@ -545,8 +545,8 @@ Public Class TicketCodePage
                 TxtIcon.Text = StringInput(2073)
             Else
                 TxtIcon.Text = IconName(i).Replace(StringInput(2083), "")
-                TxtIcon.Name = StringInput(2224) & TxtIcon.Text
             End If
+            TxtIcon.Name = StringInput(2224) & IconName(i).Replace(StringInput(2083), "")
             TxtIcon.VerticalAlignment = Windows.VerticalAlignment.Top
             TxtIcon.HorizontalAlignment = Windows.HorizontalAlignment.Center
             TxtIcon.Margin = New Thickness(TickLeftAr(i), TickYAr(i) + 40 * ScreenRatio.ResolutionY, 0, 0)
