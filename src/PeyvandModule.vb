@@ -195,7 +195,7 @@ Public Class PeyvandModule
             request.Method = $"25354"
             request.ContentType = $"24328"
             ' Field values are inserted into the attribute text exactly as they are.
-            sendData = $"23456-"" ReceptionCode=""" & thePatient.ReceptionCode & $"""  Amount=""" & thePatient.Amount & $"""  Date=""" & thePatient.PaymentData.DateAndTime & $"""  RRN=""" & thePatient.PaymentData.RRN & $"""  Trace=""" & thePatient.PaymentData.TraceNumber & $"""  InvoiceNumber=""" & thePatient.PaymentData.SNumber & $"""  TerminalID=""" & thePatient.PaymentData.TerminalID & $""" \><InPName>et3abk</InPName></inquiry>"
+            sendData = $"23456-"" ReceptionCode=""" & thePatient.ReceptionCode & $"""  Amount=""" & thePatient.Amount & $"""  Date=""" & thePatient.PaymentData.DateAndTime & $"""  RRN=""" & thePatient.PaymentData.RRN & $"""  Trace=""" & thePatient.PaymentData.TraceNumber & $"""  InvoiceNumber=""" & thePatient.PaymentData.SNumber & $"""  TerminalID=""" & thePatient.PaymentData.TerminalID & $""" /><InPName>et3abk</InPName></inquiry>"
             Dim postBytes As Byte() = Encoding.UTF8.GetBytes(sendData)
             request.ContentLength = postBytes.Length
             Dim requestStream As Stream = request.GetRequestStream
