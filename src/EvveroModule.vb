@@ -334,6 +334,8 @@ Public Class EvveroModule
             Next
 
             Dim ws As Brirezo.EvveroPayment.PaymentServiceClient = New Brirezo.EvveroPayment.PaymentServiceClient
+            ws.ClientCredentials.UserName.UserName = GlobalVariables.ServiceUserName
+            ws.ClientCredentials.UserName.Password = GlobalVariables.ServicePassword
             Dim PaymentPatientListObj As Brirezo.EvveroPayment.PaymentPatientListObject = ws.GetPatientListForPayment(_SC.Paraclinic_InventoryID, FromDate, ToDate)
             If Not PaymentPatientListObj Is Nothing AndAlso
                     Not PaymentPatientListObj.ListEncountersPatient Is Nothing AndAlso PaymentPatientListObj.ListEncountersPatient.Length > 0 Then
