@@ -178,10 +178,12 @@ Partial Public Class GardaBexModule
                 Dim costParts As String() = Section.Split(New String() {"},{"}, StringSplitOptions.RemoveEmptyEntries)
                 ' These lists are made at the first insurance and filled for every insurance, so
                 ' index 0 holds the costs of InsuranceCodes(0).
-                If index = 0 Then thePatient.InsuranceRates = New List(Of Long)
-                If index = 0 Then thePatient.PatientRates = New List(Of Long)
-                If index = 0 Then thePatient.FreeRates = New List(Of Long)
-                If index = 0 Then thePatient.ENDRates = New List(Of Long)
+                If index = 0 Then
+                    thePatient.InsuranceRates = New List(Of Long)
+                    thePatient.PatientRates = New List(Of Long)
+                    thePatient.FreeRates = New List(Of Long)
+                    thePatient.ENDRates = New List(Of Long)
+                End If
                 For costIndex As Integer = 0 To costParts.Length - 1
                     For i As Integer = 0 To costParts(costIndex).Split(","c).Length - 1
                         If costParts(costIndex).Split(","c)(i).Split(":"c)(0).Contains("FreeParticipate") Then
