@@ -478,7 +478,7 @@ Public Class EvveroModule
     Public Sub PreHour(ByRef _NowDate As Int32, ByRef _NowTime As Int32, ByVal _Delta As Int32)
         If _NowTime < _Delta Then
             _NowTime = _NowTime + 2400 - _Delta
-            _NowDate = PreDate(NowDate)
+            _NowDate = PreDate(_NowDate)
         Else
             _NowTime = _NowTime - _Delta
         End If

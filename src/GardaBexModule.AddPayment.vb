@@ -218,7 +218,7 @@ Partial Public Class GardaBexModule
         If (_NowTime < _Delta) Then
             ' Times are HHMM integers. A time of 30 with a delta of 100 wraps to 2330.
             _NowTime = _NowTime + 2400 - _Delta
-            _NowDate = PreDate(NowDate)
+            _NowDate = PreDate(_NowDate)
 
         Else
             ' A time of 1530 with a delta of 100 gives 1430.

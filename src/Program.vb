@@ -681,10 +681,10 @@ Public Class MelriLioModule
     Public Sub PreHour(ByRef _NowDate As Integer, ByRef _NowTime As Integer, ByVal _Delta As Integer)
         ' Times are hhmm integers, and _Delta arrives in the same form (hours times 100). When the
         ' shift reaches back past midnight, the time wraps into the previous day: 0130 minus 0300
-        ' gives 130 + 2100 = 2230. The date then becomes the day before NowDate.
+        ' gives 130 + 2100 = 2230. The date then becomes the day before _NowDate.
         If _NowTime < _Delta Then
             _NowTime += 2400 - _Delta
-            _NowDate = PreDate(NowDate)
+            _NowDate = PreDate(_NowDate)
         Else
             _NowTime -= _Delta
 

@@ -56,7 +56,7 @@ Public Class MelriLioTests
 
     ''' <summary>
     ''' The patient searches step their start back by the configured hours (PreHour), which can cross midnight into
-    ''' the day before today (PreDate, with the 33-year leap cycle of IsLeap): one row per branch.
+    ''' the day before the start date (PreDate, with the 33-year leap cycle of IsLeap): one row per branch.
     ''' </summary>
     <Theory>
     <InlineData(14020815, 14020814)>
@@ -69,13 +69,13 @@ Public Class MelriLioTests
     End Sub
 
     <Fact>
-    Public Sub PreHourMovesTheStartToTheDayBeforeTodayOnlyPastMidnight()
+    Public Sub PreHourMovesTheStartToTheDayBeforeOnlyPastMidnight()
         Dim tp As New MelriLioModule
         Dim fromDate As Integer = 14020815, time As Integer = 1100
         tp.PreHour(fromDate, time, 300)
         Assert.Equal((14020815, 800), (fromDate, time))
         time = 130
         tp.PreHour(fromDate, time, 300)
-        Assert.Equal((CInt(tp.PreDate(NowDate)), 2230), (fromDate, time))
+        Assert.Equal((14020814, 2230), (fromDate, time))
     End Sub
 End Class
