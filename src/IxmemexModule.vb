@@ -114,9 +114,9 @@ Public Class IxmemexModule
                         Dim theTravel As New TravelModule.Travel
                         theTravel.Type = "1"
                         theTravel.MoveCode = "1"
-                        ' This throw is caught by the empty catch below, as is any parse failure.
-                        ' DESTINATIONTERMINALS then keeps its earlier value, and that earlier
-                        ' array is what gets raised at the end.
+                        ' This throw, like any parse failure, is passed on by the catch below, so
+                        ' DESTINATIONTERMINALS keeps its earlier value and an error terminal is
+                        ' raised instead.
                         If destinationList.Count = 0 Then
                             Throw New Exception("Ixmemex_00011")
                         End If
@@ -124,7 +124,7 @@ Public Class IxmemexModule
                         Config.appconfig.DESTINATIONTERMINALS = destinationList.ToArray
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                 Else

@@ -48,6 +48,8 @@ Public Class IxmemexModuleTests
         Dim got = Terminals(Config.ServerType.Zennetro, "23")
         Assert.Equal("Kish", Assert.Single(got).CityName_Fa)
         Assert.Equal(21, got(0).CityCode)
+        Config.appconfig.TERMINALS = {New Terminal With {.CityCode = 22}}
+        Assert.Equal("Ixmemex_00011", Assert.Single(Terminals(Config.ServerType.Zennetro, "22")).Error)
     End Sub
 
     <Fact>
