@@ -235,7 +235,7 @@ Public Class IxmemexModule
 
 
                         ' Child 0 is the move code, 1 the date and 2 the capacity. A parse failure
-                        ' stops the loop and raises only the travels built so far.
+                        ' is passed on, and a single travel carrying the error is raised.
                         For i = 0 To myxVD.ChildNodes(0).ChildNodes.Count - 1
                             Dim theTravel As New TravelModule.Travel
                             theTravel.Type = "1"
@@ -253,7 +253,7 @@ Public Class IxmemexModule
                             TravelLice.Add(theTravel)
                         Next
                     Catch ex As Exception
-
+                        Throw
                     End Try
                 End If
             Else
