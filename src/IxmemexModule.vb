@@ -325,7 +325,7 @@ Public Class IxmemexModule
         Dim counter As Integer = 0
 
         ' In this branch, service failures and invalid JSON are thrown to the caller instead of
-        ' being written to the seat's Error.
+        ' being written to the seat's Error. A reply whose fields can't be read gives Ixmemex_00012.
         If Config.appconfig.XMLSERVER = Config.ServerType.Zennetro Then
             Dim sefrservice As New Garmevel.renleliaPortServiceSalePortTypeClient
             Dim destinations As String = ""
@@ -367,7 +367,7 @@ Public Class IxmemexModule
                     Next
 
                 Catch ex As Exception
-
+                    theSeat.Error = "Ixmemex_00012"
                 End Try
             End If
         Else
