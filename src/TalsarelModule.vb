@@ -381,19 +381,19 @@ Public Class TalsarelModule
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                ' A value that is blank, or holds only commas and the word ریال,
-                                ' counts as 0. Otherwise the raw text is converted to Long, and
-                                ' text that will not convert throws into the catch below. That
-                                ' abandons the rest of the walk but keeps whatever was already
+                                ' Commas and the word ریال are stripped, and a value that is then
+                                ' blank counts as 0. Otherwise the stripped text is converted to
+                                ' Long, and text that will not convert throws into the catch below.
+                                ' That abandons the rest of the walk but keeps whatever was already
                                 ' summed.
-                                thePatient.ENDRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.ENDRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.ENDRate += thePatient.ENDRates(thePatient.ENDRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "paymentByPatient" Then
                                 Dim ss = ""
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                thePatient.PatientRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.PatientRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.PatientRate += thePatient.PatientRates(thePatient.PatientRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "LabAnswerDate" Then
                                 Dim ss = ""
@@ -408,14 +408,14 @@ Public Class TalsarelModule
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                thePatient.InsuranceRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.InsuranceRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.InsuranceRate += thePatient.InsuranceRates(thePatient.InsuranceRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "paymentBySupplementaryInsurance" Then
                                 Dim ss = ""
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                thePatient.InsuranceSupplementaryRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.InsuranceSupplementaryRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.InsuranceSupplementaryRate += thePatient.InsuranceSupplementaryRates(thePatient.InsuranceSupplementaryRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "discount" Then
                                 Dim ss = ""
@@ -426,14 +426,14 @@ Public Class TalsarelModule
                                 ' "DiscountStandard" feeds DiscountRates and DiscountRate.
                                 ' Likewise, "paymentBySubsidy" feeds RemainingRates, separate from
                                 ' "subsidy".
-                                thePatient.FreeRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.FreeRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.FreeRate += thePatient.FreeRates(thePatient.FreeRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "DiscountStandard" Then
                                 Dim ss = ""
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                thePatient.DiscountRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.DiscountRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.DiscountRate += thePatient.DiscountRates(thePatient.DiscountRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "ExpertName" Then
                                 thePatient.ExpertNames.Add(xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText)
@@ -442,14 +442,14 @@ Public Class TalsarelModule
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                thePatient.SubsidyRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.SubsidyRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.SubsidyRate += thePatient.SubsidyRates(thePatient.SubsidyRates.Count - 1)
                             ElseIf xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).Name = "paymentBySubsidy" Then
                                 Dim ss = ""
                                 If Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is Nothing AndAlso Not xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText Is DBNull.Value Then
                                     ss = xml.ChildNodes(0).ChildNodes(XMLCounter).ChildNodes(ParaclinicCounter2).InnerText
                                 End If
-                                thePatient.RemainingRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss, Long)))
+                                thePatient.RemainingRates.Add(If(ss.Replace(",", "").Replace("ریال", "") = "", 0, CType(ss.Replace(",", "").Replace("ریال", ""), Long)))
                                 thePatient.RemainingRate += thePatient.RemainingRates(thePatient.RemainingRates.Count - 1)
                             End If
                         Next
